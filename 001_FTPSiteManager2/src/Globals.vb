@@ -1,0 +1,286 @@
+Imports Microsoft.Win32
+Imports Xceed
+
+Public Module Globals
+    ''' <summary>
+    ''' Returns the number of milliseconds since windows last started.
+    ''' Synonomous to Environment.TickCount but compatible with Framework 0.9 
+    ''' </summary>
+    ''' <returns></returns>
+    ''' <remarks></remarks>
+    Declare Function GetTickCount Lib "Kernel32" Alias "GetTickCount" () As Int32
+
+    ''' <summary>
+    ''' Store all FTP connection (copied from the registry)
+    ''' </summary>
+    ''' <remarks></remarks>
+    Public g_connections As New Collection
+
+    ''' <summary>
+    ''' Custom application configuration
+    ''' </summary>
+    ''' <remarks></remarks>
+    Public g_ftpConfig As FtpConfig
+
+    Public g_crypto As New Crypto(Crypto.Providers.DES)
+
+    Public g_ftpOperationInProgress As Int64 = 0
+
+    Public ResMan As System.Resources.ResourceManager
+
+    Public Const DATE_FORMAT As String = "yyyy-MM-dd HH:mm:ss"
+
+    Enum DirEntryType
+        DET_FILE = 0
+        DET_DIRECTORY
+        ''' <summary>
+        ''' Value 2 is not assigned, so the members after DET_DESKTOP take the values 4 to 7.
+        ''' </summary>
+        DET_DESKTOP = 3
+        DET_MY_COMPUTER
+        DET_MY_DOCUMENTS
+        DET_DRIVE
+        DET_SYMBOLIC_LINK
+    End Enum
+
+    Structure DirEntry
+        Dim filename As String
+        Dim fullpath As String
+        Dim sDate As String
+        Dim lSize As Long
+        Dim dType As DirEntryType
+    End Structure
+
+    ''' <summary>
+    ''' Program entry point
+    ''' </summary>
+    ''' <param name="params"></param>
+    ''' <remarks></remarks>
+    Public Sub Main(ByVal params As String())
+        ' Any "/init" argument runs only the licence setup and never opens the main form.
+        If Array.LastIndexOf(params, "/init") >= 0 Then
+            ' The resource base name must match the embedded "strings" resources, because the
+            ' licence step reads the application name and serial key from them.
+            ResMan = New System.Resources.ResourceManager("FTPSiteManager2.strings", System.Reflection.Assembly.GetCallingAssembly)
+
+#If Not TRIAL Then
+            Dim lic As LMFTPUtilWRP.CLMLicence = New LMFTPUtilWRP.CLMLicenceClass
+            lic.Initialise(Application.ExecutablePath, ResMan.GetString("RES_APPNAME"), ResMan.GetString("RES_SERIALKEY"), "{00000000-0000-0000-0000-000000000000}")
+
+            ' write result
+            lic.isExpired()
+#End If
+        Else
+            ' start application
+            Dim frm As New FormMain
+            Application.Run(frm)
+        End If
+
+        ' one day it will be allowed for the user to use multiple sessions
+        g_ftpConfig.nbTransferString = "1"
+    End Sub
+
+    ''' <summary>
+    ''' Appends connections from the older version's settings section after the entries already
+    ''' under Software\DALSATIX\LMFTP. A legacy count of zero copies nothing and leaves the key
+    ''' untouched.
+    ''' </summary>
+    Private Sub ConvertLegacyConnections()
+        Dim origCount As Integer = CInt(GetSetting("DALSATIX FTP Site Manager", "Connections", "count", "-1"))
+        If origCount = -1 Then
+            ' If the current set is already migrated then don't try again
+            Exit Sub
+        ElseIf origCount <> 0 Then
+            Dim rootKey As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\DALSATIX\LMFTP")
+
+            ' A missing count is read as 0, so an empty key starts the numbering at Connection1.
+            Dim newCount As Integer = CInt(rootKey.GetValue("count", 0))
+            ' Special case for all connection names which were 
+            ' starting from a number other than 1
+            Dim connIndex As Integer
+            For i As Integer = 1 To origCount
+                ' New keys follow the existing ones: with 3 existing entries and 2 legacy ones,
+                ' they are written to Connection4 and Connection5.
+                Dim connection As RegistryKey = rootKey.CreateSubKey("Connection" & (i + newCount))
+
+                connection.SetValue("creationDate", "0001-01-01")
+                connection.SetValue("defaultFolder", "public_html")
+
+                ' display name
+                ' -------------
+                Dim sname As String = GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & i, "EntryName")
+                Dim displayName As String = sname
+                ' A duplicate name gets a suffix starting at " (2)". Each rename rescans the
+                ' existing entries, so "Site" becomes "Site (3)" when "Site" and "Site (2)" are
+                ' both taken. Only entries that existed before this migration are compared.
+                connIndex = 2
+                Do
+                    Dim forbidden As Boolean = False
+                    For j As Integer = 1 To newCount
+                        Dim subkey As RegistryKey = rootKey.OpenSubKey("Connection" & j)
+                        If displayName = subkey.GetValue("displayName") Then
+                            forbidden = True
+                            displayName = sname & " (" & connIndex & ")"
+                            Exit For
+                        End If
+                    Next
+                    If Not forbidden Then Exit Do
+                    connIndex += 1
+                Loop While connIndex <= Integer.MaxValue
+
+                connection.SetValue("displayName", displayName)
+                connection.SetValue("domain", "")
+                connection.SetValue("folder", GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & i, "RemoteDir"))
+                connection.SetValue("host", GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & i, "HostName"))
+                ' The password is decrypted with the legacy key string and encrypted again with
+                ' the key string SaveConnections uses, so both writers store it the same way.
+                connection.SetValue("password", g_crypto.Encrypt( _
+                                                g_crypto.Decrypt( _
+                                                    GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & i, "Password") _
+                                                , "DalsaTix.LMFtp.Globals") _
+                                            , "Password"))
+                connection.SetValue("port", CInt(GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & i, "Port")))
+                connection.SetValue("type", 3)
+                connection.SetValue("username", GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & i, "Username"))
+                connection.SetValue("localDir", GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & i, "LocalDir"))
+                connection.SetValue("passiveMode", CInt(GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & i, "PassiveMode")))
+                connection.SetValue("startPage", GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & i, "StartPage"))
+                connection.SetValue("useFirewall", CInt(GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & i, "UseFirewall")))
+            Next
+            ' The count is written after all keys, so it covers the old entries and the appended
+            ' ones.
+            rootKey.SetValue("count", origCount + newCount)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A remote dir should be convert antislashes (/) by slashes (/)
+    ''' and should start with an antislash.
+    ''' </summary>
+    ''' <param name="dir"></param>
+    ''' <returns></returns>
+    ''' <remarks></remarks>
+    Public Function FixRemoteDir(ByVal dir As String) As String
+        ' TrimEnd removes every trailing slash. For example, "a\b\" gives "/a/b", and both "" and
+        ' "/" give "/".
+        FixRemoteDir = dir.Replace("\", "/").TrimEnd("/")
+        If FixRemoteDir.Length = 0 OrElse FixRemoteDir.Chars(0) <> "/" Then FixRemoteDir = "/" & FixRemoteDir
+    End Function
+
+    ''' <summary>
+    ''' Rebuilds the whole LMFTP key from g_connections as Connection1..N, in collection order.
+    ''' </summary>
+    Public Sub SaveConnections()
+        ' Save connections
+        ' I decided to list in file system order. When the user create a connection,
+        ' then rename a connection and then add another connection, the order of the 
+        'new connection which should immediately appear is at the end of the list. the
+        ' New connection are loaded by reading the windows registry
+        ' Temp variables for reading each connections
+        Dim crt As FtpConnection
+        Dim keyLMFTP As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\DALSATIX\LMFTP")
+        ' The flag is read before the key tree is deleted so that its value can be written back
+        ' afterwards.
+        Dim scannedFTP1Connections As Boolean = CBool(keyLMFTP.GetValue("scannedFTP1Connections", False))
+        keyLMFTP.SetValue("scannedFTP1Connections", True)
+
+        ' Save the connections in the file system
+        Dim keysoftLM As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\DALSATIX")
+
+        ' Empty the LMFTP
+        ' ---------------
+        keysoftLM.DeleteSubKeyTree("LMFTP", False)
+        Dim keyUcroot As RegistryKey = keysoftLM.CreateSubKey("LMFTP")
+        Dim keyucConnection As RegistryKey
+
+        ' Rewrite
+        ' ---------------
+        keyUcroot.SetValue("count", g_connections.Count)
+        ' g_connections is a 1-based Collection.
+        For i As Integer = 1 To g_connections.Count
+            crt = g_connections(i)
+            keyucConnection = keyUcroot.CreateSubKey("Connection" & i)
+            keyucConnection.SetValue("creationDate", crt.creationDate.ToString("yyyy-MM-dd"))
+            keyucConnection.SetValue("defaultFolder", crt.defaultFolder)
+            keyucConnection.SetValue("displayName", crt.entryName)
+            keyucConnection.SetValue("domain", crt.domain)
+            keyucConnection.SetValue("folder", crt.remoteDir)
+            keyucConnection.SetValue("host", crt.hostName)
+            keyucConnection.SetValue("localDir", crt.localDir)
+            keyucConnection.SetValue("passiveMode", crt.passiveMode)
+            keyucConnection.SetValue("password", g_crypto.Encrypt(crt.password, "Password"))
+            keyucConnection.SetValue("port", crt.port)
+            keyucConnection.SetValue("startPage", crt.startPage)
+            keyucConnection.SetValue("type", crt.type)
+            keyucConnection.SetValue("useFirewall", crt.useFirewall)
+            keyucConnection.SetValue("username", crt.username)
+        Next
+
+        ' The key is opened again because the earlier handle refers to the deleted tree.
+        keyLMFTP = Registry.CurrentUser.CreateSubKey("Software\DALSATIX\LMFTP")
+        keyLMFTP.SetValue("scannedFTP1Connections", scannedFTP1Connections)
+    End Sub
+
+    Function FormatBigNum(ByVal num As Long) As String
+        ' "Standard" adds group separators and two decimals, for example "1,234,567.00". Cutting
+        ' the last three characters gives "1,234,567", which holds only when the decimal separator
+        ' is a single character.
+        FormatBigNum = Format(num, "Standard")
+        ' delete ".00" from end of string
+        FormatBigNum = Mid(FormatBigNum, 1, Len(FormatBigNum) - 3)
+    End Function
+
+    Function ValidatePort(ByVal port As String) As Boolean
+        Dim p As Integer
+        Try
+            ' CInt rounds fractional text, so "80.6" becomes 81. Empty or non-numeric text throws
+            ' and returns False.
+            p = CInt(port)
+        Catch
+            Return False
+        End Try
+
+        ' The accepted port range is 1 to 65535.
+        If p < 1 Or p > 65535 Then Return False Else Return True
+    End Function
+
+    ''' <summary>
+    ''' Returns Ascii when the name ends with "." plus any configured text extension. For example,
+    ''' "readme.txt" matches "txt". Otherwise the configured default mode is returned.
+    ''' </summary>
+    Function GetRepresentationType(ByVal filename As String) As Ftp.RepresentationType
+        Try
+            Dim strTest As String
+            Dim i As Integer
+
+            For i = 1 To g_ftpConfig.colTextExt.Count
+                strTest = "." + g_ftpConfig.colTextExt.Item(i)
+
+                ' A name shorter than the extension makes the start position less than 1, which
+                ' Mid rejects. The Catch then returns the default mode without checking the
+                ' remaining extensions.
+                If Mid(filename, Len(filename) - Len(strTest) + 1) = strTest Then
+                    Return Ftp.RepresentationType.Ascii
+                End If
+            Next
+        Catch
+        End Try
+
+        Return g_ftpConfig.defTransferMode
+    End Function
+
+    ''' <summary>
+    ''' Copies the indices into a 1-based Collection so they no longer depend on the list view's
+    ''' live selection.
+    ''' </summary>
+    Function CopySelectedIndexCollection(ByVal col As ListView.SelectedIndexCollection) As Collection
+        Dim ret As New Collection
+        For i As Integer = 0 To col.Count - 1
+            ret.Add(col.Item(i))
+        Next
+        Return ret
+    End Function
+
+    Sub WriteInitLogMessage(ByVal msg As String, ByVal reset As Boolean)
+    End Sub
+End Module
