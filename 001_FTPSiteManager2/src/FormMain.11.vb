@@ -5,10 +5,6 @@ Imports Xceed.Ftp
 Partial Public Class FormMain
     Inherits System.Windows.Forms.Form
 
-    Delegate Sub RefreshProgressBarValueDelegate(ByVal progressBarObject As ProgressBar)
-    Delegate Sub SetProgressBarValueDelegate(ByVal progressBarObject As ProgressBar, ByVal value As Integer)
-    Delegate Sub SetLabelTextDelegate(ByVal LabelObject As Label, ByVal Value As String)
-
 
 
 #Region "Open dialog events"
@@ -226,12 +222,12 @@ Partial Public Class FormMain
         End Select
 
         ' Apply current sort column (reverse column order if already sorting on this column)
-        If SortOrder <> remoteSorter.SortOrder Then
-            remoteSorter.SortOrder = SortOrder
+        If SortOrder <> localSorter.SortOrder Then
+            localSorter.SortOrder = SortOrder
         Else
-            remoteSorter.Reverse = Not remoteSorter.Reverse
+            localSorter.Reverse = Not localSorter.Reverse
         End If
-        listLocal.ListViewItemSorter = remoteSorter
+        listLocal.ListViewItemSorter = localSorter
         listLocal.ListViewItemSorter = Nothing
     End Sub
 

@@ -128,7 +128,7 @@ Partial Public Class FormMain
     ''' </summary>
     Private Function GetLocalBitmap(ByVal de As DirEntry, ByRef displayName As String, ByVal remote As Boolean) As Integer
         ' convert dirEntry icon to bmp
-        Dim hBitmap As Integer
+        Dim hBitmap As Long
 
         Dim filename As String
         If remote Then
@@ -343,7 +343,7 @@ Partial Public Class FormMain
             ' Entries starting with "<" skip both the drive and the folder checks.
             Case "<"
                 Exit Sub
-            Case "\"
+            Case "\", "/"
             Case Else
                 Try
                     ' Drive letter to array index: "A" is 0, e.g. "D" is 68 - 65 = 3. Dir raises
@@ -378,10 +378,11 @@ Partial Public Class FormMain
     Private Sub AddConnection(Optional ByVal connect As Boolean = False)
         Dim ftpConn As New FtpConnection
         ftpConn.type = ServerType.FTP_SERVER
-        Dim form As New FormConnection(ftpConn)
+        Dim form As New FormConnection2(Me)
+        form.SetConnection(ftpConn)
         form.ShowDialog()
 
-        If form.DialogResult = System.Windows.Forms.DialogResult.OK Then
+        If form.blnOkPressed Then
             ' g_connections is keyed by entryName; Collection.Add raises an error if that key
             ' already exists.
             g_connections.Add(ftpConn, ftpConn.entryName)
@@ -398,7 +399,7 @@ Partial Public Class FormMain
 
             CheckControlContext()
 
-            If connect Then
+            If connect OrElse form.blnConnectPressed Then
                 Me.EstablishConnection(ftpConn, True)
                 form.Dispose()
                 Exit Sub
@@ -442,10 +443,11 @@ Partial Public Class FormMain
         ftpConn = getConnectionFromDisplayName(lvitem.Text)
         If IsNothing(ftpConn) Then Exit Sub
 
-        Dim form As New FormConnection(ftpConn)
+        Dim form As New FormConnection2(Me)
+        form.SetConnection(ftpConn)
         form.ShowDialog()
 
-        If form.DialogResult = System.Windows.Forms.DialogResult.OK Then
+        If form.blnOkPressed Then
             lvitem.Text = ftpConn.entryName
             SaveConnections()
         End If
@@ -522,8 +524,6 @@ Partial Public Class FormMain
     Private Async Sub boutonUploadSite_Click(sender As Object, e As EventArgs) Handles boutonUploadSite.Click
         Await UploadSite()
     End Sub
-
-    Private Property FtpOperationInProgress As Boolean
 
 
     Public Function CreateDirEntryCollectionFromFilenames(ByRef filenames() As String) As Collection

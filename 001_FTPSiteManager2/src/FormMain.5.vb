@@ -8,7 +8,7 @@ Partial Public Class FormMain
     Public Sub InitBitmaps()
 
         Dim strExecutable As String
-        Dim hBitmap As Integer
+        Dim hBitmap As Long
 
         strExecutable = ""
 

@@ -5,13 +5,6 @@ Imports System.Runtime.InteropServices
 Partial Public Class FormMain
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' GetAsyncKeyState reads the physical key state at call time, so Timer1 can poll it whatever
-    ''' control has focus.
-    ''' </summary>
-    <DllImport("user32.dll")> Private Shared Function GetAsyncKeyState(ByVal vkey As Keys) As Short
-    End Function
-
     Private Sub Timer1_Tick(sender As Object, e As System.EventArgs) Handles Timer1.Tick
         ' The bitwise And of the two Short results is nonzero only when they share a set bit, such
         ' as the high bit both carry while Ctrl and F are held down.
@@ -519,67 +512,6 @@ Partial Public Class FormMain
         Return name IsNot Nothing AndAlso name.IndexOfAny(System.IO.Path.GetInvalidFileNameChars()) < 0
     End Function
 
-    Private Async Function DownloadServer(ByVal colde As Collection) As Global.System.Threading.Tasks.Task
-        Await Task.Run(Sub()
-                       End Sub)
-        Dim index As Integer
-        Dim pos As Integer
-        Dim direntry As DirEntry
-        Dim item As ListViewItem
-        ListFiles.Items.Clear()
-        ListFiles.SmallImageList = Nothing
-        transfererTailleTotaleFichiers = 0
-        editPopupMenu = False
-        Dim flag_directory_created As Boolean
-        flag_directory_created = False
-        Dim strLocalDir As String = GetLocalDirectory()
-        If strLocalDir = "<DESKTOP>" Then
-            strLocalDir = System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory) & "\"
-        End If
-
-        ' The Collection is 1-based.
-        For i As Integer = 1 To colFilestoTransfer.Count
-            pos = i
-            index = pos
-
-            direntry = CType(colFilestoTransfer.Item(i), DirEntry)
-
-            If direntry.dType = DirEntryType.DET_FILE Then
-                Dim dir As String
-                ' The folder of the first file is created once per call. flag_directory_created
-                ' stops this from repeating, and the "Connecting" row shows meanwhile.
-                If flag_directory_created = False Then
-                    item = AddFile(resman.GetString("Connecting"), "", "", Format(Now, "yyyy-MM-dd HH:mm:ss"))
-                    dir = System.IO.Path.GetDirectoryName(Me.currentProject & strLocalDir & direntry.filename)
-                    If Not System.IO.Directory.Exists(dir) Then
-                        Dim result As System.IO.DirectoryInfo
-                        result = System.IO.Directory.CreateDirectory(dir)
-                    End If
-                    flag_directory_created = True
-                    ListFiles.EnsureVisible(ListFiles.Items.Count - 1)
-                    item.Remove()
-                End If
-                item = AddFile(direntry.filename, direntry.lSize.ToString(CultureInfo.CurrentCulture), resman.GetString("File"), direntry.sDate)
-                ListFiles.EnsureVisible(ListFiles.Items.Count - 1)
-
-
-                xx = Me.ageTransferFile(direntry)
-                multiXceed.GetFile(xx, AddressOf multiXceed.ymBxceed_ProgressHandler)
-                If (ajouteOperationRapide(0, direntry.filename, strLocalDir & direntry.filename, currentProject, False = currentProject = currentProjectSave)) Then
-                    synchroProjectItolist()
-                End If
-
-                item.Remove()
-            Else
-                ' A folder entry is downloaded by recursing over its remote contents.
-                Await DownloadServer(GetFolderContents(direntry.filename))
-            End If
-            transfererTailleFichiers = transfererTailleFichiers + (1024 * direntry.lSize)
-        Next i
-
-    End Function
-
-
     Public Async Function StartDownload() As Global.System.Threading.Tasks.Task
 
         Dim tickCount1 As Integer = System.Environment.TickCount
@@ -702,9 +634,4 @@ Partial Public Class FormMain
 
 
 #End Region
-
-    ''' <summary>
-    ''' Set for the duration of a server rename.
-    ''' </summary>
-    Private Property FtpOperationInProgress As Boolean
 End Class

@@ -82,14 +82,14 @@ Partial Public Class FormMain
 
     Private relativeLocalPath As String
     Private direc As String
-    Private permanentDisplayNames() As String
+    Private permanentDisplayNames(2) As String
     ''' <summary>
     ''' Microsoft.VisualBasic.Collection is indexed from 1, not 0.
     ''' </summary>
-    Private colFilestoTransfer As Collection
-    Private colExtensions As Collection
-    Private imgIconsSmall As System.Windows.Forms.ImageList
-    Private imgIconsLarge As System.Windows.Forms.ImageList
+    Private colFilestoTransfer As New Collection
+    Private colExtensions As New Collection
+    Private imgIconsSmall As New System.Windows.Forms.ImageList
+    Private imgIconsLarge As New System.Windows.Forms.ImageList
     Private TimerRemoteDropColde As Collection
     Public m_cultureInfo As System.Globalization.CultureInfo
     Private colRemoteFiles As Collection

@@ -340,7 +340,7 @@ lblFilename.Width, lblFilename.Height), style)
 
         Dim f1 As New System.IO.FileInfo(fname)
 
-        Dim iIcon As Integer
+        Dim iIcon As Long
         Dim szExt As String = f1.Extension.ToUpper()
         Dim szKey As String
 
@@ -463,7 +463,7 @@ lblFilename.Width, lblFilename.Height), style)
     ''' both.
     ''' </summary>
     Public Sub InitBitmaps()
-        Dim iIcon As Integer
+        Dim iIcon As Long
         Dim p As String = ""
 
         If imgIconsSmall.Images.Count > 0 Then

@@ -32,6 +32,9 @@ Public Class FtpConnection
         LMSOFTHOSTING = 1
         TRIAL = 2
         CUSTOM = 3
+        FTP = 3
     End Enum
+
+    Public maxConnections As Integer = 10
 
 End Class

@@ -49,7 +49,25 @@ Public Module Globals
         Dim sDate As String
         Dim lSize As Long
         Dim dType As DirEntryType
+
+        Public Sub New(ByVal entry As DirEntry)
+            Me = entry
+        End Sub
+
+        Public Sub New(ByVal type As DirEntryType, ByVal path As String)
+            dType = type
+            fullpath = path
+            filename = IO.Path.GetFileName(path)
+            If type = DirEntryType.DET_FILE AndAlso IO.File.Exists(path) Then
+                lSize = FileLen(path)
+                sDate = Format(FileDateTime(path), DATE_FORMAT)
+            End If
+        End Sub
     End Structure
+
+    Enum ServerType
+        FTP_SERVER = FtpConnection.ConnectionType.FTP
+    End Enum
 
     ''' <summary>
     ''' Program entry point
@@ -74,10 +92,10 @@ Public Module Globals
             ' start application
             Dim frm As New FormMain
             Application.Run(frm)
-        End If
 
-        ' one day it will be allowed for the user to use multiple sessions
-        g_ftpConfig.nbTransferString = "1"
+            ' one day it will be allowed for the user to use multiple sessions
+            g_ftpConfig.nbTransferString = "1"
+        End If
     End Sub
 
     ''' <summary>

@@ -16,7 +16,7 @@ Public Class LMSystemCombo
         'since we know which index goes where, we must now add them in from 0 to 2.
         Dim dummy As String = ""
 
-        Dim i_idx As Integer
+        Dim i_idx As Long
 
         ' These settings apply to the icons added below, including the per-folder icons added
         ' later by GetBitmap. Pure white pixels are drawn as transparent.
@@ -182,7 +182,7 @@ Public Class LMSystemCombo
 
     Private Function GetBitmap(ByVal itemName As String, ByRef displayName As String) As Integer
 
-        Dim tempIdx As Integer
+        Dim tempIdx As Long
         m_iconExtractor.GetIconFromFilename(itemName, 0, tempIdx, displayName)
         imgSmallIcons.Images.Add(Drawing.Image.FromHbitmap(New IntPtr(tempIdx)))
 

@@ -189,7 +189,7 @@ Partial Public Class MultiXceedFtp
                 If Await Connect(nb) Then
                     reconnect = True
                 End If
-                ' count caps the retry: the first call passes count 1, so a second timeout is not
+                ' count caps the retry: the first call passes count 0, so a second timeout is not
                 ' retried.
                 If _connected AndAlso count < 1 Then
                     nb = GetAvailableXceed()
@@ -228,14 +228,6 @@ Partial Public Class MultiXceedFtp
     Public Function UploadFile(ByVal source As String, ByVal dest As String, ByVal md5 As String, ByVal filename As String, Optional ByVal nb As Integer = 0) As Task(Of Boolean)
         Return Task.Run(Async Function()
                             Return Await TransferFile(source, dest, filename, nb, True, 0)
-                        End Function)
-    End Function
-
-    Public Function TransferFile(ByVal file As FtpFile) As Task(Of Boolean)
-        ' The slot is picked on the caller's thread, before the task starts.
-        Dim nb As Integer = GetAvailableXceed()
-        Return Task.Run(Async Function()
-                            Return Await TransferFile(file.fullpath, file.filename, file, nb, False, 0)
                         End Function)
     End Function
 

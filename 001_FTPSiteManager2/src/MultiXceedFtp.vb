@@ -87,7 +87,7 @@ Public Class MultiXceedFtp
 
     Private Async Sub TimedOut(key As Integer)
 
-        Exit Sub
+        Await CheckConnection(key)
 
     End Sub
 
@@ -265,17 +265,6 @@ Public Class MultiXceedFtp
 
     End Sub
 
-    Private Async Function TransferFile(ByVal localFileName As String,
-                                        ByVal remoteFileName As String,
-                                        ByVal entry As DirEntry,
-                                        ByVal key As Integer,
-                                        ByVal upload As Boolean,
-                                        ByVal tries As Integer) As Task(Of Boolean)
-
-        Return True
-
-    End Function
-
     Private Sub SendFile(ByVal localFileName As String,
                          ByVal remoteFileName As String,
                          ByVal entry As DirEntry)
@@ -287,7 +276,7 @@ Public Class MultiXceedFtp
 
         Task.Factory.StartNew(
             Function() TransferFile(
-                localFileName, remoteFileName, entry, key, True, 1),
+                localFileName, remoteFileName, entry, key, True, 0),
                 System.Threading.CancellationToken.None,
                 TaskCreationOptions.AttachedToParent,
                 TaskScheduler.Default)
@@ -303,37 +292,12 @@ Public Class MultiXceedFtp
 
         Task.Factory.StartNew(
             Function() TransferFile(
-                localFileName, remoteFileName, entry, key, False, 1),
+                localFileName, remoteFileName, entry, key, False, 0),
                 System.Threading.CancellationToken.None,
                 TaskCreationOptions.AttachedToParent,
                 TaskScheduler.Default)
 
     End Sub
-
-    Public Async Function ExecuteFile(ByVal entry As DirEntry) As Task(Of Boolean)
-
-        Dim key As Integer = 0
-        Dim ftp As AsyncFtpClient = DirectCast(_xceedDic(key), AsyncFtpClient)
-
-        ProgressUpdate(True, _frmMain.m_frmUploadProgress, key)
-        _frmMain.SetLabelText(_frmMain.m_frmUploadProgress.lblFile,
-            "Executing " & entry.filename)
-
-        Await Connect(key).ConfigureAwait(False)
-
-        Try
-            ' Sends the entry name as a raw SITE command and shows the server's reply text.
-            Dim reply As FtpReply = Await ftp.ExecuteCommandAsync("SITE " & entry.filename)
-            _frmMain.UploadComplete()
-            ProgressUpdate(True, _frmMain.m_frmUploadProgress, key)
-            MsgBox(reply.RawText, , "Command '" & entry.filename & "' output")
-            Return True
-        Catch
-            _frmMain.UploadComplete()
-            Return False
-        End Try
-
-    End Function
 
     Public Function RenameFile(
         ByVal fileName As String,
@@ -502,12 +466,6 @@ Public Class MultiXceedFtp
         End If
 
     End Sub
-
-    Private Async Function Connect(key As Integer) As Task(Of Boolean)
-
-        Exit Function
-
-    End Function
 
     Public Function Connect() As KeyValuePair(Of Integer, String)
 

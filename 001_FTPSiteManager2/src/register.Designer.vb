@@ -3,6 +3,7 @@ Option Explicit On
 
 Imports System
 
+Namespace My.Resources
 
 '''<summary>
 '''  A strongly-typed resource class, for looking up localized strings, etc.
@@ -698,3 +699,5 @@ Friend Class register
         End Get
     End Property
 End Class
+
+End Namespace
