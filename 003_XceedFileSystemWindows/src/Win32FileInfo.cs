@@ -78,13 +78,13 @@ namespace Xceed.FileSystem.Windows
     public FileStream Create()
     {
       SafeFileHandle handle = Win32FileApi.CreateFile(LongPath, FileAccess.ReadWrite, FileShare.None, FileMode.Create);
-      return new FileStream(handle, FileAccess.ReadWrite);
+      return new Win32FileStream(handle, FileAccess.ReadWrite);
     }
 
     public FileStream Open(FileMode mode, FileAccess access, FileShare share)
     {
       SafeFileHandle handle = Win32FileApi.CreateFile(LongPath, access, share, mode);
-      return new FileStream(handle, access);
+      return new Win32FileStream(handle, access);
     }
 
     public FileStream Open(System.IO.FileMode mode, System.IO.FileAccess access, System.IO.FileShare share, int bufferSize, System.IO.FileOptions fileOptions)
@@ -103,7 +103,7 @@ namespace Xceed.FileSystem.Windows
       // writes will fail.
       bool isAsync = (fileAttributesFlags & ExtendedFileAttributes.Overlapped) == ExtendedFileAttributes.Overlapped;
 
-      return new FileStream(handle, access, bufferSize, isAsync);
+      return new Win32FileStream(handle, access, bufferSize, isAsync);
     }
 
     protected override SafeFileHandle GetFileAttributeHandle()
