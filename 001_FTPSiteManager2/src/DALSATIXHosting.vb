@@ -172,7 +172,7 @@ Public Class DALSATIXHosting
                         ftp.hostName = host
                         ftp.username = user
                         ftp.password = password
-                        ftp.remoteDir = defaultDir
+                        ftp.remoteDir = defaultDir : ftp.defaultFolder = defaultDir : ftp.port = 21
                         ftp.type = contype
                         ftp.creationDate = createdDate
                         arr.Add(ftp)

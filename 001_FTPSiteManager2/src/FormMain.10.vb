@@ -297,6 +297,24 @@ Partial Public Class FormMain
         SetForegroundWindow(Me.Handle)
         Me.Invoke(New MethodInvoker(AddressOf LateLoading))
     End Sub
+    ''' <summary>
+    ''' Restores the layout FormMain_Closing saved under "Disposition". The window state is left to
+    ''' FormMain_Shown, which maximizes, and the server view to CheckControlContext, which sets it.
+    ''' </summary>
+    Private Sub LateLoading()
+        Const app As String = "DALSATIX FTP Site Manager"
+        Dim r As New Rectangle(CInt(GetSetting(app, "Disposition", "FormMain_Left", Left)), CInt(GetSetting(app, "Disposition", "FormMain_Top", Top)),
+                               CInt(GetSetting(app, "Disposition", "FormMain_Width", Width)), CInt(GetSetting(app, "Disposition", "FormMain_Height", Height)))
+        ' Bounds saved while minimized may lie off every screen.
+        If Screen.AllScreens.Any(Function(s) s.WorkingArea.IntersectsWith(r)) Then Bounds = r
+        Dim localView As View = CType(CInt(GetSetting(app, "Disposition", "LocalView", CInt(listLocal.View))), View)
+        localViewStyle.SelectedIndex = Array.IndexOf(New View() {View.LargeIcon, View.SmallIcon, View.Details, View.List}, localView)
+        Dim columns() As ColumnHeader = {ColumnLocalFile, ColumnLocalSize, ColumnLocalType, ColumnLocalDate, ColumnServerFile, ColumnServerSize, ColumnServerType, ColumnServerDate}
+        Dim names() As String = {"ColumnLocalFile", "ColumnLocalSize", "ColumnLocalType", "ColumnLocalDate", "ColumnRemoteFile", "ColumnRemoteSize", "ColumnRemoteType", "ColumnRemoteDate"}
+        For i As Integer = 0 To columns.Length - 1
+            columns(i).Width = CInt(GetSetting(app, "Disposition", names(i), columns(i).Width))
+        Next
+    End Sub
     Private Sub FormMain_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         Me.WindowState = FormWindowState.Maximized
     End Sub
@@ -318,6 +336,32 @@ Partial Public Class FormMain
             Next
         End If
     End Sub
+    ''' <summary>
+    ''' ".." and folders are entered; a file is uploaded with the whole selection while connected,
+    ''' unless the option asks to open it, as it is when not connected.
+    ''' </summary>
+    Private Function listLocal_ItemActivate_worker(ByVal item As ListViewItem) As Boolean
+        If item.Tag Is Nothing Then
+            LmSystemCombo1.ChangeToParentDir()
+            Return True
+        End If
+        Dim de As DirEntry = item.Tag
+        ResolveDe(de)
+        Select Case de.dType
+            Case DirEntryType.DET_FILE
+                If g_ftpConfig.openOnLocalDblClick = 0 AndAlso CurrentlyConnected() Then
+                    UploadLocal(False)
+                    Return True
+                End If
+                ExecuteShellAction(de, "", True)
+                Return False
+            Case DirEntryType.DET_MY_COMPUTER
+                LmSystemCombo1.CurrentDir = "<MY.COMPUTER>"
+            Case Else
+                LmSystemCombo1.CurrentDir = de.fullpath
+        End Select
+        Return True
+    End Function
     Private Sub butUpDirXP1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles butUpDirXP1.Click
         If _lastFolder.Count > 0 Then
             _backed = True
@@ -360,6 +404,33 @@ Partial Public Class FormMain
             Next
         End If
     End Sub
+    ''' <summary>
+    ''' At the root a saved connection is opened; ".." and folders are entered, pushing the folder
+    ''' left for going back; a file is opened.
+    ''' </summary>
+    Private Function listServer_ItemActivate_worker(ByVal item As ListViewItem) As Boolean
+        If m_atRootRemote Then
+            EstablishConnection(getConnectionFromDisplayName(item.Text))
+            Return True
+        End If
+        Dim de As DirEntry
+        If item.Tag IsNot Nothing Then
+            de = item.Tag
+            If de.dType = DirEntryType.DET_FILE Then
+                ExecuteShellAction(de, "", False)
+                Return False
+            End If
+        End If
+        _lastServerFolder.Push(multiXceed.GetCurrentFolder())
+        Me.Cursor = Cursors.WaitCursor
+        If If(item.Tag Is Nothing, multiXceed.ChangeToParentFolder(), multiXceed.SetCurrentFolder(de.filename)) Then
+            UpdateRemoteBar(multiXceed.GetCurrentFolder())
+        Else
+            _lastServerFolder.Pop()
+        End If
+        Me.Cursor = Me.DefaultCursor
+        Return True
+    End Function
     ''' <summary>
     ''' Fills the combo with every ancestor of remotePath and shows the full path. The first
     ''' character is always dropped, so the path must start with "/". Example: "/a/b/c" gives "/",

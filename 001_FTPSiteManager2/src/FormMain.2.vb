@@ -318,7 +318,7 @@ Partial Public Class FormMain
             End If
         End If
 
-        GetLocalFiles(entries, GetLocalDirectory())
+        GetLocalFiles(entries, GetLocalDirectory(), False)
 
         listLocal.Items.Clear()
 
@@ -438,6 +438,21 @@ Partial Public Class FormMain
     Dim m_nbTotalFiles As UInteger = 0
     Dim m_nbTransfered As UInteger = 0
 
+    ''' <summary>
+    ''' File counters read by FormProgress.UpdateFilesNumbers.
+    ''' </summary>
+    Friend ReadOnly Property NbTransfered As UInteger
+        Get
+            Return m_nbTransfered
+        End Get
+    End Property
+
+    Friend ReadOnly Property NbTotalFiles As UInteger
+        Get
+            Return m_nbTotalFiles
+        End Get
+    End Property
+
     Dim nbrTransfer As String = "1"
 
     Dim DriveDirectory(25) As String
@@ -470,5 +485,17 @@ Partial Public Class FormMain
         Task.Run(New Action(AddressOf RunAbortFtpOperation))
         Return True
     End Function
+
+    ''' <summary>
+    ''' Aborts every transfer, waits until no client is busy, then ends the transfer state on the UI
+    ''' thread (the hidden progress window no longer does it).
+    ''' </summary>
+    Private Sub RunAbortFtpOperation()
+        multiXceed.Abort()
+        While multiXceed.IsBusy
+            Thread.Sleep(100)
+        End While
+        BeginInvoke(New MethodInvoker(Sub() TransferInProgress = False))
+    End Sub
 
 End Class

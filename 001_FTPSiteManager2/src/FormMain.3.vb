@@ -525,6 +525,27 @@ Partial Public Class FormMain
         Await UploadSite()
     End Sub
 
+    ''' <summary>
+    ''' Uploads the contents of the chosen local folder into the chosen server folder (the current
+    ''' one when left empty): all files, only those newer than the server copies, or only those
+    ''' modified since the chosen date and time.
+    ''' </summary>
+    Private Async Function UploadSite() As Task
+        Dim form As New FormUploadSite(Me)
+        form.SetSourceDir(m_currentCon.localDir)
+        form.LoadPreviousDateTime()
+        form.ShowDialog()
+        If form.blnOkPressed AndAlso (form.txtDestDir.Text = "" OrElse multiXceed.SetCurrentFolder(FixRemoteDir(form.txtDestDir.Text))) Then
+            UpdateRemoteBar(multiXceed.GetCurrentFolder())
+            Dim colde As New Collection
+            GetLocalFiles(colde, LMSystemCombo.FixDirBackSlash(form.txtSourceDir.Text), False)
+            Dim siteUploadDate As String = ""
+            If form.radByDateTime.Checked Then siteUploadDate = Format(form.dtDate.Value, "yyyy-MM-dd") & " " & Format(form.dtTime.Value, "HH:mm:ss")
+            Await RemoteUploadFiles(colde, siteUploadDate, If(form.radNewerFiles.Checked, 2, 1))
+        End If
+        form.Dispose()
+    End Function
+
 
     Public Function CreateDirEntryCollectionFromFilenames(ByRef filenames() As String) As Collection
         Dim collObjects As New Collection

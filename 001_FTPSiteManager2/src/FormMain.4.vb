@@ -146,8 +146,53 @@ Partial Public Class FormMain
         Return Task.Run(Function() asynctester(colde, siteUploadDate, action))
     End Function
 
+    ''' <summary>
+    ''' Uploads colde, local DirEntry items, into the current server folder. action: 0 asks on each
+    ''' clash, 1 replaces every server copy, 2 only those older than the local file. A
+    ''' siteUploadDate keeps only the files modified since then. Returns False when cancelled.
+    ''' </summary>
+    Private Function RemoteUploadFilesAsync(colde As Collection, siteUploadDate As String, action As Integer) As Boolean
+        If InvokeRequired Then Return CBool(Invoke(Function() RemoteUploadFilesAsync(colde, siteUploadDate, action)))
+
+        ClearTransferData()
+        If action > 0 Then
+            m_frmFileAlreadyExists.action = True
+            m_frmFileAlreadyExists.overwriteNewer = (action = 2)
+        End If
+        Dim ok As Boolean = CheckOverwrites(colde, renames)
+        If ok Then
+            If siteUploadDate <> "" Then
+                For i As Integer = colFilestoTransfer.Count To 1 Step -1
+                    Dim de As DirEntry = colFilestoTransfer(i)
+                    If de.dType = DirEntryType.DET_FILE AndAlso de.sDate < siteUploadDate Then colFilestoTransfer.Remove(i)
+                Next
+            End If
+            m_frmProgress.action = FormProgress.Actions.Upload
+            m_frmProgress.chkCloseWhenDone.Visible = True
+            FtpOperationInProgress = True
+            Try
+                ' Modal: the progress window runs StartUpload and returns once hidden.
+                TransferInProgress = True
+            Finally
+                FtpOperationInProgress = False
+            End Try
+            RefreshRemoteFiles()
+        End If
+        Cursor = DefaultCursor
+        Return ok
+    End Function
+
     Public Function StartUpload() As Task
         Return Task.Run(Function() InitAndStartUpload())
+    End Function
+
+    ''' <summary>
+    ''' Queues colFilestoTransfer on the pool. The per-file tasks attach to this one, so it ends
+    ''' when the last file is done.
+    ''' </summary>
+    Private Function InitAndStartUpload() As Task
+        CountTransferTotals()
+        Return Task.Factory.StartNew(Sub() multiXceed.UploadFiles(colFilestoTransfer, renames))
     End Function
 
     Private Sub GetLocalBranch(ByRef colFiles As Collection, directory As String)
@@ -580,6 +625,19 @@ Partial Public Class FormMain
         Return True
 
     End Function
+
+    ''' <summary>
+    ''' Runs for the life of a connection: every 30 seconds it brings the pool back to the
+    ''' configured number of connections, reopening those that dropped.
+    ''' </summary>
+    Private Sub EndlessLoop()
+        Dim seconds As Integer = 0
+        While CurrentlyConnected()
+            If seconds Mod 30 = 0 Then multiXceed.LaunchChangeNbQueue().Wait()
+            seconds += 1
+            Threading.Thread.Sleep(1000)
+        End While
+    End Sub
 
     Private Sub GiveRemoteFocus()
         Try

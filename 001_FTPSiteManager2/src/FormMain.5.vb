@@ -349,8 +349,27 @@ Partial Public Class FormMain
     End Sub
 
     Private Async Sub contextualBoutonUploadLocal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-
+        Await UploadLocal(True)
     End Sub
+
+    ''' <summary>
+    ''' Uploads the files and folders selected in the local list into the current server folder.
+    ''' </summary>
+    Private Function UploadLocal(ByVal showMsgs As Boolean) As Task
+        Dim coll As New Collection
+        For Each item As ListViewItem In listLocal.SelectedItems
+            ' ".." has no Tag; drives and system folders are not uploaded.
+            If item.Tag IsNot Nothing Then
+                Dim de As DirEntry = item.Tag
+                If de.dType = DirEntryType.DET_FILE OrElse de.dType = DirEntryType.DET_DIRECTORY Then coll.Add(de)
+            End If
+        Next
+        If coll.Count = 0 Then
+            If showMsgs Then MsgBox(ResMan.GetString("OneOrMoreItemRequired"), MsgBoxStyle.Exclamation)
+            Return Task.CompletedTask
+        End If
+        Return RemoteUploadFiles(coll)
+    End Function
 
     Private Async Function upload() As Task
 
@@ -615,6 +634,18 @@ Partial Public Class FormMain
 
     End Sub
 
+    Private currenti As Integer
+
+    ''' <summary>
+    ''' Downloads entry.filename from the current server folder to entry.fullpath.
+    ''' </summary>
+    Private Function ServerToLocal(ByVal entry As DirEntry) As Task
+        Dim col As New Collection
+        col.Add(entry)
+        Dim localDir As String = entry.fullpath.Remove(entry.fullpath.Length - entry.filename.Length)
+        Return Task.Factory.StartNew(Sub() multiXceed.DownloadFiles(col, renames, localDir))
+    End Function
+
     Public Async Function StartExecute() As Task
 
         Dim i As Integer = -1
@@ -623,7 +654,7 @@ Partial Public Class FormMain
         ' is downloaded.
         If m_abortBatch Then
 
-            FtpClient.Abort()
+            multiXceed.Abort()
 
         Else
 
@@ -637,24 +668,22 @@ Partial Public Class FormMain
 
                     With m_frmProgress
 
-                        .Status = Globals.ResMan.GetString("Downloading") & " " & Path.GetFileName(colFilestoTransfer(i + 1).fullpath)
+                        .lblFilename.Text = Globals.ResMan.GetString("Downloading") & " " & Path.GetFileName(colFilestoTransfer(i + 1).fullpath)
                         .chkCloseWhenDone.Visible = False
-                        .chkerrorActive.Visible = False
-                        .pbStatus.Value = 0
+                        .pbCurrent.Value = 0
                         ' Overall progress is the share of files already done: with 4 files, 0,
                         ' 25, 50, 75, then 100 once each file finishes.
-                        .pbTotal.Value = i * 100 / colFilestoTransfer.Count
-                        .pbStatus.Maximum = colFilestoTransfer(i + 1).lsize
+                        .pbAll.Value = i * 100 / colFilestoTransfer.Count
                         ' A zero-byte file shows a full bar at once, since it has no bytes to
-                        ' count.
-                        If .pbStatus.Maximum = 0 Then .pbStatus.Value = .pbStatus.Maximum
+                        ' count. The bar is in percent, as the transfer events set it.
+                        If colFilestoTransfer(i + 1).lsize = 0 Then .pbCurrent.Value = .pbCurrent.Maximum
                         .Show()
 
                         ' Get the file and put it in the local folder pointed to
                         Await ServerToLocal(colFilestoTransfer(i + 1))
 
-                        .Status = "Process complete"
-                        .pbTotal.Value = 100
+                        .lblFilename.Text = "Process complete"
+                        .pbAll.Value = 100
 
                     End With
 

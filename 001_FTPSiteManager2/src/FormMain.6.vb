@@ -512,9 +512,19 @@ Partial Public Class FormMain
         Return name IsNot Nothing AndAlso name.IndexOfAny(System.IO.Path.GetInvalidFileNameChars()) < 0
     End Function
 
+    Private dureeTransfert As Double
+
+    ''' <summary>
+    ''' Downloads colFilestoTransfer into the current local folder. The per-file tasks attach to
+    ''' the awaited one, so it ends when the last file is done.
+    ''' </summary>
     Public Async Function StartDownload() As Global.System.Threading.Tasks.Task
 
+        Dim localDir As String = GetLocalDirectory()
+        If localDir = "<DESKTOP>" Then localDir = System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory) & "\"
+        CountTransferTotals()
         Dim tickCount1 As Integer = System.Environment.TickCount
+        Await Task.Factory.StartNew(Sub() multiXceed.DownloadFiles(colFilestoTransfer, renames, localDir))
 #Disable Warning BC42016 ' Conversion de 'Integer' en 'Double' implicite.
         ' TickCount is in milliseconds, so the difference is the elapsed time in ms.
         dureeTransfert = System.Environment.TickCount - tickCount1

@@ -100,6 +100,38 @@ Partial Public Class FormMain
         Dim msg As Object = Await DownloadFilesWrapped(False)
     End Sub
 
+    ''' <summary>
+    ''' Downloads the server selection into the current local folder; with newerOnly, local copies
+    ''' newer than the server's are kept without asking. Returns False when nothing ran.
+    ''' </summary>
+    Private Function DownloadFilesWrapped(ByVal showMsgs As Boolean, Optional ByVal newerOnly As Boolean = False) As Task(Of Boolean)
+        Dim coll As Collection = GetServerSelection()
+        If coll.Count = 0 Then
+            If showMsgs Then MsgBox(ResMan.GetString("OneOrMoreItemRequired"), MsgBoxStyle.Exclamation)
+            Return Task.FromResult(False)
+        End If
+        ClearTransferData()
+        If newerOnly Then
+            m_frmFileAlreadyExists.action = True
+            m_frmFileAlreadyExists.overwriteNewer = True
+        End If
+        Dim ok As Boolean = CheckOverwritesDownload(coll, renames)
+        If ok Then
+            m_frmProgress.action = FormProgress.Actions.Download
+            m_frmProgress.chkCloseWhenDone.Visible = True
+            FtpOperationInProgress = True
+            Try
+                ' Modal: the progress window runs StartDownload and returns once hidden.
+                TransferInProgress = True
+            Finally
+                FtpOperationInProgress = False
+            End Try
+            RefreshLocalFiles()
+        End If
+        Cursor = DefaultCursor
+        Return Task.FromResult(ok)
+    End Function
+
     Private Sub newFolderServer_click(ByVal sender As Object, ByVal e As System.EventArgs)
         newFolderServer()
     End Sub
@@ -448,6 +480,34 @@ Partial Public Class FormMain
         ' Awaited so the form stays responsive during the update.
         Await UpdateServerFiles()
     End Sub
+
+    ''' <summary>
+    ''' Downloads the selected server items, keeping the local files that are newer.
+    ''' </summary>
+    Private Function UpdateLocalFiles() As Task
+        Return DownloadFilesWrapped(True, True)
+    End Function
+
+    ''' <summary>
+    ''' Uploads the local items named like the selected server items, replacing only the server
+    ''' files older than the local ones.
+    ''' </summary>
+    Private Function UpdateServerFiles() As Task
+        Dim coll As New Collection
+        For Each li As ListViewItem In listServer.SelectedItems
+            For Each lvi As ListViewItem In listLocal.Items
+                If lvi.Text = li.Text AndAlso lvi.Tag IsNot Nothing Then
+                    coll.Add(lvi.Tag)
+                    Exit For
+                End If
+            Next
+        Next
+        If coll.Count = 0 Then
+            MsgBox(ResMan.GetString("OneOrMoreItemRequired"), MsgBoxStyle.Exclamation)
+            Return Task.CompletedTask
+        End If
+        Return RemoteUploadFiles(coll, "", 2)
+    End Function
 
     ''' <summary>
     ''' Returns only the name part of an existing file. Example: "C:\site\index.html" gives

@@ -55,6 +55,15 @@ Partial Public Class FormMain
         DropToLocalFolder(sender, e, -1)
     End Sub
 
+    ''' <summary>
+    ''' Downloads the server selection into the current local folder (index -1, the only value
+    ''' passed), once the drag has ended.
+    ''' </summary>
+    Private Async Sub DropToLocalFolder(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs, ByVal index As Integer)
+        Await Task.Yield()
+        Await DownloadFilesWrapped(False)
+    End Sub
+
     Private Sub listServer_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles listServer.DragEnter
         If Not CurrentlyConnected() Then
             e.Effect = DragDropEffects.None
@@ -113,6 +122,14 @@ Partial Public Class FormMain
     End Sub
 
     ''' <summary>
+    ''' Uploads the dropped DirEntry items. The timer is stopped first so the drop runs once.
+    ''' </summary>
+    Private Sub RemoteDropCollection(ByVal coll As Collection)
+        TimerRemoteDrop.Enabled = False
+        RemoteUploadFilesAsync(coll, "", 0)
+    End Sub
+
+    ''' <summary>
     ''' Splits a count of seconds into hours, minutes and seconds, then clamps each part to 0..59,
     ''' so 3725 gives 1 h 2 min 5 s. A negative count shows as zero, and anything past 59 hours
     ''' shows as 59 h.
@@ -146,6 +163,9 @@ Partial Public Class FormMain
             seconds = 59
         End If
     End Sub
+
+    Delegate Sub UpdateFilesNumber()
+    Delegate Sub DoFileTrans(ByVal client As Xceed.Ftp.FtpClient, ByVal key As Integer, ByVal e As Xceed.Ftp.FileTransferStatusEventArgs)
 
     Delegate Sub SetLabelTextDelegate(ByVal LabelObject As System.Windows.Forms.Label, ByVal Value As String)
 
@@ -267,6 +287,19 @@ Partial Public Class FormMain
         m_nbTotalFiles = 0
         m_totalTransfered = 0
         m_totalSize = 0
+    End Sub
+
+    ''' <summary>
+    ''' Sets the totals the progress window reads from the files in colFilestoTransfer.
+    ''' </summary>
+    Private Sub CountTransferTotals()
+        For Each de As DirEntry In colFilestoTransfer
+            If de.dType = DirEntryType.DET_FILE Then
+                m_totalSize += de.lSize
+                m_nbTotalFiles += 1
+            End If
+        Next
+        m_frmProgress.lblAllFiles.Invoke(New UpdateFilesNumber(AddressOf m_frmProgress.UpdateFilesNumbers))
     End Sub
 
     Public Sub FileTransfer(ByVal client As Xceed.Ftp.FtpClient, ByVal key As Integer, ByVal e As Xceed.Ftp.FileTransferStatusEventArgs)

@@ -102,6 +102,13 @@ Public Class FormProgress
         End If
     End Sub
 
+    ''' <summary>
+    ''' Shows "transferred / total" files; FormMain invokes it on the UI thread.
+    ''' </summary>
+    Public Sub UpdateFilesNumbers()
+        lblAllFiles.Text = m_frmMain.NbTransfered & " / " & m_frmMain.NbTotalFiles
+    End Sub
+
     Private Sub ButClose_Click(sender As Object, e As EventArgs) Handles ButClose.Click
         Me.Hide()
         Me.listFileTransfer.removeAllBars()

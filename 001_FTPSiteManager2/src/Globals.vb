@@ -51,7 +51,11 @@ Public Module Globals
         Dim dType As DirEntryType
 
         Public Sub New(ByVal entry As DirEntry)
-            Me = entry
+            filename = entry.filename
+            fullpath = entry.fullpath
+            sDate = entry.sDate
+            lSize = entry.lSize
+            dType = entry.dType
         End Sub
 
         Public Sub New(ByVal type As DirEntryType, ByVal path As String)
@@ -184,6 +188,40 @@ Public Module Globals
         FixRemoteDir = dir.Replace("\", "/").TrimEnd("/")
         If FixRemoteDir.Length = 0 OrElse FixRemoteDir.Chars(0) <> "/" Then FixRemoteDir = "/" & FixRemoteDir
     End Function
+
+    ''' <summary>
+    ''' Fills g_connections, keyed by entry name, from the key SaveConnections writes. The older
+    ''' version's connections are imported once, on the first start.
+    ''' </summary>
+    Public Sub LoadConnections()
+        Dim keyLMFTP As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\DALSATIX\LMFTP")
+        If Not CBool(keyLMFTP.GetValue("scannedFTP1Connections", False)) Then
+            ConvertLegacyConnections()
+            keyLMFTP.SetValue("scannedFTP1Connections", True)
+        End If
+
+        For i As Integer = 1 To CInt(keyLMFTP.GetValue("count", 0))
+            Dim key As RegistryKey = keyLMFTP.OpenSubKey("Connection" & i)
+            If key Is Nothing Then Continue For
+            Dim crt As New FtpConnection
+            crt.creationDate = CDate(key.GetValue("creationDate", Now))
+            crt.defaultFolder = key.GetValue("defaultFolder", "")
+            crt.entryName = key.GetValue("displayName", "")
+            crt.domain = key.GetValue("domain", "")
+            crt.remoteDir = key.GetValue("folder", "/")
+            crt.hostName = key.GetValue("host", "")
+            crt.localDir = key.GetValue("localDir", "")
+            crt.passiveMode = key.GetValue("passiveMode", 0)
+            crt.password = g_crypto.Decrypt(key.GetValue("password", ""), "Password")
+            crt.port = key.GetValue("port", 21)
+            crt.startPage = key.GetValue("startPage", "")
+            crt.type = key.GetValue("type", 3)
+            crt.useFirewall = key.GetValue("useFirewall", 0)
+            crt.username = key.GetValue("username", "")
+            ' A repeated name would make Collection.Add throw; the first entry wins.
+            If Not g_connections.Contains(crt.entryName) Then g_connections.Add(crt, crt.entryName)
+        Next
+    End Sub
 
     ''' <summary>
     ''' Rebuilds the whole LMFTP key from g_connections as Connection1..N, in collection order.

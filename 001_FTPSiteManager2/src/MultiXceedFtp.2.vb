@@ -141,6 +141,27 @@ Partial Public Class MultiXceedFtp
     End Function
 #End Region
 
+    ''' <summary>
+    ''' Opens slots 1 to n - 1 and closes the others, n being the configured number of transfers
+    ''' (1 to 10); slot 0 is left as it is. The first failed connect ends the pass.
+    ''' </summary>
+    Public Async Function LaunchChangeNbQueue() As Task
+        Dim n As Integer = Math.Min(Math.Max(CInt(g_ftpConfig.nbTransferString), 1), 10)
+        _connectionMutex.WaitOne()
+        Try
+            For i As Integer = 1 To 9
+                If Not _connected Then Exit For
+                If i < n Then
+                    If Not connected(i) AndAlso Not (Await Connect(i)) Then Exit For
+                ElseIf connected(i) Then
+                    Disconnect(i)
+                End If
+            Next
+        Finally
+            _connectionMutex.Release()
+        End Try
+    End Function
+
 #Region "Transfer"
     Public Async Function TransferFile(ByVal source As String, ByVal dest As String, ByVal filename As Object, Optional ByVal nb As Integer = 0, Optional upload As Boolean = True, Optional count As Integer = 0) As Task(Of Boolean)
         If _abort Then
