@@ -9,6 +9,8 @@ runner="$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 mapfile -t tests < <(ls */tests/bin/Release/net48/*.Tests.dll)
 export MONO_IOMAP=all
 rm -f TestResults.xml
+# The tests keep their registry, documents and settings in a home of their own.
+export HOME="$(mktemp -d)"
 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "${tests[@]}" -parallel none -noshadow -xml TestResults.xml
 status=$?
 python3 - <<'PY' || status=1

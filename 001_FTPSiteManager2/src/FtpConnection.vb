@@ -3,7 +3,7 @@ Imports Microsoft.VisualBasic
 Public Class FtpConnection
     Public entryName As String
     Public hostName As String
-    Public port As Short
+    Public port As Integer
     Public username As String
     Public password As String
     Public remoteDir As String
@@ -17,9 +17,9 @@ Public Class FtpConnection
     ''' Stamped with local time when the object is constructed; any later assignment replaces it.
     ''' </summary>
     Public creationDate As Date = DateTime.Now()
-    Public defaultFolder As String
+    Public defaultFolder As String = ""
 
-    Public domain As String
+    Public domain As String = ""
     '0 WebSolution, 1 Hosting, 2 Trial, 3 Custom
     Public type As Integer
     Public isLinkedToWcProject As Boolean

@@ -1,0 +1,82 @@
+Imports System.Net.Sockets
+Imports Microsoft.Win32
+
+' Set-up shared by the program's tests: the licence stand-in's test switch, the host's shell
+' folder value, a real FTP server (Debian's pyftpdlib, scripts/ftp-server.sh) on 127.0.0.1 with
+' its own folder, and the main window opened as the program opens it.
+<CollectionDefinition("Program")>
+Public Class ProgramCollection
+    Implements ICollectionFixture(Of TestHost)
+End Class
+
+Public Class TestHost
+    Implements IDisposable
+
+    Public Const User As String = "tester"
+    Public Const Password As String = "s3cret"
+    Public ReadOnly ServerRoot As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "fsm2-ftp-" & Guid.NewGuid().ToString("N"))).FullName
+    Public ReadOnly Port As Integer
+    Private ReadOnly server As Process
+
+    Public Sub New()
+        LMFTPUtilWRP.CLMLicence.TestLicensed = True
+        Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders").SetValue("Common Desktop", Path.Combine(Path.GetTempPath(), "fsm2-common-desktop"))
+        Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "fsm2-common-desktop"))
+        SaveSetting("DALSATIX FTP Site Manager", "Config", "CloseWhenDone", "1")
+        Dim listener As New TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start() : Port = CType(listener.LocalEndpoint, Net.IPEndPoint).Port : listener.Stop()
+        Dim root As String = AppDomain.CurrentDomain.BaseDirectory
+        Do Until File.Exists(Path.Combine(root, "scripts/ftp-server.sh"))
+            root = Path.GetDirectoryName(root.TrimEnd("/"c))
+        Loop
+        server = Process.Start(New ProcessStartInfo("/bin/bash", String.Join(" ", Path.Combine(root, "scripts/ftp-server.sh"), Port, User, Password, ServerRoot)) With {.UseShellExecute = False, .RedirectStandardError = True})
+        For tries As Integer = 1 To 100
+            Try
+                Using New TcpClient("127.0.0.1", Port)
+                End Using
+                Exit For
+            Catch ex As SocketException
+                Threading.Thread.Sleep(100)
+            End Try
+        Next
+    End Sub
+
+    ''' <summary>A saved connection to the test server, as the connection dialog stores it.</summary>
+    Public Function SaveConnection(ByVal name As String) As FtpConnection
+        Dim con As New FtpConnection With {.entryName = name, .hostName = "127.0.0.1", .port = Port, .username = User, .password = Password, .remoteDir = "/", .localDir = "", .startPage = "", .type = ServerType.FTP_SERVER, .passiveMode = 1}
+        g_connections.Add(con, name)
+        SaveConnections()
+        Return con
+    End Function
+
+    ''' <summary>Opens the main window as Globals.Main does, with the saved connections reloaded.</summary>
+    Public Function OpenMain() As FormMain
+        g_connections.Clear()
+        Dim form As New FormMain()
+        form.Show()
+        Pump()
+        Return form
+    End Function
+
+    ''' <summary>Lets the window handle its pending messages for a while.</summary>
+    Public Shared Sub Pump(Optional ByVal milliseconds As Integer = 200)
+        Dim until As Date = Now.AddMilliseconds(milliseconds)
+        Do
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop While Now < until
+    End Sub
+
+    ''' <summary>Pumps messages until the condition holds, or fails after the time-out.</summary>
+    Public Shared Sub WaitFor(ByVal condition As Func(Of Boolean), Optional ByVal seconds As Integer = 20)
+        Dim until As Date = Now.AddSeconds(seconds)
+        Do Until condition()
+            If Now > until Then Throw New TimeoutException()
+            Pump(50)
+        Loop
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        server.Kill() : server.Dispose()
+    End Sub
+End Class
