@@ -342,7 +342,8 @@ Partial Public Class FormMain
     ''' </summary>
     Private Function listLocal_ItemActivate_worker(ByVal item As ListViewItem) As Boolean
         If item.Tag Is Nothing Then
-            LmSystemCombo1.ChangeToParentDir()
+            ' The parent RefreshLocalFiles found when it added "..".
+            LmSystemCombo1.CurrentDir = New DirectoryInfo(LmSystemCombo1.CurrentDir).Parent.FullName
             Return True
         End If
         Dim de As DirEntry = item.Tag

@@ -76,6 +76,35 @@ Public Class TestHost
         Loop
     End Sub
 
+    ''' <summary>
+    ''' Runs answer on the first visible form of type T that opens from now on (a modal dialog or a
+    ''' message box, whose type name is given), inside the dialog's own message loop.
+    ''' </summary>
+    Public Shared Sub OnDialog(Of T As Form)(ByVal answer As Action(Of T))
+        OnDialog(Of T)(Nothing, answer)
+    End Sub
+
+    Public Shared Sub OnDialog(Of T As Form)(ByVal typeName As String, ByVal answer As Action(Of T))
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   Dim dialog As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso (typeName Is Nothing OrElse f.GetType().Name = typeName))
+                                   If dialog Is Nothing Then Return
+                                   timer.Dispose()
+                                   answer(dialog)
+                               End Sub
+        timer.Start()
+    End Sub
+
+    ''' <summary>Answers the next message box with the given button and hands back its text.</summary>
+    Public Shared Function AnswerMessageBox(ByVal result As DialogResult) As Func(Of String)
+        Dim text As String = Nothing
+        OnDialog(Of Form)("MessageBoxForm", Sub(box)
+                                                text = String.Join(" ", box.Controls.Cast(Of Control).Select(Function(c) c.Text)) & " " & CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+                                                box.DialogResult = result
+                                            End Sub)
+        Return Function() text
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         server.Kill() : server.Dispose()
     End Sub

@@ -53,6 +53,9 @@ namespace Elegant.Ui
     // A ribbon button: its picture above its text; a click raises Click, then its command.
     public class Button : Control
     {
+        // A click as from the mouse, when the button is enabled.
+        public void PerformClick() { if (Enabled) OnClick(EventArgs.Empty); }
+
         string commandName;
         bool hot;
 
