@@ -1,5 +1,5 @@
 ''' <summary>
-''' Options dialog over g_ftpConfig. OK writes the fields back to g_ftpConfig and hides; the caller
+''' Options dialog over g_ftpConfig. OK writes the fields back to g_ftpConfig and closes; the caller
 ''' reads blnOkPressed and txtMaxTransfer, sets the transfer count and saves.
 ''' </summary>
 Public Class FormConfig
@@ -66,11 +66,11 @@ Public Class FormConfig
             .openOnLocalDblClick = If(chkOpenOnDblClick.Checked, 1L, 0L)
         End With
         blnOkPressed = True
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub butCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles butCancel.Click
         blnOkPressed = False
-        Me.Hide()
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 End Class

@@ -276,9 +276,9 @@ Friend Class FormConnection2
 
         blnOkPressed = True
         blnConnectPressed = False
-        ' Hiding ends ShowDialog but keeps the form alive, so the caller can still read the flags
-        ' and m_connection.
-        Hide()
+        ' Setting DialogResult ends ShowDialog but keeps the form alive, so the caller can still
+        ' read the flags and m_connection.
+        DialogResult = DialogResult.OK
     End Sub
 
 
@@ -313,7 +313,7 @@ Friend Class FormConnection2
     Private Sub butCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butCancel.Click
         blnOkPressed = False
         blnConnectPressed = False
-        Hide()
+        DialogResult = DialogResult.Cancel
     End Sub
 
 

@@ -34,7 +34,7 @@ Public Class FormDeleteProgress
             m_frmMain.Exception(ex)
         End Try
         m_running = False
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub butCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles butCancel.Click

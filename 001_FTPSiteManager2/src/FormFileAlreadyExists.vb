@@ -35,6 +35,6 @@ Public Class FormFileAlreadyExists
 
     Private Sub Choice_Click(ByVal sender As Object, ByVal e As EventArgs) Handles butOverwrite.Click, butOverwriteNewer.Click, butRename.Click, butSkip.Click, butCancel.Click
         SetChoice(DirectCast(sender, Button))
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 End Class

@@ -12,7 +12,7 @@ Partial Public Class FormMain
     ''' </summary>
     Private Sub UpdateListViewRecent()
         Dim file As System.IO.FileInfo = New System.IO.FileInfo(Application.ExecutablePath)
-        Dim exePath As String = file.Directory.FullName + "\"
+        Dim exePath As String = file.Directory.FullName + Path.DirectorySeparatorChar
         ' Both the list and the image list are cleared together. Each item's ImageIndex is then
         ' Count-1 of the image just added, which holds only while the two are filled in step.
         Me.ListViewRecent.Items.Clear()
@@ -72,7 +72,6 @@ Partial Public Class FormMain
             item.ToolTipText = fi.FullName
             item.Tag = file1
             item.ImageIndex = Me.ImageListRecent.Images.Count - 1
-            idx1 += 1
         Next
         ' Same tile building for the second history list, which is appended after the first.
         For idx2 As Integer = 0 To RWC.GetNbHistoryFilesMC()
@@ -117,7 +116,6 @@ Partial Public Class FormMain
             item.ToolTipText = fi.FullName
             item.Tag = file1
             item.ImageIndex = Me.ImageListRecent.Images.Count - 1
-            idx2 += 1
         Next
 
         Me.ListViewRecent.EndUpdate()
@@ -178,11 +176,11 @@ Partial Public Class FormMain
         prjFile = New System.IO.FileInfo(pagename)
         pagename = Mid(prjFile.Name, 1, Len(prjFile.Name) - Len(prjFile.Extension))
         Dim thumbnail As String
-        thumbnail = prjFile.DirectoryName & "\~tn_" & pagename & ".png"
+        thumbnail = Path.Combine(prjFile.DirectoryName, "~tn_" & pagename & ".png")
         If File.Exists(thumbnail) Then
             Return thumbnail
         End If
-        thumbnail = prjFile.DirectoryName & "\~tn_" & pagename & ".gif"
+        thumbnail = Path.Combine(prjFile.DirectoryName, "~tn_" & pagename & ".gif")
         If File.Exists(thumbnail) Then
             Return thumbnail
         End If
@@ -572,9 +570,9 @@ Partial Public Class FormMain
         Else
             lvitem = ListView1.SelectedItems.Item(0)
         End If
-        ' Trimming after the last "\" keeps the project folder with its trailing backslash, e.g.
-        ' "D:\Sites\Shop\shop.xsc" becomes "D:\Sites\Shop\".
-        Dim pos As Integer = lvitem.Tag.ToString.LastIndexOf("\")
+        ' Trimming after the last "\" or "/" keeps the project folder with its trailing separator,
+        ' e.g. "D:\Sites\Shop\shop.xsc" becomes "D:\Sites\Shop\".
+        Dim pos As Integer = lvitem.Tag.ToString.LastIndexOfAny("\/".ToCharArray())
 
         projectname = lvitem.Tag.ToString.Remove(pos + 1)
 

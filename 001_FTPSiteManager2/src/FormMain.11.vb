@@ -56,8 +56,8 @@ Partial Public Class FormMain
         End If
         Me.Cursor = Cursors.WaitCursor
         Dim modulePath As String
-        ' Ends with a backslash so the fallback bitmap's file name can be appended directly.
-        modulePath = New IO.FileInfo(Application.ExecutablePath).Directory.FullName & "\"
+        ' Ends with a path separator so the fallback bitmap's file name can be appended directly.
+        modulePath = New IO.FileInfo(Application.ExecutablePath).Directory.FullName & IO.Path.DirectorySeparatorChar
 
         Dim files As String()
         files = UcExplorerBrowser1.GetProjects()

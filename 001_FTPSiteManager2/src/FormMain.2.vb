@@ -488,7 +488,7 @@ Partial Public Class FormMain
 
     ''' <summary>
     ''' Aborts every transfer, waits until no client is busy, then ends the transfer state on the UI
-    ''' thread (the hidden progress window no longer does it).
+    ''' thread.
     ''' </summary>
     Private Sub RunAbortFtpOperation()
         multiXceed.Abort()

@@ -661,9 +661,10 @@ Partial Public Class FormMain
                 Dim j As Integer
                 ' Start one character before the trailing "\" that folder paths always carry, e.g.
                 ' "C:\site\img\" (length 12) scans from index 10 back to 7, and p0 becomes
-                ' "C:\site\". This requires fullpath to end with "\" and contain an earlier one.
+                ' "C:\site\". This requires fullpath to end with "\" and contain an earlier one, or
+                ' an earlier "/" in a path dropped from the desktop here.
                 j = de0.fullpath.Length - 2
-                Do While de0.fullpath(j) <> "\"
+                Do While de0.fullpath(j) <> "\" AndAlso de0.fullpath(j) <> "/"
                     j = j - 1
                 Loop
 

@@ -564,7 +564,7 @@ Partial Public Class FormMain
                 If showMsgs Then
                     listServer.Items.Clear()
                 End If
-                If con.remoteDir <> "/" Then
+                If con.remoteDir <> "/" AndAlso con.remoteDir <> "" Then
 
                     ' If the saved remote folder cannot be entered, the bar falls back to "/".
                     If multiXceed.SetCurrentFolder(con.remoteDir) Then
@@ -594,7 +594,7 @@ Partial Public Class FormMain
                 End If
                 ' Stores the connection in the project's lmftp.ini. isThisProjectNameAWCProject
                 ' later matches it by DisplayName.
-                If Not currentProject Is Nothing Then
+                If currentProject <> "" Then
                     WritePrivateProfileString("Connection", "DisplayName", con.entryName, currentProject + "lmftp.ini")
                     WritePrivateProfileString("Connection", "RemoteFolder", con.remoteDir, currentProject + "lmftp.ini")
                 End If

@@ -216,7 +216,9 @@ Partial Public Class FormMain
         tag.lSize = 0
         tag.sDate = li.SubItems(3).Text
         li.Tag = tag
-        ' Starts an in-place rename, which goes through listServer_AfterLabelEdit.
+        ' Starts an in-place rename, which goes through listServer_AfterLabelEdit. That renames
+        ' the focused item, so the new folder takes the focus.
+        li.Focused = True
         li.BeginEdit()
     End Sub
 

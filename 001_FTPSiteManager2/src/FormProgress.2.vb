@@ -17,8 +17,8 @@ Partial Public Class FormProgress
     End Function
 
     ''' <summary>
-    ''' Each showing of the modal window runs its transfer once, then marks the transfer complete
-    ''' unless the start method already hid the window.
+    ''' Each showing of the modal window runs its transfer once, then marks the transfer complete,
+    ''' also when the start method already hid the window.
     ''' </summary>
     Private Async Sub FormProgress_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         If m_started Then Return
@@ -28,6 +28,14 @@ Partial Public Class FormProgress
         Finally
             m_started = False
         End Try
-        If Me.Visible Then m_frmMain.TransferInProgress = False
+        m_frmMain.TransferInProgress = False
+    End Sub
+
+    ''' <summary>
+    ''' Mono enables again the windows a modal showing disabled only when the window closes with a
+    ''' result, so a modal showing that ends by hiding the window closes it with one.
+    ''' </summary>
+    Private Sub FormProgress_Hidden(sender As Object, e As EventArgs) Handles Me.VisibleChanged
+        If Not Me.Visible AndAlso Me.Modal Then Me.DialogResult = DialogResult.OK
     End Sub
 End Class

@@ -92,12 +92,15 @@ Public Class FormProgress
 
     Private Sub FormProgress_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         ' A close by the user is cancelled and turned into an abort or hide, so the form stays
-        ' alive for reuse. Closes for other reasons, such as application exit, go ahead.
+        ' alive for reuse. Closes for other reasons, such as application exit, go ahead. A close
+        ' that finds the form hidden (after the abort, or the one Mono raises when a modal showing
+        ' ends) goes ahead, so the windows it disabled are enabled again and the next ShowDialog
+        ' raises Shown again.
         If e.CloseReason = CloseReason.UserClosing Then
-            e.Cancel = True
             If Me.Visible = True Then
                 butAbort_Click(Nothing, Nothing)
             End If
+            e.Cancel = Me.Visible
             Return
         End If
     End Sub

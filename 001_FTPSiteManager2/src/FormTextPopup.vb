@@ -34,11 +34,11 @@ Public Class FormTextPopup
 
     Private Sub butOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles butOK.Click
         canceled = False
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub butCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles butCancel.Click
         canceled = True
-        Me.Hide()
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 End Class

@@ -1,8 +1,8 @@
 Imports System.IO
 Imports System.Windows.Forms
 ''' <summary>
-''' Upload options dialog. OK and Cancel only hide it, so the caller reads blnOkPressed and the
-''' controls after ShowDialog returns.
+''' Upload options dialog. OK and Cancel end it without disposing it, so the caller reads
+''' blnOkPressed and the controls after ShowDialog returns.
 ''' </summary>
 Public Class FormUploadSite
     Inherits System.Windows.Forms.Form
@@ -46,7 +46,7 @@ Public Class FormUploadSite
         SaveSetting("DALSATIX FTP Site Manager", "SiteUpload", "SrcDir", txtSourceDir.Text)
         SaveSetting("DALSATIX FTP Site Manager", "SiteUpload", "DestDir", txtDestDir.Text)
         blnOkPressed = True
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub butCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butCancel.Click

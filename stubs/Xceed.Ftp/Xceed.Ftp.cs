@@ -105,7 +105,7 @@ namespace Xceed.Ftp
         string host;
         int port;
         bool loggedIn;
-        volatile bool busy, abort;
+        volatile bool busy, abort, closing;
         volatile TransferState state;
 
         public event EventHandler<FileTransferStatusEventArgs> FileTransferStatus;
@@ -216,9 +216,12 @@ namespace Xceed.Ftp
                     append ? F.FtpRemoteExists.AddToEndNoCheck : F.FtpRemoteExists.NoCheck,
                     false, F.FtpVerify.None, progress));
 
+        // Given a progress callback, FluentFTP stops a download at the size the server reports, which
+        // cuts a text (ASCII) file whose line ends grow on the way: those go without one.
         public void ReceiveFile(string remoteFile, string localFile) =>
             Transfer(TransferState.Receiving, remoteFile, -1, progress =>
-                Link.DownloadFile(localFile, remoteFile, F.FtpLocalExists.Overwrite, F.FtpVerify.None, progress));
+                Link.DownloadFile(localFile, remoteFile, F.FtpLocalExists.Overwrite, F.FtpVerify.None,
+                    RepresentationType == RepresentationType.Ascii ? null : progress));
 
         internal FtpReply Execute(string command) => Run(() =>
         {
@@ -240,10 +243,15 @@ namespace Xceed.Ftp
             try
             {
                 if (total < 0) total = Math.Max(0, Link.GetFileSize(remote));
+                var last = DateTime.MinValue;
                 var status = run(p =>
                 {
                     // Thrown out of FluentFTP's transfer loop, which then closes the data connection.
                     if (abort) throw new OperationCanceledException();
+                    // FluentFTP reports every block; the event comes at most ten times a second (and
+                    // at the end), so a fast link does not flood the window that shows it.
+                    if (p.TransferredBytes < total && (DateTime.UtcNow - last).TotalMilliseconds < 100) return;
+                    last = DateTime.UtcNow;
                     FileTransferStatus?.Invoke(this, new FileTransferStatusEventArgs(remote, p.TransferredBytes, total, (long)p.TransferSpeed));
                 });
                 if (status == F.FtpStatus.Failed) throw new IOException("The transfer of " + remote + " failed.");
@@ -263,7 +271,8 @@ namespace Xceed.Ftp
 
         /// <summary>
         /// Runs one operation as Busy and turns its failure into FtpException (FtpAbortException after
-        /// Abort, a FtpTimeoutException inside on a timeout); a link found dead raises Disconnected.
+        /// Abort, a FtpTimeoutException inside on a timeout); a link found dead, or closed by the
+        /// server with a 421 reply, raises Disconnected.
         /// </summary>
         T Run<T>(Func<T> operation)
         {
@@ -279,9 +288,15 @@ namespace Xceed.Ftp
                 if (loggedIn && !link.IsConnected) Drop();
                 if (Find(e, x => x is TimeoutException || (x as SocketException)?.SocketErrorCode == SocketError.TimedOut))
                     throw new FtpException(e.Message, new FtpTimeoutException(e.Message, e));
+                // FluentFTP wraps the server's refusal of a transfer in a general error: the refusal is the reason.
+                if (e.InnerException is F.Exceptions.FtpCommandException) e = e.InnerException;
                 throw new FtpException(e.Message, e);
             }
-            finally { busy = false; }
+            finally
+            {
+                busy = false;
+                if (closing) { closing = false; Drop(); }
+            }
         }
 
         static bool Find(Exception e, Func<Exception, bool> test)
@@ -312,8 +327,11 @@ namespace Xceed.Ftp
             foreach (var line in message.Split('\n'))
             {
                 var m = ReplyLine.Match(line);
-                if (m.Success)
-                    ReplyReceived?.Invoke(this, new ReplyReceivedEventArgs(new FtpReply(int.Parse(m.Groups[2].Value), m.Groups[1].Value)));
+                if (!m.Success) continue;
+                // A 421 read as the answer to a command closes the link; a stale one was read
+                // before a command, and FluentFTP has already reconnected.
+                if (m.Groups[2].Value == "421" && line.StartsWith("Response:")) closing = true;
+                ReplyReceived?.Invoke(this, new ReplyReceivedEventArgs(new FtpReply(int.Parse(m.Groups[2].Value), m.Groups[1].Value)));
             }
         }
     }
