@@ -30,6 +30,8 @@ Public Class TestHost
             root = Path.GetDirectoryName(root.TrimEnd("/"c))
         Loop
         server = Process.Start(New ProcessStartInfo("/bin/bash", String.Join(" ", Path.Combine(root, "scripts/ftp-server.sh"), Port, User, Password, ServerRoot)) With {.UseShellExecute = False, .RedirectStandardError = True})
+        ' The server logs each command; the log is read and dropped, so a full pipe never stops it.
+        server.BeginErrorReadLine()
         For tries As Integer = 1 To 100
             Try
                 Using New TcpClient("127.0.0.1", Port)
