@@ -167,15 +167,7 @@ Partial Public Class FormMain
                     If de.dType = DirEntryType.DET_FILE AndAlso de.sDate < siteUploadDate Then colFilestoTransfer.Remove(i)
                 Next
             End If
-            m_frmProgress.action = FormProgress.Actions.Upload
-            m_frmProgress.chkCloseWhenDone.Visible = True
-            FtpOperationInProgress = True
-            Try
-                ' Modal: the progress window runs StartUpload and returns once hidden.
-                TransferInProgress = True
-            Finally
-                FtpOperationInProgress = False
-            End Try
+            ShowTransferProgress(FormProgress.Actions.Upload)
             RefreshRemoteFiles()
         End If
         Cursor = DefaultCursor

@@ -117,15 +117,7 @@ Partial Public Class FormMain
         End If
         Dim ok As Boolean = CheckOverwritesDownload(coll, renames)
         If ok Then
-            m_frmProgress.action = FormProgress.Actions.Download
-            m_frmProgress.chkCloseWhenDone.Visible = True
-            FtpOperationInProgress = True
-            Try
-                ' Modal: the progress window runs StartDownload and returns once hidden.
-                TransferInProgress = True
-            Finally
-                FtpOperationInProgress = False
-            End Try
+            ShowTransferProgress(FormProgress.Actions.Download)
             RefreshLocalFiles()
         End If
         Cursor = DefaultCursor

@@ -302,6 +302,21 @@ Partial Public Class FormMain
         m_frmProgress.lblAllFiles.Invoke(New UpdateFilesNumber(AddressOf m_frmProgress.UpdateFilesNumbers))
     End Sub
 
+    ''' <summary>
+    ''' Runs the queued transfer in the progress window. Modal: the window runs StartUpload or
+    ''' StartDownload and this returns once it is hidden.
+    ''' </summary>
+    Private Sub ShowTransferProgress(ByVal action As FormProgress.Actions)
+        m_frmProgress.action = action
+        m_frmProgress.chkCloseWhenDone.Visible = True
+        FtpOperationInProgress = True
+        Try
+            TransferInProgress = True
+        Finally
+            FtpOperationInProgress = False
+        End Try
+    End Sub
+
     Public Sub FileTransfer(ByVal client As Xceed.Ftp.FtpClient, ByVal key As Integer, ByVal e As Xceed.Ftp.FileTransferStatusEventArgs)
 
         ' The running total is updated under the mutex on the calling thread before the display
