@@ -23,25 +23,32 @@ Public Class TestHost
         Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders").SetValue("Common Desktop", Path.Combine(Path.GetTempPath(), "fsm2-common-desktop"))
         Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "fsm2-common-desktop"))
         SaveSetting("DALSATIX FTP Site Manager", "Config", "CloseWhenDone", "1")
+        server = StartServer(ServerRoot, Port)
+    End Sub
+
+    ''' <summary>
+    ''' Starts scripts/ftp-server.sh on a free port over the folder and waits until it answers.
+    ''' </summary>
+    Public Shared Function StartServer(ByVal folder As String, ByRef port As Integer) As Process
         Dim listener As New TcpListener(Net.IPAddress.Loopback, 0)
-        listener.Start() : Port = CType(listener.LocalEndpoint, Net.IPEndPoint).Port : listener.Stop()
+        listener.Start() : port = CType(listener.LocalEndpoint, Net.IPEndPoint).Port : listener.Stop()
         Dim root As String = AppDomain.CurrentDomain.BaseDirectory
         Do Until File.Exists(Path.Combine(root, "scripts/ftp-server.sh"))
             root = Path.GetDirectoryName(root.TrimEnd("/"c))
         Loop
-        server = Process.Start(New ProcessStartInfo("/bin/bash", String.Join(" ", Path.Combine(root, "scripts/ftp-server.sh"), Port, User, Password, ServerRoot)) With {.UseShellExecute = False, .RedirectStandardError = True})
+        StartServer = Process.Start(New ProcessStartInfo("/bin/bash", String.Join(" ", Path.Combine(root, "scripts/ftp-server.sh"), port, User, Password, folder)) With {.UseShellExecute = False, .RedirectStandardError = True})
         ' The server logs each command; the log is read and dropped, so a full pipe never stops it.
-        server.BeginErrorReadLine()
+        StartServer.BeginErrorReadLine()
         For tries As Integer = 1 To 100
             Try
-                Using New TcpClient("127.0.0.1", Port)
+                Using New TcpClient("127.0.0.1", port)
                 End Using
                 Exit For
             Catch ex As SocketException
                 Threading.Thread.Sleep(100)
             End Try
         Next
-    End Sub
+    End Function
 
     ''' <summary>A saved connection to the test server, as the connection dialog stores it.</summary>
     Public Function SaveConnection(ByVal name As String) As FtpConnection

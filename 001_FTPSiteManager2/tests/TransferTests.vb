@@ -39,7 +39,7 @@ Public Class TransferTests
         window = form
         form.LmSystemCombo1.CurrentDir = local
         Choose(form.listServer, name)
-        Raise(form.listServer, "OnItemActivate", EventArgs.Empty)
+        Steps.Invoke(form.listServer, "OnItemActivate", EventArgs.Empty)
         TestHost.WaitFor(Function() form.cboRemoteDir.Text = "/" & name)
         ' Earlier windows of the run stay subscribed to the shared ribbon commands.
         For Each command As Elegant.Ui.Command In {ApplicationCommands.Upload, ApplicationCommands.Download}
@@ -52,18 +52,6 @@ Public Class TransferTests
         Next
         Return form
     End Function
-
-    Private Shared Sub Raise(ByVal target As Object, ByVal method As String, ByVal args As EventArgs)
-        target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, {args})
-    End Sub
-
-    ''' <summary>Selects the named rows as a click in the list does.</summary>
-    Private Shared Sub Choose(ByVal list As ListView, ParamArray names() As String)
-        For Each item As ListViewItem In list.Items
-            item.Selected = names.Contains(item.Text)
-        Next
-        Raise(list, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
-    End Sub
 
     ''' <summary>Runs act on the UI thread once ready holds.</summary>
     Private Shared Function Later(ByVal ready As Func(Of Boolean), ByVal act As Action) As Timer
@@ -85,8 +73,22 @@ Public Class TransferTests
         guard.Dispose()
     End Sub
 
+    ''' <summary>Right-clicks the named item and runs the first entry of the list's menu.</summary>
+    Private Shared Sub ByMenu(ByVal list As ListView, ByVal menu As ContextMenuStrip, ByVal item As String, ByVal done As Func(Of Boolean))
+        Choose(list, item)
+        Steps.Invoke(list, "OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+        Run(Sub()
+                menu.Items(0).PerformClick()
+                menu.Close()
+            End Sub, done)
+    End Sub
+
+    Private Shared Sub Drop(ByVal target As ListView, ByVal data As DataObject, ByVal done As Func(Of Boolean))
+        Run(Sub() Steps.Invoke(target, "OnDragDrop", New DragEventArgs(data, 0, 5, 5, DragDropEffects.Copy, DragDropEffects.Copy)), done)
+    End Sub
+
     Private Shared Sub Click(ByVal picture As Control)
-        Raise(picture, "OnClick", EventArgs.Empty)
+        Steps.Invoke(picture, "OnClick", EventArgs.Empty)
     End Sub
 
     Private Shared Function Progress(ByVal form As FormMain) As FormProgress
@@ -113,20 +115,13 @@ Public Class TransferTests
             TestHost.OnDialog(Of FormProgress)(Sub(p) p.chkCloseWhenDone.Checked = True)
             Choose(form.listLocal, "c.bin")
             Run(Sub() form.contextualBoutonUploadLocal.PerformClick(), Function() File.Exists(Path.Combine(remote, "c.bin")))
-            Choose(form.listLocal, "d.bin")
-            Raise(form.listLocal, "OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
-            Run(Sub()
-                    form.mnuLocalFiles.Items(0).PerformClick()
-                    form.mnuLocalFiles.Close()
-                End Sub, Function() File.Exists(Path.Combine(remote, "d.bin")))
+            ByMenu(form.listLocal, form.mnuLocalFiles, "d.bin", Function() File.Exists(Path.Combine(remote, "d.bin")))
             Choose(form.listLocal, "e.bin")
-            Run(Sub() Raise(form.listServer, "OnDragDrop", New DragEventArgs(New DataObject(DataFormats.Text, "DALSATIX.UPLOAD"), 0, 5, 5, DragDropEffects.Copy, DragDropEffects.Copy)),
-                Function() File.Exists(Path.Combine(remote, "e.bin")))
+            Drop(form.listServer, New DataObject(DataFormats.Text, "DALSATIX.UPLOAD"), Function() File.Exists(Path.Combine(remote, "e.bin")))
             Assert.Equal({"c.bin", "d.bin", "e.bin"}, {"c.bin", "d.bin", "e.bin"}.Select(Function(n) File.ReadAllText(Path.Combine(remote, n))))
             ' A folder dropped from the desktop's file manager.
             Put(local, "drop/in/f.bin", "phi")
-            Run(Sub() Raise(form.listServer, "OnDragDrop", New DragEventArgs(New DataObject(DataFormats.FileDrop, {Path.Combine(local, "drop")}), 0, 5, 5, DragDropEffects.Copy, DragDropEffects.Copy)),
-                Function() File.Exists(Path.Combine(remote, "drop/in/f.bin")))
+            Drop(form.listServer, New DataObject(DataFormats.FileDrop, {Path.Combine(local, "drop")}), Function() File.Exists(Path.Combine(remote, "drop/in/f.bin")))
             Assert.Equal("phi", File.ReadAllText(Path.Combine(remote, "drop/in/f.bin")))
             Assert.Contains("e.bin", form.listServer.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
         End Using
@@ -146,15 +141,9 @@ Public Class TransferTests
             Assert.Equal("alpha", File.ReadAllText(Path.Combine(local, "a.bin")))
             Choose(form.listServer, "c.bin")
             Run(Sub() form.contextualBoutonDownloadServer.PerformClick(), Function() File.Exists(Path.Combine(local, "c.bin")))
-            Choose(form.listServer, "d.bin")
-            Raise(form.listServer, "OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
-            Run(Sub()
-                    form.mnuServerFiles.Items(0).PerformClick()
-                    form.mnuServerFiles.Close()
-                End Sub, Function() File.Exists(Path.Combine(local, "d.bin")))
+            ByMenu(form.listServer, form.mnuServerFiles, "d.bin", Function() File.Exists(Path.Combine(local, "d.bin")))
             Choose(form.listServer, "e.bin")
-            Run(Sub() Raise(form.listLocal, "OnDragDrop", New DragEventArgs(New DataObject(DataFormats.Text, "DALSATIX.DOWNLOAD"), 0, 5, 5, DragDropEffects.Copy, DragDropEffects.Copy)),
-                Function() File.Exists(Path.Combine(local, "e.bin")))
+            Drop(form.listLocal, New DataObject(DataFormats.Text, "DALSATIX.DOWNLOAD"), Function() File.Exists(Path.Combine(local, "e.bin")))
             Assert.Equal({"c.bin", "d.bin", "e.bin"}, {"c.bin", "d.bin", "e.bin"}.Select(Function(n) File.ReadAllText(Path.Combine(local, n))))
             Assert.Contains("e.bin", form.listLocal.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
         End Using
@@ -326,7 +315,7 @@ Public Class TransferTests
         Try
             Using form As FormMain = Open()
                 Choose(form.listServer, name & ".txt")
-                Run(Sub() Raise(form.listServer, "OnItemActivate", EventArgs.Empty), Function() File.Exists(opened))
+                Run(Sub() Steps.Invoke(form.listServer, "OnItemActivate", EventArgs.Empty), Function() File.Exists(opened))
                 Dim target As String = File.ReadAllText(opened)
                 Assert.Equal("remote text", File.ReadAllText(target))
                 File.Delete(target)

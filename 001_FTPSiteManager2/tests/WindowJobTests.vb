@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports Microsoft.Win32
 Imports System.Drawing
 
@@ -12,21 +11,15 @@ Public Class WindowJobTests
         Me.host = host
     End Sub
 
-    Private Shared Function Names(ByVal list As ListView) As String()
-        Return list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()
-    End Function
-
-    Private Shared Sub Raise(ByVal target As Object, ByVal method As String, ByVal args As EventArgs)
-        target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {args.GetType()}, Nothing).Invoke(target, {args})
+    Private Shared Sub Raise(ByVal target As Control, ByVal method As String, ByVal args As EventArgs)
+        Steps.Invoke(target, method, args)
         TestHost.Pump(100)
     End Sub
 
     ''' <summary>A click on the item of that name (it alone selected), or a double-click.</summary>
     Private Shared Sub Pick(ByVal list As ListView, ByVal text As String, Optional ByVal twice As Boolean = False)
-        For Each item As ListViewItem In list.Items
-            item.Selected = (item.Text = text)
-        Next
-        If twice Then Raise(list, "OnItemActivate", EventArgs.Empty) Else Raise(list, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        If twice Then Steps.Activate(list, text) Else Steps.Choose(list, text)
+        TestHost.Pump(100)
     End Sub
 
     Private Shared Sub Connect(ByVal form As FormMain, ByVal site As String)
@@ -49,19 +42,6 @@ Public Class WindowJobTests
             If f.EndsWith("/") Then Directory.CreateDirectory(Path.Combine(root, f)) Else File.WriteAllText(Path.Combine(root, f), New String("x"c, f.Length * 700))
         Next
         Return root
-    End Function
-
-    ''' <summary>A second FTP server of the test's own, on a free port, over a folder of its own.</summary>
-    Private Shared Function StartServer(ByVal folder As String, ByRef port As Integer) As Process
-        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        listener.Start() : port = CType(listener.LocalEndpoint, Net.IPEndPoint).Port : listener.Stop()
-        Dim root As String = AppDomain.CurrentDomain.BaseDirectory
-        Do Until File.Exists(Path.Combine(root, "scripts/ftp-server.sh"))
-            root = Path.GetDirectoryName(root.TrimEnd("/"c))
-        Loop
-        StartServer = Process.Start(New ProcessStartInfo("/bin/bash", String.Join(" ", Path.Combine(root, "scripts/ftp-server.sh"), port, TestHost.User, TestHost.Password, folder)) With {.UseShellExecute = False, .RedirectStandardError = True})
-        Dim p As Integer = port
-        TestHost.WaitFor(Function() Sessions(p, "-Htln ( sport = :{0} )") > 0)
     End Function
 
     ''' <summary>Client connections open to the server on that port, as the system lists them.</summary>
@@ -194,7 +174,7 @@ Public Class WindowJobTests
     <Fact>
     Public Sub Connect_ServerDropsLink_NoticeAndConnectionListBack()
         Dim port As Integer
-        Dim server As Process = StartServer(NewFolder("gone.txt"), port)
+        Dim server As Process = TestHost.StartServer(NewFolder("gone.txt"), port)
         Try
             host.SaveConnection("WJ drop").port = port : SaveConnections()
             Using form As FormMain = host.OpenMain()
@@ -344,7 +324,7 @@ Public Class WindowJobTests
     <Fact>
     Public Sub Options_SavedAndReadBack_TransfersResizePool()
         Dim port As Integer
-        Dim server As Process = StartServer(NewFolder(), port)
+        Dim server As Process = TestHost.StartServer(NewFolder(), port)
         Dim before As New FtpConfig : before.Load()
         Try
             host.SaveConnection("WJ options").port = port : SaveConnections()
