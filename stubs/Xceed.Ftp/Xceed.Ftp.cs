@@ -7,7 +7,6 @@ using System.IO;
 using System.Net;
 using System.Net.Sockets;
 using System.Text.RegularExpressions;
-using System.Threading.Tasks;
 using FluentFTP.Helpers;
 using F = FluentFTP;
 
@@ -36,9 +35,8 @@ namespace Xceed.Ftp
 
     public class FtpReply
     {
-        internal FtpReply(int code, string text) { ReplyCode = code; RawText = text; }
+        internal FtpReply(int code) { ReplyCode = code; }
         public int ReplyCode { get; }
-        public string RawText { get; }
     }
 
     public class ReplyReceivedEventArgs : EventArgs
@@ -99,7 +97,7 @@ namespace Xceed.Ftp
     /// </summary>
     public class FtpClient
     {
-        static readonly Regex ReplyLine = new Regex(@"^(?:Response|Stale):\s+((\d{3}) .*?)(?: \[[^\]]*\])?\s*$");
+        static readonly Regex ReplyLine = new Regex(@"^(?:Response|Stale):\s+(\d{3}) ");
 
         F.FtpClient link;
         string host;
@@ -223,12 +221,6 @@ namespace Xceed.Ftp
                 Link.DownloadFile(localFile, remoteFile, F.FtpLocalExists.Overwrite, F.FtpVerify.None,
                     RepresentationType == RepresentationType.Ascii ? null : progress));
 
-        internal FtpReply Execute(string command) => Run(() =>
-        {
-            var r = Link.Execute(command);
-            return new FtpReply(int.TryParse(r.Code, out var code) ? code : 0, (string.IsNullOrEmpty(r.InfoMessages) ? "" : r.InfoMessages.TrimEnd() + "\n") + r.Code + " " + r.Message);
-        });
-
         void Command(string verb, string path) => Run(() =>
         {
             var r = Link.Execute(verb + " " + path.Replace('\\', '/'));
@@ -330,14 +322,11 @@ namespace Xceed.Ftp
                 if (!m.Success) continue;
                 // A 421 read as the answer to a command closes the link; a stale one was read
                 // before a command, and FluentFTP has already reconnected.
-                if (m.Groups[2].Value == "421" && line.StartsWith("Response:")) closing = true;
-                ReplyReceived?.Invoke(this, new ReplyReceivedEventArgs(new FtpReply(int.Parse(m.Groups[2].Value), m.Groups[1].Value)));
+                if (m.Groups[1].Value == "421" && line.StartsWith("Response:")) closing = true;
+                ReplyReceived?.Invoke(this, new ReplyReceivedEventArgs(new FtpReply(int.Parse(m.Groups[1].Value))));
             }
         }
     }
 
-    public class AsyncFtpClient : FtpClient
-    {
-        public Task<FtpReply> ExecuteCommandAsync(string command) => Task.Run(() => Execute(command));
-    }
+    public class AsyncFtpClient : FtpClient { }
 }
