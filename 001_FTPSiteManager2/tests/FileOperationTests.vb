@@ -16,18 +16,9 @@ Public Class FileOperationTests
         Steps.Forget(site, serverFolder)
     End Sub
 
-    ''' <summary>A fresh local folder holding the given files (names ending in "/" are folders).</summary>
-    Private Shared Function LocalFolder(ParamArray names() As String) As String
-        Dim dir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "fsm2-local-" & Guid.NewGuid().ToString("N"))).FullName
-        For Each name As String In names
-            If name.EndsWith("/") Then Directory.CreateDirectory(Path.Combine(dir, name)) Else File.WriteAllText(Path.Combine(dir, name), name)
-        Next
-        Return dir
-    End Function
-
     <Fact>
     Public Sub Local_NewFolder_TakesTheTypedName()
-        Dim dir As String = LocalFolder()
+        Dim dir As String = NewFolder()
         Using form As FormMain = host.OpenMain()
             form.LmSystemCombo1.CurrentDir = dir
             form.contextualBoutonCreateNewFolderLocal.PerformClick()
@@ -39,7 +30,7 @@ Public Class FileOperationTests
 
     <Fact>
     Public Sub Local_Rename_InPlace_ExistingNameRefused()
-        Dim dir As String = LocalFolder("a.txt", "taken.txt")
+        Dim dir As String = NewFolder("a.txt", "taken.txt")
         Using form As FormMain = host.OpenMain()
             form.LmSystemCombo1.CurrentDir = dir
             Steps.Choose(form.listLocal, "a.txt")
@@ -61,7 +52,7 @@ Public Class FileOperationTests
 
     <Fact>
     Public Sub Local_Delete_FilesAndFoldersOnlyAfterYes()
-        Dim dir As String = LocalFolder("f.txt", "keep.txt", "sub/", "sub/inner/", "sub/inner/x.txt")
+        Dim dir As String = NewFolder("f.txt", "keep.txt", "sub/", "sub/inner/", "sub/inner/x.txt")
         Using form As FormMain = host.OpenMain()
             form.LmSystemCombo1.CurrentDir = dir
             Steps.Choose(form.listLocal, "f.txt", "sub")
@@ -80,7 +71,7 @@ Public Class FileOperationTests
 
     <Fact>
     Public Sub Local_Open_FileAndLinkThroughItsTarget()
-        Dim dir As String = LocalFolder("doc.txt", "target/", "target/real.txt")
+        Dim dir As String = NewFolder("doc.txt", "target/", "target/real.txt")
         Process.Start("ln", "-s target/real.txt """ & Path.Combine(dir, "shortcut.lnk") & """").WaitForExit()
         Dim opened As String = Path.Combine(dir, "opened.log")
         Dim bin As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "fsm2-bin-" & Guid.NewGuid().ToString("N"))).FullName
@@ -212,6 +203,18 @@ End Class
 
 ''' <summary>What a user does with the lists: pick items, type a name in place, activate.</summary>
 Friend Module Steps
+    ''' <summary>
+    ''' A fresh local folder holding the given files, each with its own name as its text (names
+    ''' ending in "/" are folders).
+    ''' </summary>
+    Function NewFolder(ParamArray names() As String) As String
+        Dim dir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "fsm2-local-" & Guid.NewGuid().ToString("N"))).FullName
+        For Each name As String In names
+            If name.EndsWith("/") Then Directory.CreateDirectory(Path.Combine(dir, name)) Else File.WriteAllText(Path.Combine(dir, name), name)
+        Next
+        Return dir
+    End Function
+
     Function Names(ByVal list As ListView) As String()
         Return list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()
     End Function

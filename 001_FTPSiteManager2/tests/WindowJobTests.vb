@@ -36,14 +36,6 @@ Public Class WindowJobTests
         Return d
     End Function
 
-    Private Shared Function NewFolder(ByVal ParamArray files() As String) As String
-        Dim root As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "fsm2-wj-" & Guid.NewGuid().ToString("N"))).FullName
-        For Each f As String In files
-            If f.EndsWith("/") Then Directory.CreateDirectory(Path.Combine(root, f)) Else File.WriteAllText(Path.Combine(root, f), New String("x"c, f.Length * 700))
-        Next
-        Return root
-    End Function
-
     ''' <summary>Client connections open to the server on that port, as the system lists them.</summary>
     Private Shared Function Sessions(ByVal port As Integer, Optional ByVal query As String = "-Htn state established ( dport = :{0} )") As Integer
         Using ss As Process = Process.Start(New ProcessStartInfo("ss", String.Format(query, port)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
