@@ -13,11 +13,7 @@ Public Class DALSATIXHostingTests
     Private ReadOnly savedProxy As IWebProxy = WebRequest.DefaultWebProxy
 
     Public Sub New()
-        Dim root As String = AppDomain.CurrentDomain.BaseDirectory
-        Do Until File.Exists(Path.Combine(root, "stubs/bridge/bridge.py"))
-            root = Path.GetDirectoryName(root.TrimEnd("/"c))
-        Loop
-        bridge = Process.Start(New ProcessStartInfo("/usr/bin/python3", """" & Path.Combine(root, "stubs/bridge/bridge.py") & """ 0") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        bridge = Process.Start(New ProcessStartInfo("/usr/bin/python3", """" & TestHost.InRepository("stubs/bridge/bridge.py") & """ 0") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & bridge.StandardOutput.ReadLine().Split(":"c).Last())
     End Sub
 

@@ -26,17 +26,22 @@ Public Class TestHost
         server = StartServer(ServerRoot, Port)
     End Sub
 
+    ''' <summary>The full path of a file of the repository, found above the test's folder.</summary>
+    Public Shared Function InRepository(ByVal relative As String) As String
+        Dim root As String = AppDomain.CurrentDomain.BaseDirectory
+        Do Until File.Exists(Path.Combine(root, relative))
+            root = Path.GetDirectoryName(root.TrimEnd("/"c))
+        Loop
+        Return Path.Combine(root, relative)
+    End Function
+
     ''' <summary>
     ''' Starts scripts/ftp-server.sh on a free port over the folder and waits until it answers.
     ''' </summary>
     Public Shared Function StartServer(ByVal folder As String, ByRef port As Integer) As Process
         Dim listener As New TcpListener(Net.IPAddress.Loopback, 0)
         listener.Start() : port = CType(listener.LocalEndpoint, Net.IPEndPoint).Port : listener.Stop()
-        Dim root As String = AppDomain.CurrentDomain.BaseDirectory
-        Do Until File.Exists(Path.Combine(root, "scripts/ftp-server.sh"))
-            root = Path.GetDirectoryName(root.TrimEnd("/"c))
-        Loop
-        StartServer = Process.Start(New ProcessStartInfo("/bin/bash", String.Join(" ", Path.Combine(root, "scripts/ftp-server.sh"), port, User, Password, folder)) With {.UseShellExecute = False, .RedirectStandardError = True})
+        StartServer = Process.Start(New ProcessStartInfo("/bin/bash", String.Join(" ", InRepository("scripts/ftp-server.sh"), port, User, Password, folder)) With {.UseShellExecute = False, .RedirectStandardError = True})
         ' The server logs each command; the log is read and dropped, so a full pipe never stops it.
         StartServer.BeginErrorReadLine()
         For tries As Integer = 1 To 100
