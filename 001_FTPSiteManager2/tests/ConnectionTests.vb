@@ -19,10 +19,10 @@ Public Class ConnectionTests
                                                       dialog.butOK.PerformClick()
                                                   End Sub)
             form.boutonAdd.PerformClick()
-            Assert.Contains("Added site", form.listServer.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            Assert.Contains("Added site", Names(form.listServer))
         End Using
         Using form As FormMain = host.OpenMain()
-            Assert.Contains("Added site", form.listServer.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            Assert.Contains("Added site", Names(form.listServer))
             Assert.Equal(TestHost.Password, CType(g_connections("Added site"), FtpConnection).password)
         End Using
     End Sub
@@ -39,7 +39,7 @@ Public Class ConnectionTests
                                                   End Sub)
             form.boutonAdd.PerformClick()
             Assert.Contains(ResMan.GetString("EmptyHostName"), message())
-            Assert.DoesNotContain("No host", form.listServer.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            Assert.DoesNotContain("No host", Names(form.listServer))
         End Using
     End Sub
 End Class

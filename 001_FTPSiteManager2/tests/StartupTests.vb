@@ -12,8 +12,8 @@ Public Class StartupTests
         host.SaveConnection("Start site")
         File.WriteAllText(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "start-test.txt"), "x")
         Using form As FormMain = host.OpenMain()
-            Assert.Contains("Start site", form.listServer.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
-            Assert.Contains("start-test.txt", form.listLocal.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            Assert.Contains("Start site", Names(form.listServer))
+            Assert.Contains("start-test.txt", Names(form.listLocal))
             Assert.Equal(My.Computer.FileSystem.SpecialDirectories.MyDocuments, form.LmSystemCombo1.CurrentDir.TrimEnd("\"c, "/"c))
         End Using
     End Sub

@@ -38,8 +38,7 @@ Public Class TransferTests
         Dim form As FormMain = host.OpenMain()
         window = form
         form.LmSystemCombo1.CurrentDir = local
-        Choose(form.listServer, name)
-        Steps.Invoke(form.listServer, "OnItemActivate", EventArgs.Empty)
+        Activate(form.listServer, name)
         TestHost.WaitFor(Function() form.cboRemoteDir.Text = "/" & name)
         ' Earlier windows of the run stay subscribed to the shared ribbon commands.
         For Each command As Elegant.Ui.Command In {ApplicationCommands.Upload, ApplicationCommands.Download}
@@ -123,7 +122,7 @@ Public Class TransferTests
             Put(local, "drop/in/f.bin", "phi")
             Drop(form.listServer, New DataObject(DataFormats.FileDrop, {Path.Combine(local, "drop")}), Function() File.Exists(Path.Combine(remote, "drop/in/f.bin")))
             Assert.Equal("phi", File.ReadAllText(Path.Combine(remote, "drop/in/f.bin")))
-            Assert.Contains("e.bin", form.listServer.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            Assert.Contains("e.bin", Names(form.listServer))
         End Using
     End Sub
 
@@ -145,7 +144,7 @@ Public Class TransferTests
             Choose(form.listServer, "e.bin")
             Drop(form.listLocal, New DataObject(DataFormats.Text, "DALSATIX.DOWNLOAD"), Function() File.Exists(Path.Combine(local, "e.bin")))
             Assert.Equal({"c.bin", "d.bin", "e.bin"}, {"c.bin", "d.bin", "e.bin"}.Select(Function(n) File.ReadAllText(Path.Combine(local, n))))
-            Assert.Contains("e.bin", form.listLocal.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            Assert.Contains("e.bin", Names(form.listLocal))
         End Using
     End Sub
 
