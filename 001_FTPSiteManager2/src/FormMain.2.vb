@@ -488,14 +488,15 @@ Partial Public Class FormMain
 
     ''' <summary>
     ''' Aborts every transfer, waits until no client is busy, then ends the transfer state on the UI
-    ''' thread.
+    ''' thread, unless a new transfer has started meanwhile.
     ''' </summary>
     Private Sub RunAbortFtpOperation()
+        Dim aborted As Long = m_transferStart
         multiXceed.Abort()
         While multiXceed.IsBusy
             Thread.Sleep(100)
         End While
-        BeginInvoke(New MethodInvoker(Sub() TransferInProgress = False))
+        BeginInvoke(New MethodInvoker(Sub() If m_transferStart = aborted Then TransferInProgress = False))
     End Sub
 
 End Class
