@@ -103,7 +103,7 @@ namespace Xceed.Ftp
         string host;
         int port;
         bool loggedIn;
-        volatile bool busy, abort, closing, replyPending;
+        volatile bool busy, abort, closing;
         volatile TransferState state;
 
         public event EventHandler<FileTransferStatusEventArgs> FileTransferStatus;
@@ -249,10 +249,11 @@ namespace Xceed.Ftp
                 if (status == F.FtpStatus.Failed) throw new IOException("The transfer of " + remote + " failed.");
                 return 0;
             }
-            catch when (abort && replyPending)
+            // A 1xx reply started the transfer. FluentFTP drops the data connection without reading
+            // the server's last reply to it, which is read here, or the next command would take it
+            // for its own.
+            catch when (abort && link?.LastReply.Code?.StartsWith("1") == true)
             {
-                // FluentFTP drops the data connection without reading the server's last reply to
-                // the transfer; it is read here, or the next command would take it for its own.
                 try { Link.GetReply(); } catch (Exception) { }
                 throw;
             }
@@ -330,8 +331,6 @@ namespace Xceed.Ftp
                 // A 421 read as the answer to a command closes the link; a stale one was read
                 // before a command, and FluentFTP has already reconnected.
                 if (m.Groups[1].Value == "421" && line.StartsWith("Response:")) closing = true;
-                // A 1xx reply starts a transfer, whose own last reply is still to come.
-                if (line.StartsWith("Response:")) replyPending = m.Groups[1].Value[0] == '1';
                 ReplyReceived?.Invoke(this, new ReplyReceivedEventArgs(new FtpReply(int.Parse(m.Groups[1].Value))));
             }
         }
