@@ -173,7 +173,7 @@ Partial Public Class FormMain
 
     Private Sub Help_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles butHelp.Click
         ' The help target comes from resources and is opened by the shell's default handler.
-        Process.Start(ResMan.GetString("HelpLink"))
+        m_util.ShellExecuteA("", ResMan.GetString("HelpLink"))
     End Sub
 
     Private Sub BackstageViewButton2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles butAbout.Click

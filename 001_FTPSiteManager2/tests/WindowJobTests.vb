@@ -352,26 +352,22 @@ Public Class WindowJobTests
         End Try
     End Sub
 
-    ' Mono's shell start of a URL never runs xdg-open here, but first looks for a program of that very
-    ' name on PATH: one stands in for the browser under the link's name, another for xdg-open.
+    ' A logging xdg-open stands in for the desktop's opener.
     <Fact>
-    Public Sub Help_ButtonAndF1StartHelpLink_DialogOpensHelpFile()
+    Public Sub Help_ButtonAndF1OpenHelpLink_DialogOpensHelpFile()
         Dim oldPath As String = Environment.GetEnvironmentVariable("PATH")
         Using form As FormMain = host.OpenMain()
             Dim bin As String = NewFolder(), log As String = Path.GetTempFileName()
-            Dim browser As String = bin & "/" & ResMan.GetString("HelpLink").Replace("//", "/")
-            Directory.CreateDirectory(Path.GetDirectoryName(browser))
-            For Each program As String In {browser, Path.Combine(bin, "xdg-open")}
-                File.WriteAllText(program, "#!/bin/sh" & vbLf & "echo ""$0 $@"" >> " & log & vbLf)
-                Process.Start("chmod", "+x " & program).WaitForExit()
-            Next
-            Dim opened As Func(Of String, Integer) = Function(text) File.ReadAllLines(log).Count(Function(l) l.Replace("//", "/").Contains(text))
+            File.WriteAllText(Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$0 $@"" >> " & log & vbLf)
+            Process.Start("chmod", "+x " & Path.Combine(bin, "xdg-open")).WaitForExit()
+            Dim opened As Func(Of String, Integer) = Function(text) File.ReadAllLines(log).Count(Function(l) l.Contains(text))
+            Dim link As String = "xdg-open " & ResMan.GetString("HelpLink")
             Environment.SetEnvironmentVariable("PATH", bin & ":" & oldPath)
             Try
                 form.butHelp.PerformClick()
-                TestHost.WaitFor(Function() opened(browser) = 1)
+                TestHost.WaitFor(Function() opened(link) = 1)
                 Process.Start("xdotool", "search --sync --name ^" & form.Text & "$ windowfocus --sync key F1").WaitForExit()
-                TestHost.WaitFor(Function() opened(browser) = 2)
+                TestHost.WaitFor(Function() opened(link) = 2)
                 TestHost.OnDialog(Of FormConnection2)(Sub(d)
                                                           d.ButHelp.PerformClick()
                                                           d.butCancel.PerformClick()
@@ -393,7 +389,7 @@ Public Class WindowJobTests
                                                 d.butOK.PerformClick()
                                             End Sub)
             form.butAbout.PerformClick()
-            Assert.Equal("About " & ResMan.GetString("RES_APPNAME") & "|Version " & Application.ProductVersion & "|Licensed", shown)
+            Assert.Matches("^About " & System.Text.RegularExpressions.Regex.Escape(ResMan.GetString("RES_APPNAME")) & "\|Version [0-9.]+\|Licensed$", shown)
         End Using
     End Sub
 

@@ -54,13 +54,16 @@ public class Win32FileSystemTests : IDisposable
   }
 
   [Fact]
-  public void AttributesAndLastWriteTimeReachTheDisk()
+  public void AttributesAndLastWriteTimeReachTheDisk_CreationTimeLeavesTheAccessTime()
   {
     string path = PathOf("b.txt");
     File.WriteAllText(path, "b");
     Win32FileInfo file = new Win32FileInfo(path);
     DateTime time = new DateTime(2020, 5, 17, 12, 30, 0, DateTimeKind.Utc);
+    DateTime accessed = File.GetLastAccessTimeUtc(path);
 
+    file.CreationTime = time.AddDays(-1);
+    Assert.Equal(accessed, File.GetLastAccessTimeUtc(path));
     file.LastWriteTimeUtc = time;
     file.Attributes = FileAttributes.ReadOnly;
 

@@ -143,12 +143,11 @@ namespace Xceed.Utils.Win32
       if (hFile.IsClosed || !OpenPaths.TryGetValue(hFile, out path))
         return Fail(ERROR_INVALID_HANDLE);
 
-      // Zero leaves that time as it is. Linux keeps no settable creation time, so Mono ignores that one.
-      long creation = lpCreationTime, access = lpLastAccessTime, write = lpLastWriteTime;
+      // Zero leaves that time as it is. Linux keeps no settable creation time, so that one is left
+      // as it is too (Mono's File.SetCreationTimeUtc would set the access time instead).
+      long access = lpLastAccessTime, write = lpLastWriteTime;
       return Try(() =>
       {
-        if (creation != 0)
-          File.SetCreationTimeUtc(path, DateTime.FromFileTimeUtc(creation));
         if (access != 0)
           File.SetLastAccessTimeUtc(path, DateTime.FromFileTimeUtc(access));
         if (write != 0)
