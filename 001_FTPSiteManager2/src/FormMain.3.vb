@@ -469,7 +469,7 @@ Partial Public Class FormMain
             End If
         Next
 
-        For Each objItem As ListViewItem In listLocal.Items
+        For Each objItem As ListViewItem In listLocal.Items.Cast(Of ListViewItem).ToArray()
             If Not objItem.Selected Then
                 objItem.Remove()
             End If
@@ -487,7 +487,7 @@ Partial Public Class FormMain
             End If
         Next
 
-        For Each objItem As ListViewItem In listServer.Items
+        For Each objItem As ListViewItem In listServer.Items.Cast(Of ListViewItem).ToArray()
             If Not objItem.Selected Then
                 objItem.Remove()
             End If

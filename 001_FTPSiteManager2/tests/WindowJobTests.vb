@@ -261,9 +261,11 @@ Public Class WindowJobTests
 
     <Fact>
     Public Sub Search_FiltersBothLists_CtrlFEmptiesAndRestores()
-        Dim root As String = NewFolder("keep-me.txt", "other.txt")
-        File.WriteAllText(Path.Combine(host.ServerRoot, "keep-remote.txt"), "k")
-        File.WriteAllText(Path.Combine(host.ServerRoot, "other-remote.txt"), "o")
+        ' Rows that don't match stand side by side on both lists.
+        Dim root As String = NewFolder("keep-me.txt", "other.txt", "other2.txt")
+        For Each name As String In {"keep-remote.txt", "other-remote.txt", "other-remote2.txt", "other-remote3.txt"}
+            File.WriteAllText(Path.Combine(host.ServerRoot, name), name)
+        Next
         host.SaveConnection("WJ search")
         Using form As FormMain = host.OpenMain()
             form.LmSystemCombo1.CurrentDir = root
