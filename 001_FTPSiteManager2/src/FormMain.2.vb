@@ -412,6 +412,15 @@ Partial Public Class FormMain
 
     End Sub
 
+    ''' <summary>
+    ''' The first listing is made before the list has a handle, when Mono ignores the sorter: it is
+    ''' sorted once the handle exists.
+    ''' </summary>
+    Private Sub listLocal_HandleCreated(sender As Object, e As EventArgs) Handles listLocal.HandleCreated
+        listLocal.ListViewItemSorter = localSorter
+        listLocal.ListViewItemSorter = Nothing
+    End Sub
+
     Dim m_util As ILMSystem = m_iconExtractor
 
     Private local_mdown As Boolean = False

@@ -98,7 +98,8 @@ Public Class LMSystemCombo
         ' unchanged.
         Try
 
-            If Mid(directory, Len(directory), 1) <> "\" Then
+            ' A root "/" ends as "C:\" does.
+            If Not "\/".Contains(Mid(directory, Len(directory), 1)) Then
                 directory = directory & "\"
             End If
 
@@ -346,20 +347,22 @@ Public Class LMSystemCombo
             ComboBox1.Items.Insert(3 + drivectr, New LMSystemComboItem(dirDisplay, indx, LMSystemCombo.LM_ENTRY_LEVEL.DRIVES, curItem))
             drivectr += 1
 
-            ' Matches a path on this drive but not the drive root itself, which is the drive entry
-            ' just inserted.
-            If ComboBox1.SelectedIndex = -1 And Not m_currentDir = "" AndAlso (UCase(Mid(m_currentDir, 1, 3)) = curItem And Not UCase(m_currentDir) = curItem) Then
+            ' Matches a path on this drive ("C:\" or "/") but not the drive root itself, which is
+            ' the drive entry just inserted.
+            If ComboBox1.SelectedIndex = -1 And Not m_currentDir = "" AndAlso (UCase(Mid(m_currentDir, 1, Len(curItem))) = curItem And Not UCase(m_currentDir) = curItem) Then
                 'we have our match
                 Dim remainDir As String = m_currentDir
-                Dim remainParts() As String = remainDir.Split(New Char() {"\"})
+                Dim remainParts() As String = remainDir.Split(New Char() {"\", "/"})
                 Dim idx As Integer
-                ' remainParts(0) is the drive, e.g. "C:", which becomes "C:\". The loop stops at
-                ' the empty part left by the trailing backslash.
-                Dim tempPartial As String = FixDirBackSlash(remainParts(0))
+                ' remainParts(0) is the drive, e.g. "C:" of "C:\", or "" of "/". Each row is the
+                ' current path up to the next part, with its own separators ("/tmp/a\" gives
+                ' "/tmp\" and "/tmp/a\"). The loop stops at the empty part left by the trailing
+                ' backslash.
+                Dim tempPartial As String = curItem
 
                 For idx = 1 To UBound(remainParts)
                     If remainParts(idx) = "" Then Exit For
-                    tempPartial = FixDirBackSlash(tempPartial & remainParts(idx))
+                    tempPartial = FixDirBackSlash(Mid(m_currentDir, 1, Len(tempPartial) + Len(remainParts(idx))))
                     Dim i_index As Integer = Me.GetBitmap(tempPartial, dirDisplay)
 
                     ' Each subfolder goes right after its drive and before the next drive. The

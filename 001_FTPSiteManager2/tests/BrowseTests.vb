@@ -1,0 +1,31 @@
+' Browsing as a user does it: the local list from "/" and outside My Documents, and synchronized
+' browsing of both lists.
+<Collection("Program")>
+Public Class BrowseTests
+    Private ReadOnly host As TestHost
+
+    Public Sub New(ByVal host As TestHost)
+        Me.host = host
+    End Sub
+
+    <Fact>
+    Public Sub BrowseLocal_SortedAtStart_FromRootToAFolderOutsideDocuments_ComboShowsIt()
+        Dim docs As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
+        Directory.CreateDirectory(Path.Combine(docs, "fsm2-bt-folder"))
+        File.WriteAllText(Path.Combine(docs, "fsm2-bt-file.txt"), "f")
+        Dim root As String = NewFolder("sub/")
+        Using form As FormMain = host.OpenMain()
+            Dim rows() As ListViewItem = form.listLocal.Items.Cast(Of ListViewItem).ToArray()
+            Array.Sort(rows, New DirEntryComparer())
+            Assert.Equal(rows.Select(Function(i) i.Text), Names(form.listLocal))
+            Dim combo As ComboBox = form.LmSystemCombo1.ComboBox1
+            combo.SelectedItem = combo.Items.Cast(Of LMSystemCombo.LMSystemComboItem).First(Function(i) i.m_fullPath = "/")
+            For Each part As String In (root & "/sub").Split({"/"c}, StringSplitOptions.RemoveEmptyEntries)
+                Steps.Activate(form.listLocal, part)
+            Next
+            Steps.Activate(form.listLocal, "..")
+            Assert.Equal(root & "\", form.LmSystemCombo1.CurrentDir)
+            Assert.Equal(root & "\", CType(combo.SelectedItem, LMSystemCombo.LMSystemComboItem).m_fullPath)
+        End Using
+    End Sub
+End Class
