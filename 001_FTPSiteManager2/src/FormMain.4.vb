@@ -305,9 +305,9 @@ Partial Public Class FormMain
             ' Each history entry is in its own Try so one bad path or unreadable ini does not stop
             ' the search.
             Try
-                ' Cuts after the last backslash, so "C:\proj\site.wcp" gives "C:\proj\", where
-                ' lmftp.ini is looked for.
-                Dim projectDirPath As String = projects.GetHistoryFile(i).Remove(projects.GetHistoryFile(i).LastIndexOf("\", StringComparison.Ordinal) + 1)
+                ' Cuts after the last backslash or slash, so "C:\proj\site.wcp" gives "C:\proj\",
+                ' where lmftp.ini is looked for.
+                Dim projectDirPath As String = projects.GetHistoryFile(i).Remove(projects.GetHistoryFile(i).LastIndexOfAny("\/".ToCharArray()) + 1)
                 Dim filePath As String = projectDirPath + "lmftp.ini"
                 Dim str As String = Space(250)
                 GetPrivateProfileString("Connection", "DisplayName", "", str, 250, filePath)
@@ -324,7 +324,7 @@ Partial Public Class FormMain
         Next
         For i As Integer = 0 To projects.GetNbHistoryFilesMC()
             Try
-                Dim projectDirPath As String = projects.GetHistoryFileMC(i).Remove(projects.GetHistoryFileMC(i).LastIndexOf("\", StringComparison.Ordinal) + 1)
+                Dim projectDirPath As String = projects.GetHistoryFileMC(i).Remove(projects.GetHistoryFileMC(i).LastIndexOfAny("\/".ToCharArray()) + 1)
                 Dim filePath As String = projectDirPath + "lmftp.ini"
                 Dim str As String = Space(250)
                 GetPrivateProfileString("Connection", "DisplayName", "", str, 250, filePath)

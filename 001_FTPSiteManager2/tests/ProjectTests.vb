@@ -41,9 +41,12 @@ Public Class ProjectTests
     End Function
 
     <Fact>
-    Public Sub Recent_ListsEveryProjectOfBothLists_WithThumbnailOrNotFound()
+    Public Sub Recent_ListsEveryProjectOfBothLists_WithThumbnailOrNotFound_LinkedSitesHidden()
         Dim root As String = Unique("fsm2-recent-")
-        Dim web() As String = {"w1", "w2", "w3"}.Select(Function(n) NewProject(root, n)).ToArray()
+        site = "r" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        host.SaveConnection(site) : host.SaveConnection(site & "m")
+        Dim link As Func(Of String, String) = Function(name) "[Connection]" & vbLf & "DisplayName=" & name & vbLf
+        Dim web() As String = {"w1", "w2", "w3"}.Select(Function(n) NewProject(root, n, If(n = "w2", link(site), Nothing))).ToArray()
         Using thumbnail As New Bitmap(40, 40)
             Using g As Graphics = Graphics.FromImage(thumbnail)
                 g.Clear(Color.Red)
@@ -51,15 +54,18 @@ Public Class ProjectTests
             thumbnail.Save(Path.Combine(root, "w1", "~tn_index.png"), Imaging.ImageFormat.Png)
         End Using
         SetRecent("Web Creator Pro 6", web)
-        SetRecent("Mobile Creator 1", NewProject(root, "m1"), NewProject(root, "m2"))
+        SetRecent("Mobile Creator 1", NewProject(root, "m1"), NewProject(root, "m2", link(site & "m")))
         Using form As FormMain = host.OpenMain()
             Assert.Equal({"w1", "w2", "w3", "m1", "m2"}, Steps.Names(form.ListViewRecent))
+            ' The sites linked to a listed project are left out of the server list's root.
+            Assert.DoesNotContain(Steps.Names(form.listServer), Function(n) n.StartsWith(site))
             Dim tile = Function(i As Integer) CType(form.ImageListRecent.Images(form.ListViewRecent.Items(i).ImageIndex), Bitmap).GetPixel(64, 64)
             Assert.Equal(Color.Red.ToArgb(), tile(0).ToArgb())
             Using notFound As New Bitmap(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "notfound.bmp"))
                 Assert.Equal(notFound.GetPixel(16, 16).ToArgb(), tile(1).ToArgb())
             End Using
         End Using
+        Steps.Forget(site & "m", Nothing)
     End Sub
 
     ''' <summary>
