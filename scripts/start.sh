@@ -8,6 +8,8 @@ exe=001_FTPSiteManager2/src/bin/Release/net48/FTPSiteManager2.exe
 [ -f "$exe" ] || dotnet build 001_FTPSiteManager2/src -c Release -nologo -v q
 scripts/ftp-server.sh & server=$!
 trap 'kill $server' EXIT
-mkdir -p "$HOME/Desktop"
-csharp -e "Microsoft.Win32.Registry.LocalMachine.CreateSubKey(@\"SOFTWARE\\Microsoft\\Windows\\CurrentVersion\\Explorer\\Shell Folders\").SetValue(\"Common Desktop\", \"$HOME/Desktop\");"
+# The all-users desktop is a folder of its own (as in the tests), not the user's desktop.
+common="${TMPDIR:-/tmp}/fsm2-common-desktop"
+mkdir -p "$HOME/Desktop" "$common"
+csharp -e "Microsoft.Win32.Registry.LocalMachine.CreateSubKey(@\"SOFTWARE\\Microsoft\\Windows\\CurrentVersion\\Explorer\\Shell Folders\").SetValue(\"Common Desktop\", \"$common\");"
 MONO_IOMAP=all mono "$exe" "$@"
