@@ -260,17 +260,34 @@ Partial Public Class FormMain
 
     ''' <summary>
     ''' Turning synchronized browsing on also turns on directory compare and moves the server side
-    ''' to the root.
+    ''' to the root, paired with the local folder unless that is the Desktop. Turning it off ends
+    ''' the pairing.
     ''' </summary>
     Private Sub butToggleSynchBrowsing_PressedChanged(sender As Object, e As EventArgs) Handles butToggleSynchBrowsing.PressedChanged
         If butToggleSynchBrowsing.Pressed Then
             butToggleDirCompare.Pressed = True
             If (LmSystemCombo1.CurrentDir <> "<DESKTOP>") Then
+                _synchPaired = True
             End If
 
             If cboRemoteDir.Text <> "/" Then AttemptRemoteDirChange("/")
+        Else
+            _synchPaired = False
         End If
 
+    End Sub
+    Private _synchPaired As Boolean = False
+    ''' <summary>
+    ''' While the sides are paired, a folder (or "..") entered on one side is entered on the other
+    ''' too, through that list's own row of the same name, when it has one. The other side does not
+    ''' follow back.
+    ''' </summary>
+    Private Sub SynchBrowse(ByVal other As ListView, ByVal name As String)
+        Dim row As ListViewItem = other.Items.Cast(Of ListViewItem).FirstOrDefault(Function(i) i.Text = name AndAlso (i.Tag Is Nothing OrElse CType(i.Tag, DirEntry).dType = DirEntryType.DET_DIRECTORY))
+        If Not _synchPaired OrElse row Is Nothing Then Return
+        _synchPaired = False
+        If other Is listServer Then listServer_ItemActivate_worker(row) Else listLocal_ItemActivate_worker(row)
+        _synchPaired = butToggleSynchBrowsing.Pressed
     End Sub
     Private Sub butToggleDirCompare_PressedChanged(sender As Object, e As EventArgs) Handles butToggleDirCompare.PressedChanged
 
@@ -342,6 +359,7 @@ Partial Public Class FormMain
         If item.Tag Is Nothing Then
             ' The parent RefreshLocalFiles found when it added "..".
             LmSystemCombo1.CurrentDir = New DirectoryInfo(LmSystemCombo1.CurrentDir).Parent.FullName
+            SynchBrowse(listServer, "..")
             Return True
         End If
         Dim de As DirEntry = item.Tag
@@ -358,6 +376,7 @@ Partial Public Class FormMain
                 LmSystemCombo1.CurrentDir = "<MY.COMPUTER>"
             Case Else
                 LmSystemCombo1.CurrentDir = de.fullpath
+                SynchBrowse(listServer, de.filename)
         End Select
         Return True
     End Function
@@ -424,6 +443,7 @@ Partial Public Class FormMain
         Me.Cursor = Cursors.WaitCursor
         If If(item.Tag Is Nothing, multiXceed.ChangeToParentFolder(), multiXceed.SetCurrentFolder(de.filename)) Then
             UpdateRemoteBar(multiXceed.GetCurrentFolder())
+            SynchBrowse(listLocal, item.Text)
         Else
             _lastServerFolder.Pop()
         End If

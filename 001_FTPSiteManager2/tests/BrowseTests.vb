@@ -28,4 +28,30 @@ Public Class BrowseTests
             Assert.Equal(root & "\", CType(combo.SelectedItem, LMSystemCombo.LMSystemComboItem).m_fullPath)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub SynchronizedBrowsing_EntersTheSameFolderOnBothSides_UntilTurnedOff()
+        Directory.CreateDirectory(Path.Combine(host.ServerRoot, "common/inner"))
+        Dim root As String = NewFolder("common/inner/", "common/inner/here.txt")
+        host.SaveConnection("BT synch")
+        Using form As FormMain = host.OpenMain()
+            form.LmSystemCombo1.CurrentDir = root
+            Steps.Activate(form.listServer, "BT synch")
+            TestHost.WaitFor(Function() form.multiXceed.IsConnected)
+            TestHost.AnswerMessageBox(DialogResult.No)
+            form.butToggleSynchBrowsing.PerformClick()
+            Steps.Activate(form.listLocal, "common")
+            Assert.Equal("/common", form.cboRemoteDir.Text)
+            Steps.Activate(form.listServer, "inner")
+            Assert.Contains("here.txt", Names(form.listLocal))
+            Steps.Activate(form.listLocal, "..")
+            Assert.Equal("/common", form.cboRemoteDir.Text)
+            Steps.Activate(form.listServer, "..")
+            Assert.Contains("common", Names(form.listLocal))
+            form.butToggleSynchBrowsing.PerformClick()
+            Steps.Activate(form.listLocal, "common")
+            Assert.Equal("/", form.cboRemoteDir.Text)
+            form.boutonDisconnect.PerformClick()
+        End Using
+    End Sub
 End Class
