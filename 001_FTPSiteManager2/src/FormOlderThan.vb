@@ -1,6 +1,6 @@
 ''' <summary>
-''' OK and Cancel only hide the form, so the caller can still read blnOkPressed and the pickers
-''' afterwards.
+''' OK and Cancel end the dialog without disposing it, so the caller can still read blnOkPressed
+''' and the pickers afterwards.
 ''' </summary>
 Public Class FormOlderThan
     Dim m_frmmain As FormMain
@@ -25,13 +25,13 @@ Public Class FormOlderThan
 
     Private Sub butOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butOK.Click
         blnOkPressed = True
-        Me.Hide()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub butCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butCancel.Click
 
         blnOkPressed = False
-        Me.Hide()
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     Private Sub HelpDlg()

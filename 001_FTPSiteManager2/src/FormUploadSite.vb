@@ -51,7 +51,7 @@ Public Class FormUploadSite
 
     Private Sub butCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butCancel.Click
         blnOkPressed = False
-        Me.Hide()
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
     Public Sub LoadPreviousDateTime()

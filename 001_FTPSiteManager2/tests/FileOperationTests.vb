@@ -191,7 +191,7 @@ Public Class FileOperationTests
             TestHost.OnDialog(Of FormOlderThan)(Sub(dialog)
                                                     dialog.dtDate.Value = #1/1/2010#
                                                     boxes = Steps.AnswerBoxes(form, DialogResult.Yes)
-                                                    dialog.butOK.PerformClick()
+                                                    Press(dialog, "Return")
                                                 End Sub)
             form.AdvandcedDelete.PerformClick()
             Assert.Equal({ResMan.GetString("ConfirmDeleteMultipleFiles")}, boxes)
@@ -236,6 +236,11 @@ Friend Module Steps
     Sub Activate(ByVal list As ListView, ByVal name As String)
         Choose(list, name)
         Invoke(list, "OnItemActivate", EventArgs.Empty)
+    End Sub
+
+    ''' <summary>Presses a key in the window through the X server, as the keyboard does.</summary>
+    Sub Press(ByVal window As Form, ByVal key As String)
+        Process.Start("xdotool", "search --sync --name ""^" & window.Text & "$"" windowfocus --sync key " & key).WaitForExit()
     End Sub
 
     ''' <summary>Types text into the list's open in-place edit box and presses Enter.</summary>

@@ -273,6 +273,10 @@ Public Class TransferTests
         Put(remote, "s2.bin", "server", #6/1/2019#)
         Dim onServer = Function(n As String) File.ReadAllText(Path.Combine(remote, n))
         Using form As FormMain = Open()
+            ' Escape sends nothing and gives the window back.
+            TestHost.OnDialog(Of FormUploadSite)(Sub(d) Press(d, "Escape"))
+            form.boutonUploadSite.PerformClick()
+            Assert.True(form.Enabled)
             UploadSite(form, Sub(d) d.radNewerFiles.Checked = True, Function() File.Exists(Path.Combine(remote, "sub/s3.bin")))
             Assert.Equal({"server", "local", "local"}, {onServer("s1.bin"), onServer("s2.bin"), onServer("sub/s3.bin")})
             Put(remote, "s2.bin", "server", #6/1/2019#)
