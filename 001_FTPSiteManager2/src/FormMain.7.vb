@@ -101,11 +101,12 @@ Partial Public Class FormMain
     End Sub
 
     ''' <summary>
-    ''' Downloads the server selection into the current local folder; with newerOnly, local copies
-    ''' newer than the server's are kept without asking. Returns False when nothing ran.
+    ''' Downloads the given server items (by default the server selection) into the current local
+    ''' folder; with newerOnly, local copies newer than the server's are kept without asking.
+    ''' Returns False when nothing ran.
     ''' </summary>
-    Private Function DownloadFilesWrapped(ByVal showMsgs As Boolean, Optional ByVal newerOnly As Boolean = False) As Task(Of Boolean)
-        Dim coll As Collection = GetServerSelection()
+    Private Function DownloadFilesWrapped(ByVal showMsgs As Boolean, Optional ByVal newerOnly As Boolean = False, Optional ByVal coll As Collection = Nothing) As Task(Of Boolean)
+        If coll Is Nothing Then coll = GetServerSelection()
         If coll.Count = 0 Then
             If showMsgs Then MsgBox(ResMan.GetString("OneOrMoreItemRequired"), MsgBoxStyle.Exclamation)
             Return Task.FromResult(False)
@@ -474,10 +475,24 @@ Partial Public Class FormMain
     End Sub
 
     ''' <summary>
-    ''' Downloads the selected server items, keeping the local files that are newer.
+    ''' Downloads the server items named like the selected local items, replacing only the local
+    ''' files older than the server ones.
     ''' </summary>
     Private Function UpdateLocalFiles() As Task
-        Return DownloadFilesWrapped(True, True)
+        Dim coll As New Collection
+        For Each li As ListViewItem In listLocal.SelectedItems
+            For Each lvi As ListViewItem In listServer.Items
+                If lvi.Text = li.Text AndAlso lvi.Tag IsNot Nothing Then
+                    ' Named relative to the current remote folder, as GetServerSelection gives it.
+                    Dim entry As DirEntry = CType(lvi.Tag, DirEntry)
+                    entry.filename = lvi.Text
+                    entry.fullpath = lvi.Text
+                    coll.Add(entry)
+                    Exit For
+                End If
+            Next
+        Next
+        Return DownloadFilesWrapped(True, True, coll)
     End Function
 
     ''' <summary>

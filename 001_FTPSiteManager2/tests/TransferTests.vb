@@ -300,7 +300,9 @@ Public Class TransferTests
             Choose(form.listServer, "u1.bin", "u2.bin")
             Run(Sub() form.UpdateServerFilesButton.PerformClick(), Function() File.ReadAllText(Path.Combine(remote, "u2.bin")) = "local")
             Assert.Equal("server", File.ReadAllText(Path.Combine(remote, "u1.bin")))
-            Choose(form.listServer, "u1.bin", "u2.bin")
+            ' The local selection, which brings up the Local tab and its button.
+            Choose(form.listLocal, "u1.bin", "u2.bin")
+            Assert.Same(form.RibbonTabPage1, form.RibbonFile.CurrentTabPage)
             Run(Sub() form.UpdateLocalFilesButton.PerformClick(), Function() File.ReadAllText(Path.Combine(local, "u1.bin")) = "server")
             Assert.Equal("local", File.ReadAllText(Path.Combine(local, "u2.bin")))
         End Using
