@@ -597,13 +597,15 @@ Partial Public Class FormMain
         ' Each new action starts with the abort flag cleared.
         m_abortBatch = False
 
-        ' A server entry is first brought into the Internet cache folder under its own name. It is
-        ' queued as the only entry for StartExecute, and that cached copy is what gets opened.
+        ' A server entry is first brought into the Internet cache folder (the temporary folder
+        ' where the system has none) under its own name. It is queued as the only entry for
+        ' StartExecute, and that cached copy is what gets opened.
         If Not local Then
 
             ClearTransferData()
 
             tmpval = Environment.GetFolderPath(Environment.SpecialFolder.InternetCache)
+            If tmpval = "" Then tmpval = Path.GetTempPath().TrimEnd(Path.DirectorySeparatorChar)
             cachedPathname = tmpval & "\" & de.filename
             de.fullpath = cachedPathname
             colFilestoTransfer.Clear()

@@ -322,6 +322,7 @@ Public Class TransferTests
                 Choose(form.listServer, name & ".txt")
                 Run(Sub() Steps.Invoke(form.listServer, "OnItemActivate", EventArgs.Empty), Function() File.Exists(opened))
                 Dim target As String = File.ReadAllText(opened)
+                Assert.Equal(Path.Combine(Path.GetTempPath(), name & ".txt"), target)
                 Assert.Equal("remote text", File.ReadAllText(target))
                 File.Delete(target)
                 ' The transfer is over: the other transfer buttons take the selection again.
