@@ -449,7 +449,14 @@ Partial Public Class FormMain
 
         If form.blnOkPressed Then
             lvitem.Text = ftpConn.entryName
+            ' g_connections is keyed by entryName: the entry takes its new name as key, in its
+            ' place.
+            Dim index As Integer = 1
+            Do Until g_connections(index) Is ftpConn : index += 1 : Loop
+            g_connections.Remove(index)
+            If index > g_connections.Count Then g_connections.Add(ftpConn, ftpConn.entryName) Else g_connections.Add(ftpConn, ftpConn.entryName, index)
             SaveConnections()
+            If form.blnConnectPressed Then Me.EstablishConnection(ftpConn, True)
         End If
 
         form.Dispose()

@@ -61,23 +61,29 @@ Public Class WindowJobTests
     End Sub
 
     <Fact>
-    Public Sub EditConnection_Properties_SavedAndListedAfterRestart()
+    Public Sub EditConnection_Properties_SavedConnectedAndListedAfterRestart_OldNameFree()
         host.SaveConnection("WJ edit")
+        Directory.CreateDirectory(Path.Combine(host.ServerRoot, "wj-www"))
         Using form As FormMain = host.OpenMain()
             Pick(form.listServer, "WJ edit")
             TestHost.OnDialog(Of FormConnection2)(Sub(d)
                                                       Assert.Equal("127.0.0.1", d.txtHost.Text)
                                                       d.txtEntryName.Text = "WJ edited"
-                                                      d.txtRemoteDir.Text = "/www"
-                                                      d.butOK.PerformClick()
+                                                      d.txtRemoteDir.Text = "/wj-www"
+                                                      d.butConnect.PerformClick()
                                                   End Sub)
             form.boutonProperties.PerformClick()
+            Assert.Equal("/wj-www", form.cboRemoteDir.Text)
+            form.boutonDisconnect.PerformClick()
             Assert.Contains("WJ edited", Names(form.listServer))
+            ' The old name is free for a new site.
+            TestHost.OnDialog(Of FormConnection2)(Sub(d) Fill(d, "WJ edit", host.Port.ToString()).butOK.PerformClick())
+            form.boutonAdd.PerformClick()
         End Using
         Using form As FormMain = host.OpenMain()
             Assert.Contains("WJ edited", Names(form.listServer))
-            Assert.DoesNotContain("WJ edit", Names(form.listServer))
-            Assert.Equal("/www", CType(g_connections("WJ edited"), FtpConnection).remoteDir)
+            Assert.Single(Names(form.listServer), "WJ edit")
+            Assert.Equal("/wj-www", CType(g_connections("WJ edited"), FtpConnection).remoteDir)
         End Using
     End Sub
 
