@@ -273,6 +273,10 @@ Public Class TransferTests
         Put(remote, "s2.bin", "server", #6/1/2019#)
         Dim onServer = Function(n As String) File.ReadAllText(Path.Combine(remote, n))
         Using form As FormMain = Open()
+            ' Escape sends nothing and gives the window back.
+            TestHost.OnDialog(Of FormUploadSite)(Sub(d) Press(d, "Escape"))
+            form.boutonUploadSite.PerformClick()
+            Assert.True(form.Enabled)
             UploadSite(form, Sub(d) d.radNewerFiles.Checked = True, Function() File.Exists(Path.Combine(remote, "sub/s3.bin")))
             Assert.Equal({"server", "local", "local"}, {onServer("s1.bin"), onServer("s2.bin"), onServer("sub/s3.bin")})
             Put(remote, "s2.bin", "server", #6/1/2019#)
@@ -296,7 +300,9 @@ Public Class TransferTests
             Choose(form.listServer, "u1.bin", "u2.bin")
             Run(Sub() form.UpdateServerFilesButton.PerformClick(), Function() File.ReadAllText(Path.Combine(remote, "u2.bin")) = "local")
             Assert.Equal("server", File.ReadAllText(Path.Combine(remote, "u1.bin")))
-            Choose(form.listServer, "u1.bin", "u2.bin")
+            ' The local selection, which brings up the Local tab and its button.
+            Choose(form.listLocal, "u1.bin", "u2.bin")
+            Assert.Same(form.RibbonTabPage1, form.RibbonFile.CurrentTabPage)
             Run(Sub() form.UpdateLocalFilesButton.PerformClick(), Function() File.ReadAllText(Path.Combine(local, "u1.bin")) = "server")
             Assert.Equal("local", File.ReadAllText(Path.Combine(local, "u2.bin")))
         End Using
@@ -316,6 +322,7 @@ Public Class TransferTests
                 Choose(form.listServer, name & ".txt")
                 Run(Sub() Steps.Invoke(form.listServer, "OnItemActivate", EventArgs.Empty), Function() File.Exists(opened))
                 Dim target As String = File.ReadAllText(opened)
+                Assert.Equal(Path.Combine(Path.GetTempPath(), name & ".txt"), target)
                 Assert.Equal("remote text", File.ReadAllText(target))
                 File.Delete(target)
                 ' The transfer is over: the other transfer buttons take the selection again.
