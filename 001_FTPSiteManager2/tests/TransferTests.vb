@@ -31,9 +31,15 @@ Public Class TransferTests
         If stamp <> Nothing Then File.SetLastWriteTime(full, stamp)
     End Sub
 
-    ''' <summary>The window on the local folder, connected to the server folder.</summary>
-    Private Function Open() As FormMain
-        host.SaveConnection(name).remoteDir = "/" & name
+    ''' <summary>
+    ''' The window on the local folder, connected to the server folder; in active mode (passive 0)
+    ''' when asked, as the connection dialog leaves a new site.
+    ''' </summary>
+    Private Function Open(Optional ByVal passiveMode As Integer = 1) As FormMain
+        With host.SaveConnection(name)
+            .remoteDir = "/" & name
+            .passiveMode = passiveMode
+        End With
         SaveConnections()
         Dim form As FormMain = host.OpenMain()
         window = form
@@ -101,7 +107,7 @@ Public Class TransferTests
         For Each n As String In {"c.bin", "d.bin", "e.bin"}
             Put(local, n, n)
         Next
-        Using form As FormMain = Open()
+        Using form As FormMain = Open(0)
             ' The first window is kept open (close when done off) until the user clicks Close.
             Choose(form.listLocal, "a.bin", "dir")
             TestHost.OnDialog(Of FormProgress)(Sub(p)
@@ -133,7 +139,7 @@ Public Class TransferTests
         For Each n As String In {"c.bin", "d.bin", "e.bin"}
             Put(remote, n, n)
         Next
-        Using form As FormMain = Open()
+        Using form As FormMain = Open(0)
             Choose(form.listServer, "a.bin", "dir")
             Run(Sub() Click(form.butDownloadXP), Function() File.Exists(Path.Combine(local, "dir/sub/b.bin")))
             Assert.Equal("beta", File.ReadAllText(Path.Combine(local, "dir/sub/b.bin")))
