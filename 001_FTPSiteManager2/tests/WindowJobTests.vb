@@ -170,12 +170,17 @@ Public Class WindowJobTests
         Try
             host.SaveConnection("WJ drop").port = port : SaveConnections()
             Using form As FormMain = host.OpenMain()
+                g_ftpConfig.nbTransferString = "10"
                 Connect(form, "WJ drop")
                 Assert.Contains("gone.txt", Names(form.listServer))
+                TestHost.WaitFor(Function() Sessions(port) = 10 AndAlso Not form.multiXceed.IsBusy)
                 server.Kill() : server.WaitForExit()
                 Dim notice As Func(Of String) = TestHost.AnswerMessageBox(DialogResult.OK)
+                Dim clock As Stopwatch = Stopwatch.StartNew()
                 form.contextualBoutonRefreshServer.PerformClick()
                 TestHost.WaitFor(Function() notice() IsNot Nothing)
+                ' No pooled client waits out its time-out (15 s) for a reply from the closed link.
+                Assert.InRange(clock.Elapsed.TotalSeconds, 0, 10)
                 Assert.Contains(ResMan.GetString("ConnectionLost"), notice())
                 Assert.False(form.multiXceed.IsConnected)
                 Assert.Contains("WJ drop", Names(form.listServer))

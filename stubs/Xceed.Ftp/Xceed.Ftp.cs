@@ -6,6 +6,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Net;
 using System.Net.Sockets;
+using System.Reflection;
 using System.Text.RegularExpressions;
 using FluentFTP.Helpers;
 using F = FluentFTP;
@@ -98,6 +99,8 @@ namespace Xceed.Ftp
     public class FtpClient
     {
         static readonly Regex ReplyLine = new Regex(@"^(?:Response|Stale):\s+(\d{3}) ");
+        // FluentFTP keeps the control socket to itself.
+        static readonly PropertyInfo SocketOf = typeof(F.FtpSocketStream).GetProperty("Socket", BindingFlags.NonPublic | BindingFlags.Instance);
 
         F.FtpClient link;
         string host;
@@ -175,7 +178,7 @@ namespace Xceed.Ftp
         public void Disconnect()
         {
             if (link == null) return;
-            try { if (link.IsConnected) link.Disconnect(); }
+            try { if (link.IsConnected && !Closed(link)) link.Disconnect(); }
             finally { Drop(); }
         }
 
@@ -280,6 +283,11 @@ namespace Xceed.Ftp
             try
             {
                 if (link != null) Configure();
+                if (loggedIn && Closed(link))
+                {
+                    Drop();
+                    throw new FtpException("The server closed the connection.");
+                }
                 return operation();
             }
             catch (Exception e) when (!(e is FtpException))
@@ -299,6 +307,14 @@ namespace Xceed.Ftp
             }
         }
 
+        // The server has closed the link and left no reply unread: FluentFTP would send the next
+        // command (QUIT too) and wait out the time-out for a reply that cannot come.
+        static bool Closed(F.FtpClient link)
+        {
+            var socket = link.IsConnected ? (Socket)SocketOf.GetValue(((F.IInternalFtpClient)link).GetBaseStream()) : null;
+            return socket != null && socket.Poll(0, SelectMode.SelectRead) && socket.Available == 0;
+        }
+
         static bool Find(Exception e, Func<Exception, bool> test)
         {
             for (; e != null; e = e.InnerException) if (test(e)) return true;
@@ -309,6 +325,7 @@ namespace Xceed.Ftp
         {
             var old = link;
             link = null;
+            if (old != null && Closed(old)) old.Config.DisconnectWithQuit = false;
             old?.Dispose();
             if (loggedIn)
             {
