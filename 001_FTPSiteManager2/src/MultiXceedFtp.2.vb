@@ -152,7 +152,9 @@ Partial Public Class MultiXceedFtp
             For i As Integer = 1 To 9
                 If Not _connected Then Exit For
                 If i < n Then
-                    If Not connected(i) AndAlso Not (Await Connect(i)) Then Exit For
+                    ' During a transfer a dropped slot may still be held by its caller, whose own
+                    ' Release would follow Connect's: it waits for a pass after the transfer.
+                    If Not connected(i) AndAlso Not _frmMain.TransferInProgress AndAlso Not (Await Connect(i)) Then Exit For
                 ElseIf connected(i) Then
                     Disconnect(i)
                 End If

@@ -16,14 +16,14 @@ Public Class TestHost
     Public Const Password As String = "s3cret"
     Public ReadOnly ServerRoot As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "fsm2-ftp-" & Guid.NewGuid().ToString("N"))).FullName
     Public ReadOnly Port As Integer
-    Private ReadOnly server As Process
+    Public ReadOnly Server As Process
 
     Public Sub New()
         LMFTPUtilWRP.CLMLicence.TestLicensed = True
         Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders").SetValue("Common Desktop", Path.Combine(Path.GetTempPath(), "fsm2-common-desktop"))
         Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "fsm2-common-desktop"))
         SaveSetting("DALSATIX FTP Site Manager", "Config", "CloseWhenDone", "1")
-        server = StartServer(ServerRoot, Port)
+        Server = StartServer(ServerRoot, Port)
     End Sub
 
     ''' <summary>The full path of a file of the repository, found above the test's folder.</summary>
@@ -120,6 +120,6 @@ Public Class TestHost
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        server.Kill() : server.Dispose()
+        Server.Kill() : Server.Dispose()
     End Sub
 End Class

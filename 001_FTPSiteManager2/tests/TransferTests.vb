@@ -243,6 +243,33 @@ Public Class TransferTests
     End Sub
 
     <Fact>
+    Public Sub TimeoutInBatch_ReconnectPassWhileErrorShows_ProgressWindowCloses()
+        Put(local, "t.bin", "t")
+        Using form As FormMain = Open()
+            Dim pool() As Boolean = GetType(MultiXceedFtp).GetField("connected", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form.multiXceed)
+            TestHost.WaitFor(Function() pool(1) AndAlso Not form.multiXceed.IsBusy)
+            ' The stopped server lets the second client's folder change time out; while the error
+            ' shows, the server runs again and the pool's reconnect pass (EndlessLoop's) runs.
+            Dim signal = Sub(name As String) Process.Start("kill", "-" & name & " " & host.Server.Id).WaitForExit()
+            Dim box As Func(Of String) = Nothing
+            TestHost.OnDialog(Of Form)("MessageBoxForm", Sub()
+                                                             signal("CONT")
+                                                             Dim pass As Task = Task.Run(Function() form.multiXceed.LaunchChangeNbQueue())
+                                                             Later(Function() pass.IsCompleted, Sub() box = TestHost.AnswerMessageBox(DialogResult.OK))
+                                                         End Sub)
+            signal("STOP")
+            Try
+                Choose(form.listLocal, "t.bin")
+                Run(Sub() Click(form.butUploadXP), Function() box IsNot Nothing AndAlso box() IsNot Nothing AndAlso Not form.TransferInProgress)
+            Finally
+                signal("CONT")
+            End Try
+            Assert.Contains("Timed out", box())
+            Assert.False(Progress(form).Visible)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FailedItem_LandsInTheTransferLogWithItsReason()
         Put(local, "clash.bin", "x")
         Directory.CreateDirectory(Path.Combine(remote, "clash.bin"))
