@@ -31,9 +31,15 @@ Public Class TransferTests
         If stamp <> Nothing Then File.SetLastWriteTime(full, stamp)
     End Sub
 
-    ''' <summary>The window on the local folder, connected to the server folder.</summary>
-    Private Function Open() As FormMain
-        host.SaveConnection(name).remoteDir = "/" & name
+    ''' <summary>
+    ''' The window on the local folder, connected to the server folder; in active mode (passive 0)
+    ''' when asked, as the connection dialog leaves a new site.
+    ''' </summary>
+    Private Function Open(Optional ByVal passiveMode As Integer = 1) As FormMain
+        With host.SaveConnection(name)
+            .remoteDir = "/" & name
+            .passiveMode = passiveMode
+        End With
         SaveConnections()
         Dim form As FormMain = host.OpenMain()
         window = form
@@ -101,7 +107,7 @@ Public Class TransferTests
         For Each n As String In {"c.bin", "d.bin", "e.bin"}
             Put(local, n, n)
         Next
-        Using form As FormMain = Open()
+        Using form As FormMain = Open(0)
             ' The first window is kept open (close when done off) until the user clicks Close.
             Choose(form.listLocal, "a.bin", "dir")
             TestHost.OnDialog(Of FormProgress)(Sub(p)
@@ -133,7 +139,7 @@ Public Class TransferTests
         For Each n As String In {"c.bin", "d.bin", "e.bin"}
             Put(remote, n, n)
         Next
-        Using form As FormMain = Open()
+        Using form As FormMain = Open(0)
             Choose(form.listServer, "a.bin", "dir")
             Run(Sub() Click(form.butDownloadXP), Function() File.Exists(Path.Combine(local, "dir/sub/b.bin")))
             Assert.Equal("beta", File.ReadAllText(Path.Combine(local, "dir/sub/b.bin")))
@@ -233,6 +239,33 @@ Public Class TransferTests
                 Threading.Thread.Sleep(500)
                 Assert.InRange(New FileInfo(onServer).Length, 1, (1L << 30) - 1)
             Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TimeoutInBatch_ReconnectPassWhileErrorShows_ProgressWindowCloses()
+        Put(local, "t.bin", "t")
+        Using form As FormMain = Open()
+            Dim pool() As Boolean = GetType(MultiXceedFtp).GetField("connected", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form.multiXceed)
+            TestHost.WaitFor(Function() pool(1) AndAlso Not form.multiXceed.IsBusy)
+            ' The stopped server lets the second client's folder change time out; while the error
+            ' shows, the server runs again and the pool's reconnect pass (EndlessLoop's) runs.
+            Dim signal = Sub(name As String) Process.Start("kill", "-" & name & " " & host.Server.Id).WaitForExit()
+            Dim box As Func(Of String) = Nothing
+            TestHost.OnDialog(Of Form)("MessageBoxForm", Sub()
+                                                             signal("CONT")
+                                                             Dim pass As Task = Task.Run(Function() form.multiXceed.LaunchChangeNbQueue())
+                                                             Later(Function() pass.IsCompleted, Sub() box = TestHost.AnswerMessageBox(DialogResult.OK))
+                                                         End Sub)
+            signal("STOP")
+            Try
+                Choose(form.listLocal, "t.bin")
+                Run(Sub() Click(form.butUploadXP), Function() box IsNot Nothing AndAlso box() IsNot Nothing AndAlso Not form.TransferInProgress)
+            Finally
+                signal("CONT")
+            End Try
+            Assert.Contains("Timed out", box())
+            Assert.False(Progress(form).Visible)
         End Using
     End Sub
 
