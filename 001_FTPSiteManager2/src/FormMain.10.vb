@@ -408,6 +408,21 @@ Partial Public Class FormMain
             If CurrentlyConnected() Then RibbonFile.CurrentTabPage = RibbonTabPage1
         End If
     End Sub
+    ''' <summary>
+    ''' Mono starts a rename inside the click on a selected row, and a rename that BeforeLabelEdit
+    ''' refuses there ends the program: a row that it refuses takes no rename by click.
+    ''' </summary>
+    Private Sub lists_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles listLocal.MouseDown, listServer.MouseDown
+        Dim list As ListView = sender
+        Dim item As ListViewItem = list.GetItemAt(e.X, e.Y)
+        Dim args As New LabelEditEventArgs(If(item Is Nothing, -1, item.Index))
+        If item IsNot Nothing AndAlso list Is listLocal Then listLocal_BeforeLabelEdit(list, args)
+        If item IsNot Nothing AndAlso list Is listServer Then listServer_BeforeLabelEdit(list, args)
+        list.LabelEdit = Not args.CancelEdit
+    End Sub
+    Private Sub lists_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles listLocal.MouseUp, listServer.MouseUp
+        CType(sender, ListView).LabelEdit = True
+    End Sub
     Private Async Sub listServer_ItemActivate(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles listServer.ItemActivate
         Dim cancelMe As Boolean = False
         For Each item As ListViewItem In listServer.SelectedItems

@@ -50,6 +50,25 @@ Public Class FileOperationTests
         End Using
     End Sub
 
+    ' Clicks on a selected row start a rename, which a site at the server root and My Computer refuse.
+    <Fact>
+    Public Sub Rename_ClicksOnASelectedRowThatCannotBeRenamed_KeepTheWindow()
+        site = "FO fixed"
+        host.SaveConnection(site)
+        Using form As FormMain = host.OpenMain()
+            form.LmSystemCombo1.CurrentDir = "<DESKTOP>"
+            For Each row As Tuple(Of ListView, String) In {Tuple.Create(form.listServer, site), Tuple.Create(form.listLocal, "My Computer")}
+                Dim label As Drawing.Rectangle = row.Item1.Items.Cast(Of ListViewItem).First(Function(i) i.Text = row.Item2).GetBounds(ItemBoundsPortion.Label)
+                Dim point As Drawing.Point = row.Item1.PointToScreen(New Drawing.Point(label.X + 5, label.Y + label.Height \ 2))
+                For clicks As Integer = 1 To 3
+                    Process.Start("xdotool", "mousemove " & point.X & " " & point.Y & " click 1").WaitForExit()
+                    TestHost.Pump(700)
+                Next
+                Assert.Equal({row.Item2}, Steps.Names(row.Item1).Where(Function(n) row.Item1.SelectedItems.Cast(Of ListViewItem).Any(Function(i) i.Text = n)))
+            Next
+        End Using
+    End Sub
+
     <Fact>
     Public Sub Local_Delete_FilesAndFoldersOnlyAfterYes()
         Dim dir As String = NewFolder("f.txt", "keep.txt", "sub/", "sub/inner/", "sub/inner/x.txt")
