@@ -279,12 +279,16 @@ Partial Public Class FormMain
     Private _synchPaired As Boolean = False
     ''' <summary>
     ''' While the sides are paired, a folder (or "..") entered on one side is entered on the other
-    ''' too, through that list's own row of the same name, when it has one. The other side does not
-    ''' follow back.
+    ''' too, through that list's own row of the same name. When it has none, the pairing ends and the
+    ''' toggle is released. The other side does not follow back.
     ''' </summary>
     Private Sub SynchBrowse(ByVal other As ListView, ByVal name As String)
         Dim row As ListViewItem = other.Items.Cast(Of ListViewItem).FirstOrDefault(Function(i) i.Text = name AndAlso (i.Tag Is Nothing OrElse CType(i.Tag, DirEntry).dType = DirEntryType.DET_DIRECTORY))
-        If Not _synchPaired OrElse row Is Nothing Then Return
+        If Not _synchPaired Then Return
+        If row Is Nothing Then
+            butToggleSynchBrowsing.Pressed = False
+            Return
+        End If
         _synchPaired = False
         If other Is listServer Then listServer_ItemActivate_worker(row) Else listLocal_ItemActivate_worker(row)
         _synchPaired = butToggleSynchBrowsing.Pressed

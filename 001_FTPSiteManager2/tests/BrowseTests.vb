@@ -30,9 +30,10 @@ Public Class BrowseTests
     End Sub
 
     <Fact>
-    Public Sub SynchronizedBrowsing_EntersTheSameFolderOnBothSides_UntilTurnedOff()
+    Public Sub SynchronizedBrowsing_EntersTheSameFolderOnBothSides_UntilTurnedOffOrAFolderIsMissing()
         Directory.CreateDirectory(Path.Combine(host.ServerRoot, "common/inner"))
-        Dim root As String = NewFolder("common/inner/", "common/inner/here.txt")
+        Directory.CreateDirectory(Path.Combine(host.ServerRoot, "remoteonly"))
+        Dim root As String = NewFolder("common/inner/", "common/inner/here.txt", "common/localonly/")
         host.SaveConnection("BT synch")
         Using form As FormMain = host.OpenMain()
             form.LmSystemCombo1.CurrentDir = root
@@ -48,6 +49,19 @@ Public Class BrowseTests
             Assert.Equal("/common", form.cboRemoteDir.Text)
             Steps.Activate(form.listServer, "..")
             Assert.Contains("common", Names(form.listLocal))
+            ' A folder only one side has ends the pairing: ".." then moves that side alone.
+            Steps.Activate(form.listServer, "remoteonly")
+            Assert.False(form.butToggleSynchBrowsing.Pressed)
+            Steps.Activate(form.listServer, "..")
+            Assert.Contains("common", Names(form.listLocal))
+            form.butToggleSynchBrowsing.PerformClick()
+            Steps.Activate(form.listLocal, "common")
+            Steps.Activate(form.listLocal, "localonly")
+            Assert.False(form.butToggleSynchBrowsing.Pressed)
+            Steps.Activate(form.listLocal, "..")
+            Assert.Equal("/common", form.cboRemoteDir.Text)
+            Steps.Activate(form.listLocal, "..")
+            form.butToggleSynchBrowsing.PerformClick()
             form.butToggleSynchBrowsing.PerformClick()
             Steps.Activate(form.listLocal, "common")
             Assert.Equal("/", form.cboRemoteDir.Text)

@@ -79,7 +79,8 @@ namespace Elegant.Ui
             set { Command.Bind(this, commandName, value); commandName = value; }
         }
 
-        protected virtual bool Highlighted => hot;
+        // A mouse-leave lost to a modal box leaves hot set; the pointer's place decides.
+        protected virtual bool Highlighted => hot && ClientRectangle.Contains(PointToClient(MousePosition));
 
         Image Picture(out int side)
         {
