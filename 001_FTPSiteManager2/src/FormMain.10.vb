@@ -283,8 +283,8 @@ Partial Public Class FormMain
     ''' toggle is released. The other side does not follow back.
     ''' </summary>
     Private Sub SynchBrowse(ByVal other As ListView, ByVal name As String)
-        Dim row As ListViewItem = other.Items.Cast(Of ListViewItem).FirstOrDefault(Function(i) i.Text = name AndAlso (i.Tag Is Nothing OrElse CType(i.Tag, DirEntry).dType = DirEntryType.DET_DIRECTORY))
         If Not _synchPaired Then Return
+        Dim row As ListViewItem = other.Items.Cast(Of ListViewItem).FirstOrDefault(Function(i) i.Text = name AndAlso (i.Tag Is Nothing OrElse CType(i.Tag, DirEntry).dType = DirEntryType.DET_DIRECTORY))
         If row Is Nothing Then
             butToggleSynchBrowsing.Pressed = False
             Return
