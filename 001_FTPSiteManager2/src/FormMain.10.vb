@@ -50,8 +50,10 @@ Partial Public Class FormMain
             gpath = New System.Drawing.Drawing2D.GraphicsPath
             ' The path stops at 254 so the 1 px outline stays inside the 255 px bitmap.
             AddRoundRect(gpath, 0, 0, 254, 254, 15)
-            g1.FillPath(New System.Drawing.SolidBrush(Color.FromArgb(239, 246, 253)), gpath)
-            g1.DrawPath(New Pen(Color.FromArgb(139, 160, 188)), gpath)
+            Dim brush As New System.Drawing.SolidBrush(Color.FromArgb(239, 246, 253))
+            Dim pen As New Pen(Color.FromArgb(139, 160, 188))
+            g1.FillPath(brush, gpath)
+            g1.DrawPath(pen, gpath)
 
 
 
@@ -61,6 +63,7 @@ Partial Public Class FormMain
                 g1.DrawImage(bmp, r1.X + 10, r1.Y + 10, r1.Width, r1.Height)
             Catch
             End Try
+            bmp.Dispose() : g1.Dispose() : gpath.Dispose() : brush.Dispose() : pen.Dispose()
 
             Me.ImageListRecent.Images.Add(bmp2)
 
@@ -99,14 +102,17 @@ Partial Public Class FormMain
             Dim gpath As System.Drawing.Drawing2D.GraphicsPath
             gpath = New System.Drawing.Drawing2D.GraphicsPath
             AddRoundRect(gpath, 0, 0, 254, 254, 15)
-            g1.FillPath(New System.Drawing.SolidBrush(Color.FromArgb(239, 246, 253)), gpath)
-            g1.DrawPath(New Pen(Color.FromArgb(139, 160, 188)), gpath)
+            Dim brush As New System.Drawing.SolidBrush(Color.FromArgb(239, 246, 253))
+            Dim pen As New Pen(Color.FromArgb(139, 160, 188))
+            g1.FillPath(brush, gpath)
+            g1.DrawPath(pen, gpath)
 
 
             Try
                 g1.DrawImage(bmp, r1.X + 10, r1.Y + 10, r1.Width, r1.Height)
             Catch
             End Try
+            bmp.Dispose() : g1.Dispose() : gpath.Dispose() : brush.Dispose() : pen.Dispose()
 
             Me.ImageListRecent.Images.Add(bmp2)
 
@@ -172,7 +178,7 @@ Partial Public Class FormMain
             Return ""
         End If
         ' A page path starting with ".\" is relative to the project file's folder.
-        pagename = pagename.Replace(".\", dirName + "\")
+        If pagename.StartsWith(".\") Then pagename = dirName + "\" + pagename.Substring(2)
         prjFile = New System.IO.FileInfo(pagename)
         pagename = Mid(prjFile.Name, 1, Len(prjFile.Name) - Len(prjFile.Extension))
         Dim thumbnail As String
@@ -236,6 +242,7 @@ Partial Public Class FormMain
                 End While
                 str.Close()
             Catch ex As System.Exception
+                str.Close()
                 Return ""
             End Try
             Return ""
@@ -250,6 +257,7 @@ Partial Public Class FormMain
                 End While
                 str.Close()
             Catch ex As System.Exception
+                str.Close()
                 Return ""
             End Try
             Return ""
@@ -519,7 +527,7 @@ Partial Public Class FormMain
     Public Function DeleteFailure(ByVal fileName As String) As Integer
         If multiXceed.Aborted Then Return 0
 
-        Dim rep As Integer = MsgBox(ResMan.GetString("remoteDeleteFailure") & " " & fileName, MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.Critical + MsgBoxStyle.Question)
+        Dim rep As Integer = MsgBox(ResMan.GetString("remoteDeleteFailure") & " " & fileName, MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.Critical)
         Return rep
     End Function
     Public Sub Disconnected()

@@ -95,8 +95,10 @@ Partial Public Class FormMain
             Dim p As Drawing2D.GraphicsPath = New Drawing2D.GraphicsPath()
 
             AddRoundRect(p, 0, 0, 254, 254, 15)
-            g.FillPath(New SolidBrush(Drawing.Color.FromArgb(239, 246, 253)), p)
-            g.DrawPath(New Pen(Drawing.Color.FromArgb(139, 160, 188)), p)
+            Dim brush As New SolidBrush(Drawing.Color.FromArgb(239, 246, 253))
+            Dim pen As New Pen(Drawing.Color.FromArgb(139, 160, 188))
+            g.FillPath(brush, p)
+            g.DrawPath(pen, p)
 
             ' A failed draw still adds the tile with only its rounded background, so the project
             ' stays listed.
@@ -104,6 +106,7 @@ Partial Public Class FormMain
                 g.DrawImage(img, rect.X + 10, rect.Y + 10, rect.Width, rect.Height)
             Catch
             End Try
+            img.Dispose() : g.Dispose() : p.Dispose() : brush.Dispose() : pen.Dispose()
 
             ' The image is added before the item, so Count - 1 is this tile's index. The image
             ' list and the items stay one-to-one.

@@ -104,8 +104,8 @@ Partial Public Class FormMain
         Elegant.Ui.RibbonLicenser.LicenseKey = "YOUR-ELEGANT-UI-LICENSE-KEY"
 
         'Mise à jour de la langue
+        Dim fichier As Integer = FreeFile()
         Try
-            Dim fichier As Integer = FreeFile()
             Dim ligneFichier As String
             FileOpen(fichier, Application.StartupPath & "\FTPSiteManager2.INI", OpenMode.Input, OpenAccess.Read, OpenShare.Shared)
             ligneFichier = ""
@@ -115,6 +115,8 @@ Partial Public Class FormMain
             Input(fichier, ligneFichier)
             m_lang = Mid(ligneFichier, 6)
         Catch
+        Finally
+            FileClose(fichier)
         End Try
         ' The name must be a valid culture name; CultureInfo throws on an unknown one.
         m_cultureInfo = New CultureInfo(m_lang)

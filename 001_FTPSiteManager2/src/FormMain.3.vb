@@ -27,6 +27,7 @@ Partial Public Class FormMain
                                 ("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", False)
                 ' Paths must end with "\" because file names are appended to them directly.
                 Dim myAllUserDesktop As String = subKey.GetValue("Common Desktop") + "\"
+                subKey.Close()
                 GetLocalFiles(colFiles, myAllUserDesktop, True)
             Catch
                 ' unable to determine all users desktop folder - skip it
@@ -107,6 +108,7 @@ Partial Public Class FormMain
 
         'then look for the value in the entry
         Dim val As String = CType(entry.GetValue(Nothing), String)
+        entry.Close()
         If val = Nothing Then
             tmpStr = ResMan.GetString("UnknownExtension")
             tmpStr = tmpStr.Replace("ZZZ", UCase$(ext.Substring(1)))
@@ -119,7 +121,9 @@ Partial Public Class FormMain
         If nextEntry Is Nothing Then Return Nothing
 
         'then try to get the strValue
-        Return CType(nextEntry.GetValue(Nothing), String)
+        Using nextEntry
+            Return CType(nextEntry.GetValue(Nothing), String)
+        End Using
     End Function
 
     ''' <summary>
@@ -265,7 +269,7 @@ Partial Public Class FormMain
         Dim FI As FileInfo
         FI = New FileInfo(de.fullpath)
 
-        If FI.Extension = ".lnk" Then
+        If LCase(FI.Extension) = ".lnk" Then
             ' Now de is a link
             Dim linkTarget As String = ""
             m_util.LnkResolve(Me.Handle, de.fullpath, linkTarget)
@@ -332,7 +336,8 @@ Partial Public Class FormMain
     Private Sub LmSystemCombo1_SelectionChanging(ByVal newSelection As String, ByRef cancel As Boolean) _
     Handles LmSystemCombo1.SelectionChanging
         ' The folder being left is pushed for going back, except when this change is itself a
-        ' going-back step; _backed is consumed once.
+        ' going-back step; _backed is consumed once. A cancelled change takes its push back.
+        Dim pushed As Boolean = Not _backed
         If Not _backed Then
             _lastFolder.Push(LmSystemCombo1.CurrentDir)
         Else
@@ -352,6 +357,7 @@ Partial Public Class FormMain
                 Catch
                     MsgBox(driveLetter & ":\ " & ResMan.GetString("DriveNotReady") & vbCrLf & vbCrLf & ResMan.GetString("RemovableMedia") & vbCrLf & ResMan.GetString("NetworkDrive"), MsgBoxStyle.Exclamation, "")
                     cancel = True
+                    If pushed Then _lastFolder.Pop()
                     Exit Sub
                 End Try
         End Select
@@ -363,6 +369,7 @@ Partial Public Class FormMain
         Catch
             MsgBox(ResMan.GetString("ChrDirFailed"), MsgBoxStyle.Exclamation, "")
             cancel = True
+            If pushed Then _lastFolder.Pop()
         End Try
     End Sub
 

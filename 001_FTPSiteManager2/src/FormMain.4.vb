@@ -614,7 +614,7 @@ Partial Public Class FormMain
                 CheckControlContext()
             End If
         End Try
-        Return True
+        Return success
 
     End Function
 

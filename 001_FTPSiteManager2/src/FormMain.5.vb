@@ -524,7 +524,13 @@ Partial Public Class FormMain
             Select Case de.dType
                 Case DirEntryType.DET_FILE
                     Dim fileinfo As New FileInfo(de.fullpath)
-                    fileinfo.Delete()
+                    ' A file that cannot be deleted is reported and left in place, and the loop
+                    ' goes on.
+                    Try
+                        fileinfo.Delete()
+                    Catch ex As Exception
+                        MsgBox(ResMan.GetString("ExceptionMsg") & vbCrLf & ex.Message, MsgBoxStyle.Exclamation)
+                    End Try
                 Case DirEntryType.DET_DIRECTORY
                     Dim colDirContents As New Microsoft.VisualBasic.Collection
                     relativeLocalPath = de.filename
@@ -541,8 +547,12 @@ Partial Public Class FormMain
                                 MsgBox(ResMan.GetString("deldirhiddenfile"), MsgBoxStyle.Exclamation)
                             End Try
                         Else
-                            Dim fileinfo As New FileInfo(deLocal.fullpath)
-                            fileinfo.Delete()
+                            ' A file that stays makes its folder's RmDir fail, which is reported.
+                            Try
+                                Dim fileinfo As New FileInfo(deLocal.fullpath)
+                                fileinfo.Delete()
+                            Catch
+                            End Try
                         End If
                     Next
                     Try
@@ -607,6 +617,9 @@ Partial Public Class FormMain
             tmpval = Environment.GetFolderPath(Environment.SpecialFolder.InternetCache)
             If tmpval = "" Then tmpval = Path.GetTempPath().TrimEnd(Path.DirectorySeparatorChar)
             cachedPathname = tmpval & "\" & de.filename
+            ' A name that resolves outside the cache folder, such as "..\x", is neither fetched nor
+            ' opened.
+            If Not Path.GetFullPath(cachedPathname).StartsWith(Path.GetFullPath(tmpval & "\"), StringComparison.OrdinalIgnoreCase) Then Exit Sub
             de.fullpath = cachedPathname
             colFilestoTransfer.Clear()
             colFilestoTransfer.Add(de)

@@ -154,14 +154,19 @@ Partial Public Class FormMain
     End Sub
 
     Private Sub CheckControlContext()
+        ' The check updates the window's controls, so a call from a worker thread runs it on the
+        ' UI thread.
+        If Me.InvokeRequired Then
+            Me.Invoke(New MethodInvoker(AddressOf CheckControlContext))
+            Return
+        End If
         ' This only fires when a connection object exists but CurrentlyConnected reports false.
         If ((Not m_currentCon Is Nothing) AndAlso (Not CurrentlyConnected())) Then
             ' If connected, but the tcp socket has been disconnected, 
             ' like when the server side closes the connection, update the state
             ' of the app 
             If Me.InvokeRequired Then
-                ' This check can run off the UI thread, so the message box is marshalled through
-                ' Invoke.
+                ' Calls from other threads are marshalled above, so this branch is not taken.
                 Me.Invoke(New MsgDisconnectedDelegate(AddressOf MsgBoxDisconnected))
             Else
                 MsgBoxDisconnected()
@@ -456,7 +461,7 @@ Partial Public Class FormMain
                 Else
                     contextualBoutonRenameLocal.Enabled = False
                     contextualBoutonDeleteLocal.Enabled = True
-                    contextualBoutonExecuteLocal.Enabled = True
+                    contextualBoutonExecuteLocal.Enabled = False
                 End If
 
             End If

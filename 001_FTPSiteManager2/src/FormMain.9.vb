@@ -39,7 +39,7 @@ Partial Public Class FormMain
                 confirmDeletion = ResMan.GetString("ConfirmDeleteMultipleFiles")
             End If
             iResult = MsgBox(confirmDeletion, MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "")
-            If iResult <> MsgBoxResult.Yes Then Exit Sub
+            If iResult <> MsgBoxResult.Yes Then olderThan1.Dispose() : Exit Sub
             ' The cutoff is one "yyyy-MM-dd HH:mm:ss" string, built from the date picker's date
             ' part and the time picker's time part.
             DeleteRemoteFiles(Format$(olderThan1.dtDate.Value, "yyyy-MM-dd") & " " & Format$(olderThan1.dtTime.Value, "HH:mm:ss"))
@@ -182,6 +182,7 @@ Partial Public Class FormMain
         aboutForm.m_Version = Application.ProductVersion
         aboutForm.m_ServicePack = "0"
         aboutForm.ShowDialog(Me)
+        aboutForm.Dispose()
     End Sub
 
 End Class

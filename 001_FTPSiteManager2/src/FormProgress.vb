@@ -140,11 +140,13 @@ Public Class FormProgress
     ''' </summary>
     Private Sub GroupBox1_Paint(sender As Object, e As PaintEventArgs) Handles GroupBox1.Paint
         Dim style As New StringFormat(StringFormatFlags.NoWrap)
+        Dim brush As New SolidBrush(lblFilename.ForeColor)
         style.Trimming = StringTrimming.EllipsisPath
         e.Graphics.DrawString(ExtractFilename(lblFilename.Text), _
-lblFilename.Font, New SolidBrush(lblFilename.ForeColor), _
+lblFilename.Font, brush, _
 New RectangleF(lblFilename.Left, lblFilename.Top, _
 lblFilename.Width, lblFilename.Height), style)
+        brush.Dispose() : style.Dispose()
     End Sub
 
     ''' <summary>
@@ -176,7 +178,7 @@ lblFilename.Width, lblFilename.Height), style)
     End Function
 
     Public Delegate Sub RefreshProgressBarValueDelegate(ByVal ProgressBarObject As System.Windows.Forms.ProgressBar)
-    Public Delegate Sub getlistfileTransferItemsDelegate()
+    Public Delegate Function getlistfileTransferItemsDelegate() As ListView.ListViewItemCollection
 
     ''' <summary>
     ''' May be called from any thread. Off the UI thread it re-invokes itself on the bar's thread
@@ -296,8 +298,8 @@ lblFilename.Width, lblFilename.Height), style)
                 file2 = key1.GetValue(Nothing)
                 If file2 = Nothing Then
                     Dim m As String = ResMan.GetString("UnknownExtension")
-                    m = m.Replace("ZZZ", UCase(fileext))
-                    Return Mid(m, 2)
+                    m = m.Replace("ZZZ", UCase(Mid(fileext, 2)))
+                    Return m
                 Else
                     ' The extension key's default value names a second key, whose default value is
                     ' the type description. Nothing is returned if that key is missing.

@@ -87,7 +87,7 @@ Public Class FormUploadSite
         Dim res As DialogResult
         res = theFolder.DisplayDialog("Select directory")
 
-        txtSourceDir.Text = theFolder.Path
+        If res = DialogResult.OK Then txtSourceDir.Text = theFolder.Path
     End Sub
 
     Private Sub radByDateTime_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radByDateTime.CheckedChanged

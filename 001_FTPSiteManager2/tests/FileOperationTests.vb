@@ -71,21 +71,28 @@ Public Class FileOperationTests
 
     <Fact>
     Public Sub Local_Delete_FilesAndFoldersOnlyAfterYes()
-        Dim dir As String = NewFolder("f.txt", "keep.txt", "sub/", "sub/inner/", "sub/inner/x.txt")
-        Using form As FormMain = host.OpenMain()
-            form.LmSystemCombo1.CurrentDir = dir
-            Steps.Choose(form.listLocal, "f.txt", "sub")
-            Dim question As Func(Of String) = TestHost.AnswerMessageBox(DialogResult.No)
-            form.contextualBoutonDeleteLocal.PerformClick()
-            Assert.Contains(ResMan.GetString("ConfirmDeleteMultipleFiles"), question())
-            Assert.True(File.Exists(Path.Combine(dir, "f.txt")) AndAlso Directory.Exists(Path.Combine(dir, "sub")))
+        Dim dir As String = NewFolder("f.txt", "keep.txt", "locked.txt", "sub/", "sub/inner/", "sub/inner/x.txt")
+        ' A locked file is reported and stays; the rest of the selection is still deleted.
+        Process.Start("chattr", "+i " & Path.Combine(dir, "locked.txt")).WaitForExit()
+        Try
+            Using form As FormMain = host.OpenMain()
+                form.LmSystemCombo1.CurrentDir = dir
+                Steps.Choose(form.listLocal, "f.txt", "sub")
+                Dim question As Func(Of String) = TestHost.AnswerMessageBox(DialogResult.No)
+                form.contextualBoutonDeleteLocal.PerformClick()
+                Assert.Contains(ResMan.GetString("ConfirmDeleteMultipleFiles"), question())
+                Assert.True(File.Exists(Path.Combine(dir, "f.txt")) AndAlso Directory.Exists(Path.Combine(dir, "sub")))
 
-            Steps.Choose(form.listLocal, "f.txt", "sub")
-            TestHost.AnswerMessageBox(DialogResult.Yes)
-            form.contextualBoutonDeleteLocal.PerformClick()
-            Assert.Equal({Path.Combine(dir, "keep.txt")}, Directory.GetFileSystemEntries(dir))
-            Assert.Equal({"..", "keep.txt"}, Steps.Names(form.listLocal))
-        End Using
+                Steps.Choose(form.listLocal, "locked.txt", "f.txt", "sub")
+                Dim boxes As List(Of String) = Steps.AnswerBoxes(form, DialogResult.Yes, DialogResult.OK)
+                form.contextualBoutonDeleteLocal.PerformClick()
+                Assert.StartsWith(ResMan.GetString("ExceptionMsg"), boxes(1))
+                Assert.Equal({"keep.txt", "locked.txt"}, Directory.GetFileSystemEntries(dir).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n))
+                Assert.Equal({"..", "keep.txt", "locked.txt"}, Steps.Names(form.listLocal))
+            End Using
+        Finally
+            Process.Start("chattr", "-i " & Path.Combine(dir, "locked.txt")).WaitForExit()
+        End Try
     End Sub
 
     <Fact>

@@ -110,13 +110,17 @@ Public Class TransferTests
         Using form As FormMain = Open(0)
             ' The first window is kept open (close when done off) until the user clicks Close.
             Choose(form.listLocal, "a.bin", "dir")
+            Dim rows As Task(Of ListView.ListViewItemCollection) = Nothing
             TestHost.OnDialog(Of FormProgress)(Sub(p)
                                                    p.chkCloseWhenDone.Checked = False
+                                                   rows = Task.Run(Function() p.getlistFileTransferItems())
                                                    Later(Function() p.ButClose.Visible, Sub() p.ButClose.PerformClick())
                                                End Sub)
             Run(Sub() Click(form.butUploadXP), Function() File.Exists(Path.Combine(remote, "a.bin")) AndAlso Not Progress(form).Visible)
             Assert.Equal("beta", File.ReadAllText(Path.Combine(remote, "dir/sub/b.bin")))
             Assert.Equal("alpha", File.ReadAllText(Path.Combine(remote, "a.bin")))
+            ' The progress window's rows, read from a transfer thread while it showed.
+            Assert.Same(Progress(form).listFileTransfer.Items, rows.Result)
             TestHost.OnDialog(Of FormProgress)(Sub(p) p.chkCloseWhenDone.Checked = True)
             Choose(form.listLocal, "c.bin")
             Run(Sub() form.contextualBoutonUploadLocal.PerformClick(), Function() File.Exists(Path.Combine(remote, "c.bin")))
