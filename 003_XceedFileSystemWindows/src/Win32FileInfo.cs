@@ -108,10 +108,11 @@ namespace Xceed.FileSystem.Windows
 
     protected override SafeFileHandle GetFileAttributeHandle()
     {
-      // The sharing flags are passed as given while the handle is open only to set timestamps.
+      // The handle is open only to set timestamps, so it asks for attribute access alone and shares
+      // the file fully: another handle reading or writing the file meanwhile does not stop it.
       return Win32FileApi.CreateFile(LongPath,
-                                     ExtendedFileAccess.ReadData | ExtendedFileAccess.WriteData | ExtendedFileAccess.ReadAttributes | ExtendedFileAccess.WriteAttributes,
-                                     FileShare.Write | FileShare.Delete, FileMode.Open, ExtendedFileAttributes.Normal);
+                                     ExtendedFileAccess.ReadAttributes | ExtendedFileAccess.WriteAttributes,
+                                     FileShare.ReadWrite | FileShare.Delete, FileMode.Open, ExtendedFileAttributes.Normal);
 
     }
   }

@@ -73,6 +73,19 @@ public class Win32FileSystemTests : IDisposable
   }
 
   [Fact]
+  public void TimeIsSetWhileAnotherHandleReadsTheFile()
+  {
+    string path = PathOf("r.txt");
+    File.WriteAllText(path, "r");
+    DateTime time = new DateTime(2020, 5, 17, 12, 30, 0, DateTimeKind.Utc);
+
+    using (File.OpenRead(path))
+      new Win32FileInfo(path).LastWriteTimeUtc = time;
+
+    Assert.Equal(time, File.GetLastWriteTimeUtc(path));
+  }
+
+  [Fact]
   public void MoveToFollowsTheFileAndRefusesAnExistingTarget()
   {
     File.WriteAllText(PathOf("c.txt"), "c");
