@@ -285,12 +285,9 @@ namespace Xceed.FileSystem.Windows
       public CopyProgressResult CopyProgressHandler(long total, long transferred, long streamSize, long StreamByteTrans, uint dwStreamNumber,
                                            CopyProgressCallbackReason reason, IntPtr hSourceFile, IntPtr hDestinationFile, IntPtr lpData)
       {
-        // Without a user object the callback is never called and the operation always continues.
-        if (m_userObject != null)
-        {
-          if (!m_callback(total, transferred, m_userObject))
-            return CopyProgressResult.Cancel;
-        }
+        // The user object is only handed on to the callback, which is called with or without one.
+        if (!m_callback(total, transferred, m_userObject))
+          return CopyProgressResult.Cancel;
 
         return CopyProgressResult.Continue;
       }

@@ -2,8 +2,10 @@ using System;
 using System.ComponentModel;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using Xceed.FileSystem.IO;
 using Xceed.FileSystem.Windows;
+using Xceed.Utils.Win32;
 using Xunit;
 
 // Win32IOHandler's licence check always refuses, so the tests build its file objects directly
@@ -83,6 +85,19 @@ public class Win32FileSystemTests : IDisposable
       new Win32FileInfo(path).LastWriteTimeUtc = time;
 
     Assert.Equal(time, File.GetLastWriteTimeUtc(path));
+  }
+
+  [Fact]
+  public void MoveProgressReachesACallbackGivenNoUserObject()
+  {
+    // The move's progress handler, as the native call invokes it (a rename here reports none).
+    Type info = typeof(Win32FileApi).GetNestedType("CopyCallbackInfo", BindingFlags.NonPublic);
+    object handler = Activator.CreateInstance(info, new CopyFileCallback((total, done, user) => false), null);
+
+    object result = info.GetMethod("CopyProgressHandler").Invoke(handler, new object[] { 2L, 1L, 2L, 1L, 1u, CopyProgressCallbackReason.ChunkFinished,
+                                                                                     IntPtr.Zero, IntPtr.Zero, IntPtr.Zero });
+
+    Assert.Equal(CopyProgressResult.Cancel, result);
   }
 
   [Fact]
