@@ -175,9 +175,9 @@ namespace Xceed.FileSystem.Windows
       // Anything is valid unless it references the device namespace 
       string fullPath = TrimLongPathPrefixes(inspectedPath);
       // Only the prefix length is taken from the normalised copy, so the original separators of
-      // the path are kept.
+      // the path are kept; a long UNC prefix gives back the leading pair it stands for.
       int delta = path.Length - fullPath.Length;
-      return path.Substring(delta);
+      return inspectedPath.StartsWith(LongUncPathPrefix) ? @"\\" + path.Substring(delta + 2) : path.Substring(delta);
     }
 
     private static void CheckInvalidPathChars(string path, bool rootRemoved)

@@ -169,6 +169,12 @@ public class Win32FileSystemTests : IDisposable
   }
 
   [Fact]
+  public void NetworkPathsTakeAndLoseTheLongPathPrefixWhole()
+  {
+    Assert.Equal(@"\\?\UNC\server\share", Win32Path.GetPathRoot(@"\\?\UNC\server\share\f.txt"));
+  }
+
+  [Fact]
   public void MissingFileDoesNotExistAndDeleteIgnoresIt()
   {
     Win32FileInfo file = new Win32FileInfo(PathOf("none/missing.txt"));
