@@ -49,14 +49,14 @@ namespace Xceed.FileSystem.Windows
       string fullPath = GetFullPath(path);
 
       // A leading pair of separators marks a UNC path; "\\server\share" becomes
-      // "\\?\UNC\server\share" by dropping one backslash.
+      // "\\?\UNC\server\share" by dropping that pair, as the prefix ends with a separator.
       bool isUncPath = fullPath.Length >= 2 && IsDirSeparator(fullPath[0]) && IsDirSeparator(fullPath[1]);
       if (isUncPath == false)
       {
         return LongPathPrefix + fullPath;
       }
 
-      return LongUncPathPrefix + fullPath.Substring(1);
+      return LongUncPathPrefix + fullPath.Substring(2);
     }
 
     public static string GetFileName(string path)

@@ -171,6 +171,7 @@ public class Win32FileSystemTests : IDisposable
   [Fact]
   public void NetworkPathsTakeAndLoseTheLongPathPrefixWhole()
   {
+    Assert.Equal(@"\\?\UNC\server\share\f.txt", Win32Path.GetLongPath(@"\\server\share\f.txt"));
     Assert.Equal(@"\\?\UNC\server\share", Win32Path.GetPathRoot(@"\\?\UNC\server\share\f.txt"));
   }
 

@@ -80,6 +80,9 @@ namespace Xceed.Utils.Win32
       try
       {
         fullPath = Path.GetFullPath(LocalPath(lpFileName));
+        // Mono folds the leading pair of a UNC path into one "/"; the native call keeps "\\server\share".
+        if (LocalPath(lpFileName).Replace('/', '\\').StartsWith(@"\\"))
+          fullPath = @"\" + fullPath.Replace('/', '\\');
       }
       catch (Exception e)
       {
