@@ -8,8 +8,8 @@ namespace XceedFtpLib
 	/// <summary>
 	/// Each subscribed handler gets its own sink helper, advised separately with its own cookie, so
 	/// one connection point serves every event type. The connection point and the helper list are
-	/// created together in Init and cleared together when the last handler is removed; a null
-	/// connection point means nothing is subscribed.
+	/// created together in Init and cleared together when the last handler is removed or on
+	/// Dispose; a null connection point means nothing is subscribed.
 	/// </summary>
 	internal sealed class DXceedFtpEvents_EventProvider : DXceedFtpEvents_Event, IDisposable
 	{
@@ -1182,11 +1182,35 @@ namespace XceedFtpLib
 		}
 
 		/// <summary>
-		/// Only suppresses finalization. The connection point and the sinks are released only by
-		/// removing the last handler.
+		/// Unadvises every sink still subscribed and releases the connection point, as the last
+		/// remove does, then suppresses finalization.
 		/// </summary>
 		public void Dispose()
 		{
+			object obj = this;
+			bool flag = false;
+			try
+			{
+				Monitor.Enter(obj, ref flag);
+				if (this.m_ConnectionPoint != null)
+				{
+					int count = this.m_aEventSinkHelpers.Count;
+					for (int i = 0; i < count; i++)
+					{
+						this.m_ConnectionPoint.Unadvise(((DXceedFtpEvents_SinkHelper)this.m_aEventSinkHelpers[i]).m_dwCookie);
+					}
+					Marshal.ReleaseComObject(this.m_ConnectionPoint);
+					this.m_ConnectionPoint = null;
+					this.m_aEventSinkHelpers = null;
+				}
+			}
+			finally
+			{
+				if (flag)
+				{
+					Monitor.Exit(obj);
+				}
+			}
 			GC.SuppressFinalize(this);
 		}
 	}

@@ -66,4 +66,16 @@ public class EventProviderTests
         Assert.Equal(1, component.SinkCount);
         Assert.Equal(1, secondCalls);
     }
+
+    [Fact]
+    public void DisposeUnadvisesHandlersStillSubscribed()
+    {
+        events.add_Disconnected(First);
+        events.add_Disconnected(Second);
+        // The sinks are unadvised first; ReleaseComObject then refuses the managed connection point.
+        Assert.Throws<ArgumentException>(() => events.Dispose());
+        RaiseDisconnected();
+        Assert.Equal(0, component.SinkCount);
+        Assert.Equal(0, firstCalls + secondCalls);
+    }
 }
