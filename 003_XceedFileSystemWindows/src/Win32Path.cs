@@ -49,14 +49,14 @@ namespace Xceed.FileSystem.Windows
       string fullPath = GetFullPath(path);
 
       // A leading pair of separators marks a UNC path; "\\server\share" becomes
-      // "\\?\UNC\server\share" by dropping one backslash.
+      // "\\?\UNC\server\share" by dropping that pair, as the prefix ends with a separator.
       bool isUncPath = fullPath.Length >= 2 && IsDirSeparator(fullPath[0]) && IsDirSeparator(fullPath[1]);
       if (isUncPath == false)
       {
         return LongPathPrefix + fullPath;
       }
 
-      return LongUncPathPrefix + fullPath.Substring(1);
+      return LongUncPathPrefix + fullPath.Substring(2);
     }
 
     public static string GetFileName(string path)
@@ -175,9 +175,9 @@ namespace Xceed.FileSystem.Windows
       // Anything is valid unless it references the device namespace 
       string fullPath = TrimLongPathPrefixes(inspectedPath);
       // Only the prefix length is taken from the normalised copy, so the original separators of
-      // the path are kept.
+      // the path are kept; a long UNC prefix gives back the leading pair it stands for.
       int delta = path.Length - fullPath.Length;
-      return path.Substring(delta);
+      return inspectedPath.StartsWith(LongUncPathPrefix) ? @"\\" + path.Substring(delta + 2) : path.Substring(delta);
     }
 
     private static void CheckInvalidPathChars(string path, bool rootRemoved)

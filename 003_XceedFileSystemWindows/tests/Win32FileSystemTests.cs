@@ -2,8 +2,10 @@ using System;
 using System.ComponentModel;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using Xceed.FileSystem.IO;
 using Xceed.FileSystem.Windows;
+using Xceed.Utils.Win32;
 using Xunit;
 
 // Win32IOHandler's licence check always refuses, so the tests build its file objects directly
@@ -73,6 +75,32 @@ public class Win32FileSystemTests : IDisposable
   }
 
   [Fact]
+  public void TimeIsSetWhileAnotherHandleReadsTheFile()
+  {
+    string path = PathOf("r.txt");
+    File.WriteAllText(path, "r");
+    DateTime time = new DateTime(2020, 5, 17, 12, 30, 0, DateTimeKind.Utc);
+
+    using (File.OpenRead(path))
+      new Win32FileInfo(path).LastWriteTimeUtc = time;
+
+    Assert.Equal(time, File.GetLastWriteTimeUtc(path));
+  }
+
+  [Fact]
+  public void MoveProgressReachesACallbackGivenNoUserObject()
+  {
+    // The move's progress handler, as the native call invokes it (a rename here reports none).
+    Type info = typeof(Win32FileApi).GetNestedType("CopyCallbackInfo", BindingFlags.NonPublic);
+    object handler = Activator.CreateInstance(info, new CopyFileCallback((total, done, user) => false), null);
+
+    object result = info.GetMethod("CopyProgressHandler").Invoke(handler, new object[] { 2L, 1L, 2L, 1L, 1u, CopyProgressCallbackReason.ChunkFinished,
+                                                                                     IntPtr.Zero, IntPtr.Zero, IntPtr.Zero });
+
+    Assert.Equal(CopyProgressResult.Cancel, result);
+  }
+
+  [Fact]
   public void MoveToFollowsTheFileAndRefusesAnExistingTarget()
   {
     File.WriteAllText(PathOf("c.txt"), "c");
@@ -138,6 +166,13 @@ public class Win32FileSystemTests : IDisposable
     Assert.True(path.IsPathRooted("/tmp/f.txt"));
     Assert.False(path.IsPathRooted("dir/f.txt"));
     Assert.Throws<ArgumentException>(() => path.GetPathRoot(@"\\server"));
+  }
+
+  [Fact]
+  public void NetworkPathsTakeAndLoseTheLongPathPrefixWhole()
+  {
+    Assert.Equal(@"\\?\UNC\server\share\f.txt", Win32Path.GetLongPath(@"\\server\share\f.txt"));
+    Assert.Equal(@"\\?\UNC\server\share", Win32Path.GetPathRoot(@"\\?\UNC\server\share\f.txt"));
   }
 
   [Fact]
