@@ -296,6 +296,7 @@ lblFilename.Width, lblFilename.Height), style)
                 Return m
             Else
                 file2 = key1.GetValue(Nothing)
+                key1.Close()
                 If file2 = Nothing Then
                     Dim m As String = ResMan.GetString("UnknownExtension")
                     m = m.Replace("ZZZ", UCase(Mid(fileext, 2)))
@@ -307,7 +308,9 @@ lblFilename.Width, lblFilename.Height), style)
                     If key2 Is Nothing Then
                         Return Nothing
                     Else
-                        Return key2.GetValue(Nothing)
+                        Using key2
+                            Return key2.GetValue(Nothing)
+                        End Using
                     End If
                 End If
             End If
