@@ -85,6 +85,7 @@ Public Class DALSATIXHosting
                     m_lastError = msg
                 End If
             Catch ex As WebException
+                m_lastError = ex.Message
             End Try
         Finally
             w.Hide()

@@ -56,6 +56,16 @@ Public Class DALSATIXHostingTests
     End Sub
 
     <Fact>
+    Public Sub AccountWebsites_BridgeUnreachable_ErrorInLastError()
+        Dim listener As New Sockets.TcpListener(IPAddress.Loopback, 0)
+        listener.Start() : WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & CType(listener.LocalEndpoint, IPEndPoint).Port) : listener.Stop()
+        Dim dxh As New DALSATIXHosting("FSM2-1001-7734", "K9QX2")
+        dxh.LoadAllServers()
+        Assert.NotEqual("", dxh.m_lastError)
+        Assert.Empty(dxh.m_servers)
+    End Sub
+
+    <Fact>
     Public Sub DemoHosting_CodeGivesTrialSite_SameCodeSameSite_BadCodeMessage()
         Dim dxh As New DALSATIXHosting("", "")
         dxh.FetchDemoHosting("Spring24")
