@@ -72,7 +72,7 @@ Public Class DALSATIXHosting
                                 co2.port = co.port
                                 co2.username = co.username
                                 co2.password = co.password
-                                co2.defaultFolder = co.defaultFolder
+                                co2.remoteDir = co.remoteDir : co2.defaultFolder = co.defaultFolder
                                 co2.creationDate = co.creationDate
                             End If
                         Next
@@ -131,7 +131,7 @@ Public Class DALSATIXHosting
                                 co2.port = co.port
                                 co2.username = co.username
                                 co2.password = co.password
-                                co2.defaultFolder = co.defaultFolder
+                                co2.remoteDir = co.remoteDir : co2.defaultFolder = co.defaultFolder
                                 co2.creationDate = co.creationDate
                             End If
                         Next

@@ -41,7 +41,7 @@ Public Class DALSATIXHostingTests
         dxh.m_servers.Add(own)
         dxh.FetchWebSolutions()
         Assert.Same(own, Assert.Single(dxh.m_servers))
-        Assert.Equal("Lumen|studio-lumen.example|127.0.0.1|lumen|f0cus||/site|21|3|2024-02-29", Describe(own))
+        Assert.Equal("Lumen|studio-lumen.example|127.0.0.1|lumen|f0cus|/site|/site|21|3|2024-02-29", Describe(own))
 
         Dim saved As CultureInfo = Thread.CurrentThread.CurrentUICulture
         Thread.CurrentThread.CurrentUICulture = New CultureInfo("fr-FR")
