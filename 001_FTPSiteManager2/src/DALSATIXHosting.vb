@@ -51,10 +51,10 @@ Public Class DALSATIXHosting
             Dim wr As WebRequest = WebRequest.Create(url)
             wr.Timeout = 10000
             Try
-                Dim resp As WebResponse = wr.GetResponse
-                Dim sr As New StreamReader(resp.GetResponseStream)
-                Dim answer As String = sr.ReadToEnd
-                resp.Close() : sr.Close()
+                Dim answer As String
+                Using resp As WebResponse = wr.GetResponse, sr As New StreamReader(resp.GetResponseStream)
+                    answer = sr.ReadToEnd
+                End Using
                 Dim r As New System.Text.RegularExpressions.Regex("\\[uU]([0-9A-Fa-f]{4})")
                 answer = r.Replace(answer, New System.Text.RegularExpressions.MatchEvaluator(Function(match As System.Text.RegularExpressions.Match) ChrW(Int32.Parse(match.Value.Substring(2), System.Globalization.NumberStyles.HexNumber)).ToString))
                 Dim sa As New StringArray(answer)
@@ -88,7 +88,7 @@ Public Class DALSATIXHosting
                 m_lastError = ex.Message
             End Try
         Finally
-            w.Hide()
+            w.Close()
         End Try
     End Sub
 
@@ -110,10 +110,10 @@ Public Class DALSATIXHosting
             Dim wr As WebRequest = WebRequest.Create(url)
             wr.Timeout = 10000
             Try
-                Dim resp As WebResponse = wr.GetResponse
-                Dim sr As New StreamReader(resp.GetResponseStream)
-                Dim answer As String = sr.ReadToEnd
-                resp.Close() : sr.Close()
+                Dim answer As String
+                Using resp As WebResponse = wr.GetResponse, sr As New StreamReader(resp.GetResponseStream)
+                    answer = sr.ReadToEnd
+                End Using
                 Dim r As New System.Text.RegularExpressions.Regex("\\[uU]([0-9A-Fa-f]{4})")
                 answer = r.Replace(answer, New System.Text.RegularExpressions.MatchEvaluator(Function(match As System.Text.RegularExpressions.Match) ChrW(Int32.Parse(match.Value.Substring(2), System.Globalization.NumberStyles.HexNumber)).ToString))
                 Dim sa As New StringArray(answer)
@@ -147,7 +147,7 @@ Public Class DALSATIXHosting
                 m_lastError = ex.Message
             End Try
         Finally
-            w.Hide()
+            w.Close()
         End Try
     End Sub
 
