@@ -123,7 +123,7 @@ Partial Public Class MultiXceedFtp
                 i += 1
             End While
             i = 9
-            While i < GetConnectionCount() ' GetConnectionCount is always < 10
+            While i >= CInt(g_ftpConfig.nbTransferString) ' Slots from the allowed number of transfers up are closed
                 If _connected AndAlso Not _abort Then
                     If connected(i) Then
                         Disconnect(i)

@@ -42,4 +42,20 @@ Public Class ConnectionTests
             Assert.DoesNotContain("No host", Names(form.listServer))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub AdjustConnectionNumber_FewerAllowed_SurplusDisconnected()
+        host.SaveConnection("Pool site")
+        Using form As FormMain = host.OpenMain()
+            g_ftpConfig.nbTransferString = "10"
+            Activate(form.listServer, "Pool site")
+            Dim pool() As Boolean = GetType(MultiXceedFtp).GetField("connected", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form.multiXceed)
+            TestHost.WaitFor(Function() pool.All(Function(c) c) AndAlso Not form.multiXceed.IsBusy)
+            g_ftpConfig.nbTransferString = "3"
+            Dim adjust As Task = Task.Run(Function() form.multiXceed.AdjustConnectionNumber())
+            TestHost.WaitFor(Function() adjust.IsCompleted)
+            Assert.Equal({True, True, True, False, False, False, False, False, False, False}, pool)
+            form.multiXceed.Disconnect()
+        End Using
+    End Sub
 End Class
