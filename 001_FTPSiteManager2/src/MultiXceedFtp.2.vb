@@ -54,7 +54,7 @@ Partial Public Class MultiXceedFtp
                 CType(_xceedDic(nb), FtpClient).Login()
             End If
         Catch ex As Exception
-            CType(_xceedDic(nb), FtpClient).Disconnect()
+            Try : CType(_xceedDic(nb), FtpClient).Disconnect() : Catch : End Try
             CheckConnection()
             Return False
         End Try
@@ -63,7 +63,7 @@ Partial Public Class MultiXceedFtp
             Try
                 CType(_xceedDic(nb), FtpClient).ChangeCurrentFolder(_currentFolder)
             Catch ex As Exception
-                CType(_xceedDic(nb), FtpClient).Disconnect()
+                Try : CType(_xceedDic(nb), FtpClient).Disconnect() : Catch : End Try
                 CheckConnection()
                 Return False
             End Try
