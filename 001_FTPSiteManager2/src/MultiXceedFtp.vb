@@ -59,7 +59,7 @@ Public Class MultiXceedFtp
             connected(i) = False
             Try
                 _xceedDic(i).TraceWriter =
-                    New System.IO.StreamWriter(logPath & "FtpLog" & (i + 1) & ".log")
+                    New System.IO.StreamWriter(logPath & "FtpLog" & (i + 1) & ".log") With {.AutoFlush = True}
             Catch
                 'DO NOTHING
             End Try
@@ -136,7 +136,7 @@ Public Class MultiXceedFtp
 
     Public Async Function SetConnectionAmount(count As Integer) As Task
 
-        For i As Integer = 0 To 9
+        For i As Integer = 0 To count - 1
             Await Connect(i).ConfigureAwait(False)
         Next
 
