@@ -139,12 +139,13 @@ Public Module Globals
                 Do
                     Dim forbidden As Boolean = False
                     For j As Integer = 1 To newCount
-                        Dim subkey As RegistryKey = rootKey.OpenSubKey("Connection" & j)
-                        If displayName = subkey.GetValue("displayName") Then
-                            forbidden = True
-                            displayName = sname & " (" & connIndex & ")"
-                            Exit For
-                        End If
+                        Using subkey As RegistryKey = rootKey.OpenSubKey("Connection" & j)
+                            If displayName = subkey.GetValue("displayName") Then
+                                forbidden = True
+                                displayName = sname & " (" & connIndex & ")"
+                                Exit For
+                            End If
+                        End Using
                     Next
                     If Not forbidden Then Exit Do
                     connIndex += 1
@@ -168,6 +169,7 @@ Public Module Globals
                 connection.SetValue("passiveMode", CInt(GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & i, "PassiveMode")))
                 connection.SetValue("startPage", GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & i, "StartPage"))
                 connection.SetValue("useFirewall", CInt(GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & i, "UseFirewall")))
+                connection.Close()
             Next
             ' The count is written after all keys, so it covers the old entries and the appended
             ' ones.
@@ -312,10 +314,9 @@ Public Module Globals
             For i = 1 To g_ftpConfig.colTextExt.Count
                 strTest = "." + g_ftpConfig.colTextExt.Item(i)
 
-                ' A name shorter than the extension makes the start position less than 1, which
-                ' Mid rejects. The Catch then returns the default mode without checking the
-                ' remaining extensions.
-                If Mid(filename, Len(filename) - Len(strTest) + 1) = strTest Then
+                ' Right gives the whole name when it is shorter than the extension, so such a name
+                ' simply does not match and the remaining extensions are still checked.
+                If Right(filename, Len(strTest)) = strTest Then
                     Return Ftp.RepresentationType.Ascii
                 End If
             Next
