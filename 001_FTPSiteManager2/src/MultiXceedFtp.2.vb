@@ -54,7 +54,7 @@ Partial Public Class MultiXceedFtp
                 CType(_xceedDic(nb), FtpClient).Login()
             End If
         Catch ex As Exception
-            CType(_xceedDic(nb), FtpClient).Disconnect()
+            Try : CType(_xceedDic(nb), FtpClient).Disconnect() : Catch : End Try
             CheckConnection()
             Return False
         End Try
@@ -63,7 +63,7 @@ Partial Public Class MultiXceedFtp
             Try
                 CType(_xceedDic(nb), FtpClient).ChangeCurrentFolder(_currentFolder)
             Catch ex As Exception
-                CType(_xceedDic(nb), FtpClient).Disconnect()
+                Try : CType(_xceedDic(nb), FtpClient).Disconnect() : Catch : End Try
                 CheckConnection()
                 Return False
             End Try
@@ -123,7 +123,7 @@ Partial Public Class MultiXceedFtp
                 i += 1
             End While
             i = 9
-            While i < GetConnectionCount() ' GetConnectionCount is always < 10
+            While i >= CInt(g_ftpConfig.nbTransferString) ' Slots from the allowed number of transfers up are closed
                 If _connected AndAlso Not _abort Then
                     If connected(i) Then
                         Disconnect(i)

@@ -41,7 +41,7 @@ Public Class DALSATIXHostingTests
         dxh.m_servers.Add(own)
         dxh.FetchWebSolutions()
         Assert.Same(own, Assert.Single(dxh.m_servers))
-        Assert.Equal("Lumen|studio-lumen.example|127.0.0.1|lumen|f0cus||/site|21|3|2024-02-29", Describe(own))
+        Assert.Equal("Lumen|studio-lumen.example|127.0.0.1|lumen|f0cus|/site|/site|21|3|2024-02-29", Describe(own))
 
         Dim saved As CultureInfo = Thread.CurrentThread.CurrentUICulture
         Thread.CurrentThread.CurrentUICulture = New CultureInfo("fr-FR")
@@ -53,6 +53,16 @@ Public Class DALSATIXHostingTests
         Finally
             Thread.CurrentThread.CurrentUICulture = saved
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub AccountWebsites_BridgeUnreachable_ErrorInLastError()
+        Dim listener As New Sockets.TcpListener(IPAddress.Loopback, 0)
+        listener.Start() : WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & CType(listener.LocalEndpoint, IPEndPoint).Port) : listener.Stop()
+        Dim dxh As New DALSATIXHosting("FSM2-1001-7734", "K9QX2")
+        dxh.LoadAllServers()
+        Assert.NotEqual("", dxh.m_lastError)
+        Assert.Empty(dxh.m_servers)
     End Sub
 
     <Fact>
