@@ -18,12 +18,15 @@ Public Class nListView 'Version 2015.01.15
     Delegate Sub SetProgressBarValueDelegate(ByVal ProgressBarObject As ProgressBar, ByVal Value As Integer)
 
     Protected Overrides Sub OnColumnWidthChanged(ByVal e As System.Windows.Forms.ColumnWidthChangedEventArgs)
+        MyBase.OnColumnWidthChanged(e)
         PbarSize_changed()
     End Sub
     Protected Overrides Sub OnColumnWidthChanging(ByVal e As System.Windows.Forms.ColumnWidthChangingEventArgs)
+        MyBase.OnColumnWidthChanging(e)
         PbarSize_changed()
     End Sub
     Protected Overrides Sub OnColumnReordered(ByVal e As System.Windows.Forms.ColumnReorderedEventArgs)
+        MyBase.OnColumnReordered(e)
         PbarSize_changed()
     End Sub
     ''' <summary>
@@ -62,6 +65,7 @@ Public Class nListView 'Version 2015.01.15
         ' Row and Column must be existing indices. The bar takes the cell's pixel bounds at the
         ' time of the call.
         Dim Pb As New ProgressBar
+        Pb.Tag = ProgressBarName
         Pb.Top = Items(Row).Bounds.Top
         Pb.Left = Items(Row).SubItems(Column).Bounds.Left
         Pb.Width = Columns(Column).Width
@@ -96,6 +100,7 @@ Public Class nListView 'Version 2015.01.15
                 For Each row As PbarData In Pbar.Keys
                     If row.Tag = ProgressBarName Then
                         Pbar.Remove(row)
+                        Exit For
                     End If
                 Next
             End If

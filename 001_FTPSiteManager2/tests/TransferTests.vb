@@ -104,7 +104,7 @@ Public Class TransferTests
     Public Sub Upload_ButtonRibbonMenuDrag_ArriveWithContents()
         Put(local, "a.bin", "alpha")
         Put(local, "dir/sub/b.bin", "beta")
-        For Each n As String In {"c.bin", "d.bin", "e.bin"}
+        For Each n As String In {"c.bin", "c2.bin", "d.bin", "e.bin"}
             Put(local, n, n)
         Next
         Using form As FormMain = Open(0)
@@ -118,8 +118,16 @@ Public Class TransferTests
             Assert.Equal("beta", File.ReadAllText(Path.Combine(remote, "dir/sub/b.bin")))
             Assert.Equal("alpha", File.ReadAllText(Path.Combine(remote, "a.bin")))
             TestHost.OnDialog(Of FormProgress)(Sub(p) p.chkCloseWhenDone.Checked = True)
-            Choose(form.listLocal, "c.bin")
-            Run(Sub() form.contextualBoutonUploadLocal.PerformClick(), Function() File.Exists(Path.Combine(remote, "c.bin")))
+            Choose(form.listLocal, "c.bin", "c2.bin")
+            Run(Sub() form.contextualBoutonUploadLocal.PerformClick(), Function() File.Exists(Path.Combine(remote, "c.bin")) AndAlso Not Progress(form).Visible)
+            ' Close when done takes each row's bar out of the list; a column change still reaches
+            ' the list's subscribers.
+            Dim list As nListView = Progress(form).listFileTransfer, widened As Integer
+            Assert.Empty(list.Controls.OfType(Of ProgressBar)())
+            Assert.Null(list.getPB("Progressbar1"))
+            AddHandler list.ColumnWidthChanged, Sub() widened += 1
+            list.Columns(0).Width += 5
+            Assert.Equal(1, widened)
             ByMenu(form.listLocal, form.mnuLocalFiles, "d.bin", Function() File.Exists(Path.Combine(remote, "d.bin")))
             Choose(form.listLocal, "e.bin")
             Drop(form.listServer, New DataObject(DataFormats.Text, "DALSATIX.UPLOAD"), Function() File.Exists(Path.Combine(remote, "e.bin")))
