@@ -79,7 +79,10 @@ Public Class nListView 'Version 2015.01.15
 
     End Sub
     Public Sub removeAllBars()
-        ' This removes every child control, not only the bars.
+        ' This removes every child control, not only the bars; the bars are disposed.
+        For Each b As ProgressBar In Pbar.Values
+            b.Dispose()
+        Next
         Me.Controls.Clear()
         Pbar.Clear()
     End Sub
@@ -96,6 +99,7 @@ Public Class nListView 'Version 2015.01.15
         For Each c As Control In Me.Controls
             If c.Tag = ProgressBarName Then
                 Me.Controls.Remove(c)
+                c.Dispose()
 
                 For Each row As PbarData In Pbar.Keys
                     If row.Tag = ProgressBarName Then
