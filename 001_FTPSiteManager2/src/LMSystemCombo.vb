@@ -161,8 +161,9 @@ Public Class LMSystemCombo
 
         Dim l As LMSystemComboItem = ComboBox1.SelectedItem
         ' The Documents entry and desktop folders are tagged COMPUTER, so their parent is the
-        ' desktop.
-        Select Case l.m_level
+        ' desktop. m_level is the row's indent depth: from depth 2 on, a drive root is DRIVES and
+        ' any other row is a folder under a drive, Documents or a desktop folder.
+        Select Case If(l.m_level < LMSystemCombo.LM_ENTRY_LEVEL.DRIVES OrElse System.IO.Directory.GetLogicalDrives().Contains(l.m_fullPath), l.m_level, LMSystemCombo.LM_ENTRY_LEVEL.FOLDER)
             Case LMSystemCombo.LM_ENTRY_LEVEL.DESKTOP
                 'do not change to parent from the desktop as it is already the root.
                 Exit Sub
@@ -171,12 +172,11 @@ Public Class LMSystemCombo
             Case LMSystemCombo.LM_ENTRY_LEVEL.DRIVES
                 Me.CurrentDir = VD_MY_COMPUTER
             Case LMSystemCombo.LM_ENTRY_LEVEL.FOLDER
-                Me.CurrentDir = VD_DESKTOP
-            Case Else
                 ' Drops the trailing backslash, then cuts after the last one: "C:\a\b\" gives
-                ' "C:\a\".
+                ' "C:\a\". A "/" path is cut before its last "/", keeping a root "/": "/tmp/a\"
+                ' gives "/tmp" and "/tmp\" gives "/".
                 Dim locDir As String = Mid(Me.CurrentDir, 1, Len(Me.CurrentDir) - 1)
-                locDir = Mid(locDir, 1, InStrRev(locDir, "\"))
+                locDir = Mid(locDir, 1, Math.Max(InStrRev(locDir, "\"), Math.Max(InStrRev(locDir, "/") - 1, 1)))
                 Me.CurrentDir = locDir
         End Select
     End Sub

@@ -30,6 +30,23 @@ Public Class BrowseTests
     End Sub
 
     <Fact>
+    Public Sub ChangeToParentDir_FromAFolderUnderADesktopFolderOrADrive_GoesUpOneFolder()
+        Dim desk As String = Path.Combine(Path.GetTempPath(), "fsm2-common-desktop")
+        Directory.CreateDirectory(Path.Combine(desk, "bt-desk/inner"))
+        Using form As FormMain = host.OpenMain()
+            Dim combo As LMSystemCombo = form.LmSystemCombo1
+            combo.ComboBox1.SelectedItem = combo.ComboBox1.Items.Cast(Of LMSystemCombo.LMSystemComboItem).First(Function(i) i.m_fullPath = desk & "\bt-desk\")
+            Steps.Activate(form.listLocal, "inner")
+            combo.ChangeToParentDir()
+            Assert.Equal(desk & "\bt-desk\", combo.CurrentDir)
+            ' A first folder on the drive "/", such as "/tmp".
+            combo.CurrentDir = Path.GetDirectoryName(NewFolder())
+            combo.ChangeToParentDir()
+            Assert.Equal("/", combo.CurrentDir)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SynchronizedBrowsing_EntersTheSameFolderOnBothSides_UntilTurnedOffOrAFolderIsMissing()
         Directory.CreateDirectory(Path.Combine(host.ServerRoot, "common/inner"))
         Directory.CreateDirectory(Path.Combine(host.ServerRoot, "remoteonly"))
