@@ -265,6 +265,7 @@ Public Class LMSystemCombo
             shellFolderKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\Shell Folders", False)
 
             desktop = shellFolderKey.GetValue("Common Desktop") + "\"
+            shellFolderKey.Close()
         Catch
             MsgBox("TODO")
         End Try
