@@ -36,6 +36,7 @@ Public Class LMButtonXP
         End Get
         Set(ByVal Value As Integer)
             m_ImageIndex = Value
+            bmpdisable = Nothing
             Refresh()
         End Set
     End Property
@@ -47,6 +48,7 @@ Public Class LMButtonXP
         End Get
         Set(ByVal Value As System.Windows.Forms.ImageList)
             m_ImageList = Value
+            bmpdisable = Nothing
             Refresh()
         End Set
     End Property
@@ -107,7 +109,7 @@ Public Class LMButtonXP
         ' draw image
         If Me.Enabled = False Then
             ' The grey bitmap is built from the first image drawn while disabled and reused
-            ' afterwards. Setting ImageIndex or ImageList does not rebuild it.
+            ' afterwards. Setting ImageIndex or ImageList drops it, so it is rebuilt.
             If bmpdisable Is Nothing Then
                 CreateBitmapDisable(img)
             End If
@@ -135,11 +137,14 @@ Public Class LMButtonXP
                                  New Rectangle(0, 0, w, h), _
                                  0, 0, w, h, _
                                  GraphicsUnit.Pixel, ia)
+            ia.Dispose()
 
             e.Graphics.DrawImage(img, imgWidth, imgHeight)
         Else
             e.Graphics.DrawImage(img, imgWidth, imgHeight)
         End If
+        ' Each read of the image list gives a new copy of the image.
+        img.Dispose()
     End Sub
 
     Private Sub PictureBox_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseEnter
