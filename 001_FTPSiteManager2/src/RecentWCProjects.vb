@@ -26,11 +26,13 @@ Public Class RecentWCProjects
                 currentFileName = k.GetValue("Fichier" & i, "")
 
                 If currentFileName = "" Then
+                    k.Close()
                     Return nbfile
                 Else
                     nbfile = nbfile + 1
                 End If
             Next
+            k.Close()
         End If
 
         Return nbfile
@@ -44,6 +46,7 @@ Public Class RecentWCProjects
             ' index is zero-based, so index 0 reads Fichier1. The result is "" when the key or
             ' value is missing.
             Dim g = k.GetValue("Fichier" & (index + 1), "")
+            k.Close()
 
             Return g
         Else
@@ -70,11 +73,13 @@ Public Class RecentWCProjects
                 currentFileName = k.GetValue("Fichier" & i, "")
 
                 If currentFileName = "" Then
+                    k.Close()
                     Return nbfile
                 Else
                     nbfile = nbfile + 1
                 End If
             Next
+            k.Close()
         End If
 
         Return nbfile
@@ -86,6 +91,7 @@ Public Class RecentWCProjects
 
         If Not k Is Nothing Then
             Dim g = k.GetValue("Fichier" & (index + 1), "")
+            k.Close()
 
             Return g
         Else
