@@ -243,8 +243,6 @@ Partial Public Class FormMain
         MULTIPLE_FILE_AND_DIR
     End Enum
 
-    Private Delegate Sub MsgDisconnectedDelegate()
-
 #End Region
 
     Private Enum EXISTING_FILE_ACTIONS

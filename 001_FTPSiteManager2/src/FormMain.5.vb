@@ -619,7 +619,7 @@ Partial Public Class FormMain
             cachedPathname = tmpval & "\" & de.filename
             ' A name that resolves outside the cache folder, such as "..\x", is neither fetched nor
             ' opened.
-            If Not Path.GetFullPath(cachedPathname).StartsWith(Path.GetFullPath(tmpval & "\"), StringComparison.OrdinalIgnoreCase) Then Exit Sub
+            If Not MultiXceedFtp.IsInsideFolder(tmpval & "\", cachedPathname) Then Exit Sub
             de.fullpath = cachedPathname
             colFilestoTransfer.Clear()
             colFilestoTransfer.Add(de)

@@ -165,12 +165,7 @@ Partial Public Class FormMain
             ' If connected, but the tcp socket has been disconnected, 
             ' like when the server side closes the connection, update the state
             ' of the app 
-            If Me.InvokeRequired Then
-                ' Calls from other threads are marshalled above, so this branch is not taken.
-                Me.Invoke(New MsgDisconnectedDelegate(AddressOf MsgBoxDisconnected))
-            Else
-                MsgBoxDisconnected()
-            End If
+            MsgBoxDisconnected()
 
             ' Clearing the connection makes this block run once per drop. Later calls skip it and
             ' no second notice is shown.

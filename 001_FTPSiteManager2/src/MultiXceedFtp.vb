@@ -708,7 +708,7 @@ Public Class MultiXceedFtp
 
     End Sub
 
-    Private Function IsInsideFolder(ByVal baseDir As String, ByVal target As String) As Boolean
+    Friend Shared Function IsInsideFolder(ByVal baseDir As String, ByVal target As String) As Boolean
 
         Try
             Dim root As String = Path.GetFullPath(If(String.IsNullOrEmpty(baseDir), ".", baseDir))
