@@ -32,9 +32,9 @@ Partial Public Class FormMain
 
     Private Sub listServer_AfterLabelEdit(sender As Object, e As System.Windows.Forms.LabelEditEventArgs) Handles listServer.AfterLabelEdit
         Dim itemRename As System.Windows.Forms.ListViewItem = listServer.Items(e.Item)
-        Dim name As String
-        Dim label As String
-        Dim existsName As Boolean
+        Dim oldExtension As String
+        Dim newExtension As String
+        Dim pathOrExtensionChanged As Boolean
         listServer.SelectedItems.Clear()
         listServer.Items(e.Item).Selected = True
         ' A cancelled edit gives a Nothing label, which VB treats as equal to "", so this covers
@@ -43,7 +43,7 @@ Partial Public Class FormMain
             e.CancelEdit = True
             Exit Sub
         End If
-        existsName = False
+        pathOrExtensionChanged = False
         For i As Integer = 0 To listServer.Items.Count - 1
             Dim item As System.Windows.Forms.ListViewItem = listServer.Items(i)
             ' The focused item is the one being renamed, so it is left out of the duplicate check.
@@ -54,12 +54,12 @@ Partial Public Class FormMain
             End If
         Next i
         Try
-            existsName = False
+            pathOrExtensionChanged = False
             FtpOperationInProgress = True
             ' A path separator in the new name, or a changed extension, is what enables Timer1
             ' below.
             If InStr(e.Label, "\") <> 0 Or InStr(e.Label, "/") <> 0 Then
-                existsName = True
+                pathOrExtensionChanged = True
             End If
             ' The server is renamed first. On failure the edit is cancelled, so the list and the
             ' DirEntry tag keep the old name.
@@ -70,36 +70,36 @@ Partial Public Class FormMain
             Dim direntry As DirEntry
             direntry = CType(itemRename.Tag, DirEntry)
             If direntry.dType <> DirEntryType.DET_FILE Then
-                name = ""
-                label = ""
+                oldExtension = ""
+                newExtension = ""
             Else
-                Dim pos As Integer
-                Dim poslabel As Integer
+                Dim oldDot As Integer
+                Dim newDot As Integer
                 ' InStrRev is 1-based and returns 0 when there is no dot. Mid from that position
                 ' keeps the dot, so "a.txt" gives ".txt".
-                pos = InStrRev(listServer.FocusedItem.Text, ".")
-                poslabel = InStrRev(e.Label, ".")
+                oldDot = InStrRev(listServer.FocusedItem.Text, ".")
+                newDot = InStrRev(e.Label, ".")
                 ' Exactly one name has a dot, as in "a.txt" to "a". The differing markers then
                 ' count as an extension change. "a.txt" to "b.txt" compares ".txt" with ".txt" and
                 ' does not.
-                If ((pos = 0) Or (poslabel = 0)) And Not (pos = 0 And poslabel = 0) Then
-                    name = "z"
-                    label = "zzz"
-                ElseIf pos > 0 And poslabel > 0 Then
-                    name = Mid(listServer.FocusedItem.Text, pos)
-                    label = Mid(e.Label, poslabel)
+                If ((oldDot = 0) Or (newDot = 0)) And Not (oldDot = 0 And newDot = 0) Then
+                    oldExtension = "z"
+                    newExtension = "zzz"
+                ElseIf oldDot > 0 And newDot > 0 Then
+                    oldExtension = Mid(listServer.FocusedItem.Text, oldDot)
+                    newExtension = Mid(e.Label, newDot)
                 Else
-                    name = ""
-                    label = ""
+                    oldExtension = ""
+                    newExtension = ""
                 End If
             End If
             direntry.filename = e.Label
             direntry.fullpath = e.Label
             itemRename.Tag = direntry
-            If label <> name Then
-                existsName = True
+            If newExtension <> oldExtension Then
+                pathOrExtensionChanged = True
             End If
-            If existsName Then
+            If pathOrExtensionChanged Then
                 Me.Timer1.Enabled = True
             End If
         Catch
@@ -140,7 +140,7 @@ Partial Public Class FormMain
     End Sub
 
     Private Sub DeleteServer()
-        Dim index As Integer
+        Dim answer As Integer
         If RemoteSelection() = LMFTP_SELECTION_TYPE.NONE Then
             MsgBox(resman.GetString("OneOrMoreItemRequired"), MsgBoxStyle.Exclamation)
             Exit Sub
@@ -152,8 +152,8 @@ Partial Public Class FormMain
             ask = resman.GetString("ConfirmDeleteMultipleFiles")
         End If
         ' Any answer but Yes leaves the server untouched.
-        index = CInt(MsgBox(ask, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, ""))
-        If index <> MsgBoxResult.Yes Then
+        answer = CInt(MsgBox(ask, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, ""))
+        If answer <> MsgBoxResult.Yes Then
             Exit Sub
         End If
         DeleteRemoteFiles(Nothing)
@@ -174,16 +174,16 @@ Partial Public Class FormMain
 
         Dim name As String
         Dim found As Boolean
-        Dim pos As Integer = 1
+        Dim folderNumber As Integer = 1
         ' Tries "NewFolder", then "NewFolder (2)", "NewFolder (3)" and so on, never "(1)". It
         ' stops at the first name no list item's tag uses.
         Do
-            If pos = 1 Then
+            If folderNumber = 1 Then
                 name = resman.GetString("NewFolder")
             Else
-                name = resman.GetString("NewFolder") & " (" & pos & ")"
+                name = resman.GetString("NewFolder") & " (" & folderNumber & ")"
             End If
-            pos = pos + 1
+            folderNumber = folderNumber + 1
             found = False
             For i As Integer = 0 To listServer.Items.Count - 1
                 tag = CType(listServer.Items(i).Tag, DirEntry)
@@ -232,7 +232,7 @@ Partial Public Class FormMain
     Private Function GetServerSelection() As Collection
         Dim filename As String
         Dim direntry As DirEntry
-        Dim sc As New Collection
+        Dim selection As New Collection
         ' The indices are copied into a 1-based Collection, hence the loop from 1.
         Dim colIndices As Collection = CopySelectedIndexCollection(listServer.SelectedIndices)
         For i As Integer = 1 To colIndices.Count()
@@ -243,10 +243,10 @@ Partial Public Class FormMain
                 ' folder.
                 direntry.filename = filename
                 direntry.fullpath = filename
-                sc.Add(direntry)
+                selection.Add(direntry)
             End If
         Next
-        Return sc
+        Return selection
     End Function
 
 #End Region
@@ -352,8 +352,8 @@ Partial Public Class FormMain
         Next
         ' Top-level files that survived the checks are appended last, after folders and their
         ' nested contents.
-        For Each entry2 In transfer
-            direntry = CType(entry2, DirEntry)
+        For Each transferItem In transfer
+            direntry = CType(transferItem, DirEntry)
             If direntry.dType = DirEntryType.DET_FILE Then
                 colFilestoTransfer.Add(direntry, Nothing, Nothing, Nothing)
             End If
@@ -364,20 +364,19 @@ Partial Public Class FormMain
 
 #End Region
 
-    Private Function CheckOverwritesDownload(ByVal root As String, ByVal path As String, ByRef renames As Dictionary(Of String, String), ByVal local As Boolean) As Boolean
-        Dim fs As String = path
+    Private Function CheckOverwritesDownload(ByVal root As String, ByVal relativePath As String, ByRef renames As Dictionary(Of String, String), ByVal localFolderExists As Boolean) As Boolean
         Dim folder As System.IO.DirectoryInfo = Nothing
 
         ' Abort cancels the whole check and Ignore skips only this folder. Any other answer
         ' retries the listing.
-        Dim list As Xceed.Ftp.FtpItemInfoList = multiXceed.GetFolderContents(fs)
+        Dim list As Xceed.Ftp.FtpItemInfoList = multiXceed.GetFolderContents(relativePath)
         While list Is Nothing
             Dim result As Integer
             ' The message box is raised on the UI thread when this runs on another thread.
             If Me.InvokeRequired Then
-                Me.Invoke(Sub() result = CInt(MsgBox(resman.GetString("branchError") & " " & fs, MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.Critical Or MsgBoxStyle.Question, "")))
+                Me.Invoke(Sub() result = CInt(MsgBox(resman.GetString("branchError") & " " & relativePath, MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.Critical Or MsgBoxStyle.Question, "")))
             Else
-                result = CInt(MsgBox(resman.GetString("branchError") & " " & fs, MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.Critical Or MsgBoxStyle.Question, ""))
+                result = CInt(MsgBox(resman.GetString("branchError") & " " & relativePath, MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.Critical Or MsgBoxStyle.Question, ""))
             End If
             Select Case result
                 Case DialogResult.Abort
@@ -385,32 +384,32 @@ Partial Public Class FormMain
                 Case DialogResult.Ignore
                     Return True
             End Select
-            list = multiXceed.GetFolderContents(fs)
+            list = multiXceed.GetFolderContents(relativePath)
         End While
         Dim direntry As New DirEntry
-        If local Then
+        If localFolderExists Then
             ' folder stays Nothing when the local folder is missing, and then no file conflict is
             ' checked.
-            folder = New System.IO.DirectoryInfo(root & fs)
+            folder = New System.IO.DirectoryInfo(root & relativePath)
         End If
-        For Each file1 As Xceed.Ftp.FtpItemInfo In list
+        For Each remoteItem As Xceed.Ftp.FtpItemInfo In list
             ' Skips "." and "..", plus names Windows cannot hold as a file name, such as one
             ' containing '?'.
-            If file1.Name <> "." AndAlso file1.Name <> ".." AndAlso IsLocalFileName(file1.Name) Then
-                If file1.Type = Xceed.Ftp.FtpItemType.Folder Then
+            If remoteItem.Name <> "." AndAlso remoteItem.Name <> ".." AndAlso IsLocalFileName(remoteItem.Name) Then
+                If remoteItem.Type = Xceed.Ftp.FtpItemType.Folder Then
                     direntry.dType = DirEntryType.DET_DIRECTORY
                 Else
                     direntry.dType = DirEntryType.DET_FILE
                 End If
                 ' Builds a backslash path relative to the download root, e.g. "site\img\logo.png".
-                direntry.filename = fs & "\" & file1.Name
+                direntry.filename = relativePath & "\" & remoteItem.Name
                 direntry.fullpath = Nothing
                 If direntry.dType = DirEntryType.DET_FILE Then
-                    direntry.lSize = file1.Size
+                    direntry.lSize = remoteItem.Size
                 Else
                     direntry.lSize = 0
                 End If
-                direntry.sDate = Format(file1.DateTime, "yyyy-MM-dd HH:mm:ss")
+                direntry.sDate = Format(remoteItem.DateTime, "yyyy-MM-dd HH:mm:ss")
 
 
                 ''normal import with conflict handling
@@ -429,7 +428,7 @@ Partial Public Class FormMain
                         While again
                             again = False
                             Dim name As String
-                            name = file1.Name
+                            name = remoteItem.Name
                             If renames.ContainsKey(direntry.filename) Then
                                 ' Nested renames are stored as "folder\newname". Only the part
                                 ' after the last backslash is compared: "img\logo2.png" gives
@@ -440,7 +439,7 @@ Partial Public Class FormMain
                                 If itm.Name = name Then
                                     If Not m_frmFileAlreadyExists.action Then
                                         m_frmFileAlreadyExists.sourceNameLabel.Text = direntry.filename
-                                        m_frmFileAlreadyExists.targetNameLabel.Text = root & fs & "\" & itm.Name
+                                        m_frmFileAlreadyExists.targetNameLabel.Text = root & relativePath & "\" & itm.Name
 
                                         m_frmFileAlreadyExists.sourceSizeLabel.Text = direntry.lSize & " Bytes"
                                         m_frmFileAlreadyExists.targetSizeLabel.Text = itm.Length & " Bytes"
@@ -451,7 +450,7 @@ Partial Public Class FormMain
                                     ElseIf m_frmFileAlreadyExists.overwriteNewer Then
                                         ' The server file is skipped only when the local copy was
                                         ' written strictly later.
-                                        If itm.LastWriteTime.CompareTo(file1.DateTime) > 0 Then
+                                        If itm.LastWriteTime.CompareTo(remoteItem.DateTime) > 0 Then
                                             insertDefaultAction = False
                                         End If
                                     ElseIf m_frmFileAlreadyExists.rename Then
@@ -465,7 +464,7 @@ Partial Public Class FormMain
                                             ext = itm.Extension
                                             ' Unlike the top-level overload, the stored name
                                             ' carries the relative folder prefix.
-                                            renames(direntry.filename) = fs & "\" & m_frmTextPopup.getnameText() & ext
+                                            renames(direntry.filename) = relativePath & "\" & m_frmTextPopup.getnameText() & ext
                                             again = True
                                         End If
                                     ElseIf m_frmFileAlreadyExists.skip Then
@@ -488,7 +487,7 @@ Partial Public Class FormMain
                     localfolderAvailable = False
                     If Not folder Is Nothing Then
                         For Each itm As System.IO.DirectoryInfo In folder.EnumerateDirectories()
-                            If itm.Name = file1.Name Then
+                            If itm.Name = remoteItem.Name Then
                                 localfolderAvailable = True
                                 Exit For
                             End If
@@ -499,12 +498,12 @@ Partial Public Class FormMain
                     End If
 
                     ' root stays fixed while the relative path grows by one folder per level.
-                    If Not CheckOverwritesDownload(root, fs & "\" & file1.Name, renames, localfolderAvailable) Then
+                    If Not CheckOverwritesDownload(root, relativePath & "\" & remoteItem.Name, renames, localfolderAvailable) Then
                         Return False
                     End If
                 End If
             End If
-        Next file1
+        Next remoteItem
         Return True
     End Function
 
@@ -525,11 +524,11 @@ Partial Public Class FormMain
         Dim localDir As String = GetLocalDirectory()
         If localDir = "<DESKTOP>" Then localDir = System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory) & "\"
         CountTransferTotals()
-        Dim tickCount1 As Integer = System.Environment.TickCount
+        Dim startTicks As Integer = System.Environment.TickCount
         Await Task.Factory.StartNew(Sub() multiXceed.DownloadFiles(colFilestoTransfer, renames, localDir))
 #Disable Warning BC42016 ' Conversion de 'Integer' en 'Double' implicite.
         ' TickCount is in milliseconds, so the difference is the elapsed time in ms.
-        dureeTransfert = System.Environment.TickCount - tickCount1
+        dureeTransfert = System.Environment.TickCount - startTicks
 #Enable Warning BC42016 ' Conversion de 'Integer' en 'Double' implicite.
     End Function
 
