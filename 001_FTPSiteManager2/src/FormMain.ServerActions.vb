@@ -544,7 +544,7 @@ Partial Public Class FormMain
 
     Private Sub listLocal_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles listLocal.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Right Then
-            ContextHandler(listLocal, e)
+            LocalContextHandler(listLocal, e)
             mnuLocalFiles.Show(listLocal, New Point(e.X, e.Y))
             CheckControlContext()
         Else
@@ -556,7 +556,7 @@ Partial Public Class FormMain
     ''' The menu is rebuilt on every right-click. Lines below address items by position, so the Add
     ''' order must stay as it is.
     ''' </summary>
-    Protected Sub ContextHandler(ByVal sender As Object, ByVal e As System.EventArgs)
+    Protected Sub LocalContextHandler(ByVal sender As Object, ByVal e As System.EventArgs)
         mnuLocalFiles.Items.Clear()
         Dim NewFolder As New ToolStripMenuItem(resman.GetString("NewFolder"), register.filefolder_16x16, AddressOf newFolder_click)
         Dim openlocal As New ToolStripMenuItem(resman.GetString("OpenFile"), register.fileexecute_16x16, AddressOf open_click)
@@ -635,7 +635,7 @@ Partial Public Class FormMain
 
     Private Sub listServer_MouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles listServer.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Right Then
-            ContextHandler2(listServer, e)
+            ServerContextHandler(listServer, e)
             mnuServerFiles.Show(listServer, New Point(e.X, e.Y))
             CheckControlContext()
         Else

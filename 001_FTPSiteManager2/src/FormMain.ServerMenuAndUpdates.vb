@@ -5,7 +5,7 @@ Partial Public Class FormMain
     Inherits System.Windows.Forms.Form
 
     'Context menus handler
-    Protected Sub ContextHandler2(ByVal sender As Object, ByVal e As System.EventArgs)
+    Protected Sub ServerContextHandler(ByVal sender As Object, ByVal e As System.EventArgs)
         mnuServerFiles.Items.Clear()
         ' The menu is rebuilt on every open, so it is cleared first or items from earlier opens
         ' would pile up. The item held in mDisconnect creates a new server folder; it is only
