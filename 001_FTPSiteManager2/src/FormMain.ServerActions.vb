@@ -203,7 +203,7 @@ Partial Public Class FormMain
         End If
         Me.Cursor = Me.DefaultCursor
         Dim li As System.Windows.Forms.ListViewItem = listServer.Items.Add(name)
-        li.ImageIndex = 3
+        li.ImageIndex = IMAGE_INDEXES.IMG_FOLDER
         li.SubItems.Add("")
         li.SubItems.Add(resman.GetString("FileFolder"))
         ' The same sortable layout as server dates, so the sDate strings order by time when
