@@ -8,9 +8,9 @@ Partial Public Class FormMain
     Protected Sub ServerContextHandler(ByVal sender As Object, ByVal e As System.EventArgs)
         mnuServerFiles.Items.Clear()
         ' The menu is rebuilt on every open, so it is cleared first or items from earlier opens
-        ' would pile up. The item held in mDisconnect creates a new server folder; it is only
+        ' would pile up. The item held in mNewFolderServer creates a new server folder; it is only
         ' added in the connected branches.
-        Dim mDisconnect As New ToolStripMenuItem(ResMan.GetString("NewFolder"), register.serverfolder_16x16, New EventHandler(AddressOf newFolderServer_click))
+        Dim mNewFolderServer As New ToolStripMenuItem(ResMan.GetString("NewFolder"), register.serverfolder_16x16, New EventHandler(AddressOf newFolderServer_click))
 
 
         Dim mConnect As New ToolStripMenuItem(Globals.ResMan.GetString("tConnect"), register.connect_16x16, New EventHandler(AddressOf boutonConnect_Click))
@@ -58,7 +58,7 @@ Partial Public Class FormMain
                 mnuServerFiles.Items.Add(mDeleteOlderServer)
                 mnuServerFiles.Items.Add(mRenameServer)
                 mnuServerFiles.Items.Add(mRefreshServer)
-                mnuServerFiles.Items.Add(mDisconnect)
+                mnuServerFiles.Items.Add(mNewFolderServer)
             ElseIf (listServer.SelectedItems.Count > 1) Then
                 mnuServerFiles.Items.Add(mDownloadServer)
                 mnuServerFiles.Items.Add(mOpenFileServer)
@@ -67,7 +67,7 @@ Partial Public Class FormMain
                 mnuServerFiles.Items.Add(mDeleteOlderServer)
                 mnuServerFiles.Items.Add(mRenameServer)
                 mnuServerFiles.Items.Add(mRefreshServer)
-                mnuServerFiles.Items.Add(mDisconnect)
+                mnuServerFiles.Items.Add(mNewFolderServer)
                 ' Indexes 1 and 5 are Open File and Rename by the Add order above. Both are turned
                 ' off for a multi-selection, so reordering the Adds changes which items get
                 ' disabled.
@@ -78,7 +78,7 @@ Partial Public Class FormMain
                 ' offered.
                 mnuServerFiles.Items.Add(mSelectAllServer)
                 mnuServerFiles.Items.Add(mRefreshServer)
-                mnuServerFiles.Items.Add(mDisconnect)
+                mnuServerFiles.Items.Add(mNewFolderServer)
             End If
         End If
     End Sub
@@ -97,7 +97,7 @@ Partial Public Class FormMain
     End Sub
     Private Async Sub downloadServer_click(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Async handler, so the UI thread stays free while the download runs.
-        Dim msg As Object = Await DownloadFilesWrapped(False)
+        Await DownloadFilesWrapped(False)
     End Sub
 
     ''' <summary>
@@ -147,8 +147,8 @@ Partial Public Class FormMain
     Private Sub selectAllServer_click(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Every item is selected one by one. CheckControlContext then runs so counts and buttons
         ' match the new selection.
-        For listCount As Integer = 0 To listServer.Items.Count - 1
-            listServer.Items(listCount).Selected = True
+        For i As Integer = 0 To listServer.Items.Count - 1
+            listServer.Items(i).Selected = True
         Next
         CheckControlContext()
     End Sub
