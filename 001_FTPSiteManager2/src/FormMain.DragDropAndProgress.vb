@@ -7,7 +7,7 @@ Imports System.Runtime.CompilerServices
 Partial Public Class FormMain
     Inherits System.Windows.Forms.Form
 
-    Private Sub searchText_TextChanged_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles searchText.TextChanged
+    Private Sub searchText_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles searchText.TextChanged
         ' Empty text restores the full listings and clears the search flag. The server list is
         ' touched only while connected.
         If searchText.Text = "" Then
@@ -83,21 +83,19 @@ Partial Public Class FormMain
     ''' </summary>
     Private Sub listServer_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles listServer.DragDrop
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
-            Dim coll As Collection
-            coll = CreateDirEntryCollectionFromFilenames(e.Data.GetData(DataFormats.FileDrop))
-            TimerRemoteDropColde = coll
+            TimerRemoteDropColde = CreateDirEntryCollectionFromFilenames(e.Data.GetData(DataFormats.FileDrop))
             TimerRemoteDrop.Enabled = True
             Exit Sub
         End If
         ' A marker drop carries no file names, so the current selection in listLocal is read
         ' instead. Collection indices start at 1.
-        Dim topo As Collection = CopySelectedIndexCollection(listLocal.SelectedIndices)
-        Dim coll2 As New Collection
-        For i As Integer = 1 To topo.Count
-            Dim GotFName As Globals.DirEntry = listLocal.Items(topo(i)).Tag
-            coll2.Add(GotFName)
+        Dim selectedIndices As Collection = CopySelectedIndexCollection(listLocal.SelectedIndices)
+        Dim dropped As New Collection
+        For i As Integer = 1 To selectedIndices.Count
+            Dim entry As Globals.DirEntry = listLocal.Items(selectedIndices(i)).Tag
+            dropped.Add(entry)
         Next i
-        TimerRemoteDropColde = coll2
+        TimerRemoteDropColde = dropped
 
         TimerRemoteDrop.Enabled = True
     End Sub
@@ -330,7 +328,7 @@ Partial Public Class FormMain
     End Sub
     Private Sub FileTransferStatus(ByVal client As Xceed.Ftp.FtpClient, ByVal key As Integer, ByVal e As Xceed.Ftp.FileTransferStatusEventArgs)
         Dim bytesTotal As Long = 0
-        Dim ipercent As Short = 0
+        Dim percent As Short = 0
         ' Slashes become backslashes so the name matches the filename entries in
         ' colFilestoTransfer.
         Dim name As String = Replace(e.RemoteFilename, "/", "\")
@@ -351,25 +349,25 @@ Partial Public Class FormMain
                 End If
             Next
             If bytesTotal > 0 Then
-                ipercent = CShort((e.BytesTransferred / bytesTotal) * 100)
+                percent = CShort((e.BytesTransferred / bytesTotal) * 100)
             End If
         Else
             bytesTotal = e.BytesTotal
-            ipercent = CShort(e.BytesPercent)
+            percent = CShort(e.BytesPercent)
         End If
 
         ' Keeps the per-file percent within 0..100 for the progress bars.
-        If ipercent > 100 Then
-            ipercent = 100
-        ElseIf ipercent < 0 Then
-            ipercent = 0
+        If percent > 100 Then
+            percent = 100
+        ElseIf percent < 0 Then
+            percent = 0
         End If
 
         ' A zero total, from an empty file or a name not found, shows as complete.
         If bytesTotal = 0 Then
             m_frmProgress.updateProgressBar(100, name)
         Else
-            m_frmProgress.updateProgressBar(ipercent, name)
+            m_frmProgress.updateProgressBar(percent, name)
         End If
 
         ' Stays at 100 when the total size is zero, which avoids a division by zero.
@@ -390,8 +388,8 @@ Partial Public Class FormMain
         ' connections only add to the totals and speeds.
         If key = multiXceed.GetMainConnection Then
             SetLabelText(m_frmProgress.lblFilename, name)
-            SetLabelText(m_frmProgress.lblCurrentBytes, (CStr((e.BytesTransferred \ 1024)) & " / " & CStr((bytesTotal \ 1024)) & " " & resMAN.GetString("KB") & " (" & CStr(ipercent) & "%)"))
-            SetProgressBarValue(m_frmProgress.pbCurrent, ipercent)
+            SetLabelText(m_frmProgress.lblCurrentBytes, (CStr((e.BytesTransferred \ 1024)) & " / " & CStr((bytesTotal \ 1024)) & " " & resMAN.GetString("KB") & " (" & CStr(percent) & "%)"))
+            SetProgressBarValue(m_frmProgress.pbCurrent, percent)
 
             ' Timing and speed labels refresh at most once a second. GetTickCount counts
             ' milliseconds.
