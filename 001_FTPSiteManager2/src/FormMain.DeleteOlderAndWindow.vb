@@ -14,21 +14,20 @@ Partial Public Class FormMain
             filepath = filepath.Remove(filepath.Length - 1, 1)
         End If
         Dim index As Integer = filepath.LastIndexOf("\"c)
-        filepath = filepath.Substring(index + 1)
-        Return filepath
+        Return filepath.Substring(index + 1)
     End Function
 
     Private Sub advancedDelete()
-        Dim iResult As Integer
+        Dim answer As Integer
         ' The selection is checked before the date dialog opens, so an empty selection never
         ' reaches the prompt.
         If RemoteSelection() = LMFTP_SELECTION_TYPE.NONE Then
             MsgBox(ResMan.GetString("OneOrMoreItemRequired"), MsgBoxStyle.Exclamation)
             Exit Sub
         End If
-        Dim olderThan1 As New FormOlderThan(Me)
-        olderThan1.ShowDialog()
-        If olderThan1.blnOkPressed = True Then
+        Dim olderThanForm As New FormOlderThan(Me)
+        olderThanForm.ShowDialog()
+        If olderThanForm.blnOkPressed = True Then
             Dim confirmDeletion As String
             ' A single file is named in the prompt; any other selection gets the generic
             ' multi-file text.
@@ -38,14 +37,14 @@ Partial Public Class FormMain
             Else
                 confirmDeletion = ResMan.GetString("ConfirmDeleteMultipleFiles")
             End If
-            iResult = MsgBox(confirmDeletion, MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "")
-            If iResult <> MsgBoxResult.Yes Then olderThan1.Dispose() : Exit Sub
+            answer = MsgBox(confirmDeletion, MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "")
+            If answer <> MsgBoxResult.Yes Then olderThanForm.Dispose() : Exit Sub
             ' The cutoff is one "yyyy-MM-dd HH:mm:ss" string, built from the date picker's date
             ' part and the time picker's time part.
-            DeleteRemoteFiles(Format$(olderThan1.dtDate.Value, "yyyy-MM-dd") & " " & Format$(olderThan1.dtTime.Value, "HH:mm:ss"))
+            DeleteRemoteFiles(Format$(olderThanForm.dtDate.Value, "yyyy-MM-dd") & " " & Format$(olderThanForm.dtTime.Value, "HH:mm:ss"))
         End If
 
-        olderThan1.Dispose()
+        olderThanForm.Dispose()
     End Sub
     Private Sub AdvandcedDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AdvandcedDelete.Click
         advancedDelete()
@@ -176,7 +175,7 @@ Partial Public Class FormMain
         m_util.ShellExecuteA("", ResMan.GetString("HelpLink"))
     End Sub
 
-    Private Sub BackstageViewButton2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles butAbout.Click
+    Private Sub butAbout_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles butAbout.Click
         Dim aboutForm As New FormAbout(Me)
         aboutForm.m_licence = m_licence
         aboutForm.m_Version = Application.ProductVersion
