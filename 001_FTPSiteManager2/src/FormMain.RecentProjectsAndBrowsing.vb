@@ -11,26 +11,25 @@ Partial Public Class FormMain
     ''' rounded frame with the thumbnail fitted into 235x235 and a 10 px margin (10+235+10=255).
     ''' </summary>
     Private Sub UpdateListViewRecent()
-        Dim file As System.IO.FileInfo = New System.IO.FileInfo(Application.ExecutablePath)
-        Dim exePath As String = file.Directory.FullName + Path.DirectorySeparatorChar
+        Dim exeFile As System.IO.FileInfo = New System.IO.FileInfo(Application.ExecutablePath)
+        Dim exePath As String = exeFile.Directory.FullName + Path.DirectorySeparatorChar
         ' Both the list and the image list are cleared together. Each item's ImageIndex is then
         ' Count-1 of the image just added, which holds only while the two are filled in step.
         Me.ListViewRecent.Items.Clear()
         Me.ImageListRecent.Images.Clear()
-        Dim RWC As New RecentWCProjects
+        Dim recentProjects As New RecentWCProjects
         Dim item As ListViewItem
         Me.ListViewRecent.BeginUpdate()
-        Dim displayDirectories As Boolean = False
 
-        For idx1 As Integer = 0 To RWC.GetNbHistoryFiles()
-            Dim file1 As String = RWC.GetHistoryFile(idx1)
-            If (file1 Is Nothing) Or (file1 = "") Then Continue For
+        For i As Integer = 0 To recentProjects.GetNbHistoryFiles()
+            Dim projectFile As String = recentProjects.GetHistoryFile(i)
+            If (projectFile Is Nothing) Or (projectFile = "") Then Continue For
             Dim bmp As Bitmap
             Dim thumbnail As String
             ' A project or bitmap that cannot be read skips the whole entry before any image is
             ' added, so indices stay aligned.
             Try
-                thumbnail = GetThumbnailFilename(file1)
+                thumbnail = GetThumbnailFilename(projectFile)
                 If thumbnail <> "" Then
                     bmp = New Bitmap(thumbnail)
                 Else
@@ -41,10 +40,10 @@ Partial Public Class FormMain
             End Try
             System.GC.WaitForPendingFinalizers()
 
-            Dim bmp2 As Bitmap = New Bitmap(255, 255, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
-            Dim r1 As Rectangle
-            GetBmpBestFitRect(bmp, 235, 235, r1)
-            Dim g1 As Graphics = Graphics.FromImage(bmp2)
+            Dim tile As Bitmap = New Bitmap(255, 255, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+            Dim fitRect As Rectangle
+            GetBmpBestFitRect(bmp, 235, 235, fitRect)
+            Dim g As Graphics = Graphics.FromImage(tile)
 
             Dim gpath As System.Drawing.Drawing2D.GraphicsPath
             gpath = New System.Drawing.Drawing2D.GraphicsPath
@@ -52,38 +51,38 @@ Partial Public Class FormMain
             AddRoundRect(gpath, 0, 0, 254, 254, 15)
             Dim brush As New System.Drawing.SolidBrush(Color.FromArgb(239, 246, 253))
             Dim pen As New Pen(Color.FromArgb(139, 160, 188))
-            g1.FillPath(brush, gpath)
-            g1.DrawPath(pen, gpath)
+            g.FillPath(brush, gpath)
+            g.DrawPath(pen, gpath)
 
 
 
             ' A failed draw still leaves the framed tile, so the entry is listed without a
             ' picture.
             Try
-                g1.DrawImage(bmp, r1.X + 10, r1.Y + 10, r1.Width, r1.Height)
+                g.DrawImage(bmp, fitRect.X + 10, fitRect.Y + 10, fitRect.Width, fitRect.Height)
             Catch
             End Try
-            bmp.Dispose() : g1.Dispose() : gpath.Dispose() : brush.Dispose() : pen.Dispose()
+            bmp.Dispose() : g.Dispose() : gpath.Dispose() : brush.Dispose() : pen.Dispose()
 
-            Me.ImageListRecent.Images.Add(bmp2)
+            Me.ImageListRecent.Images.Add(tile)
 
-            Dim fi As System.IO.FileInfo = New System.IO.FileInfo(file1)
+            Dim fi As System.IO.FileInfo = New System.IO.FileInfo(projectFile)
 
             ' The caption is the file name without its extension, e.g. "shop.xsc" shows as "shop".
             ' Tag keeps the full path for OpenProject.
             item = Me.ListViewRecent.Items.Add(fi.Name.Substring(0, fi.Name.Length - fi.Extension.Length))
             item.ToolTipText = fi.FullName
-            item.Tag = file1
+            item.Tag = projectFile
             item.ImageIndex = Me.ImageListRecent.Images.Count - 1
         Next
         ' Same tile building for the second history list, which is appended after the first.
-        For idx2 As Integer = 0 To RWC.GetNbHistoryFilesMC()
-            Dim file1 As String = RWC.GetHistoryFileMC(idx2)
-            If (file1 Is Nothing) Or (file1 = "") Then Continue For
+        For i As Integer = 0 To recentProjects.GetNbHistoryFilesMC()
+            Dim projectFile As String = recentProjects.GetHistoryFileMC(i)
+            If (projectFile Is Nothing) Or (projectFile = "") Then Continue For
             Dim bmp As Bitmap
             Dim thumbnail As String
             Try
-                thumbnail = GetThumbnailFilename(file1)
+                thumbnail = GetThumbnailFilename(projectFile)
                 If thumbnail <> "" Then
                     bmp = New Bitmap(thumbnail)
                 Else
@@ -94,33 +93,33 @@ Partial Public Class FormMain
             End Try
             System.GC.WaitForPendingFinalizers()
 
-            Dim bmp2 As Bitmap = New Bitmap(255, 255, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
-            Dim r1 As Rectangle
-            GetBmpBestFitRect(bmp, 235, 235, r1)
-            Dim g1 As Graphics = Graphics.FromImage(bmp2)
+            Dim tile As Bitmap = New Bitmap(255, 255, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+            Dim fitRect As Rectangle
+            GetBmpBestFitRect(bmp, 235, 235, fitRect)
+            Dim g As Graphics = Graphics.FromImage(tile)
 
             Dim gpath As System.Drawing.Drawing2D.GraphicsPath
             gpath = New System.Drawing.Drawing2D.GraphicsPath
             AddRoundRect(gpath, 0, 0, 254, 254, 15)
             Dim brush As New System.Drawing.SolidBrush(Color.FromArgb(239, 246, 253))
             Dim pen As New Pen(Color.FromArgb(139, 160, 188))
-            g1.FillPath(brush, gpath)
-            g1.DrawPath(pen, gpath)
+            g.FillPath(brush, gpath)
+            g.DrawPath(pen, gpath)
 
 
             Try
-                g1.DrawImage(bmp, r1.X + 10, r1.Y + 10, r1.Width, r1.Height)
+                g.DrawImage(bmp, fitRect.X + 10, fitRect.Y + 10, fitRect.Width, fitRect.Height)
             Catch
             End Try
-            bmp.Dispose() : g1.Dispose() : gpath.Dispose() : brush.Dispose() : pen.Dispose()
+            bmp.Dispose() : g.Dispose() : gpath.Dispose() : brush.Dispose() : pen.Dispose()
 
-            Me.ImageListRecent.Images.Add(bmp2)
+            Me.ImageListRecent.Images.Add(tile)
 
-            Dim fi As System.IO.FileInfo = New System.IO.FileInfo(file1)
+            Dim fi As System.IO.FileInfo = New System.IO.FileInfo(projectFile)
 
             item = Me.ListViewRecent.Items.Add(fi.Name.Substring(0, fi.Name.Length - fi.Extension.Length))
             item.ToolTipText = fi.FullName
-            item.Tag = file1
+            item.Tag = projectFile
             item.ImageIndex = Me.ImageListRecent.Images.Count - 1
         Next
 
@@ -225,39 +224,39 @@ Partial Public Class FormMain
     ''' match, returns "".
     ''' </summary>
     Private Function GetPageName(ByVal projectname As String) As String
-        Dim str As StreamReader
-        str = New StreamReader(projectname, System.Text.Encoding.UTF8)
+        Dim reader As StreamReader
+        reader = New StreamReader(projectname, System.Text.Encoding.UTF8)
         ' EndsWith here is case-sensitive, so ".XSC" goes to the second branch.
         If projectname.EndsWith(".xsc") Then
             Try
-                While Not str.EndOfStream
-                    Dim l As String = str.ReadLine.Trim
-                    Dim p As Integer = InStr(l, "FirstNode=")
-                    If p > 0 Then
+                While Not reader.EndOfStream
+                    Dim line As String = reader.ReadLine.Trim
+                    Dim pos As Integer = InStr(line, "FirstNode=")
+                    If pos > 0 Then
                         ' Adds 10, the length of "FirstNode=", to skip past the key.
-                        Dim ret As String = Mid(l, p + 10)
-                        str.Close()
+                        Dim ret As String = Mid(line, pos + 10)
+                        reader.Close()
                         Return ret
                     End If
                 End While
-                str.Close()
+                reader.Close()
             Catch ex As System.Exception
-                str.Close()
+                reader.Close()
                 Return ""
             End Try
             Return ""
         Else
             Try
-                While Not str.EndOfStream
-                    If str.ReadLine.Trim() = "GENERAL {" Then
-                        Dim ret As String = str.ReadLine.Trim
-                        str.Close()
+                While Not reader.EndOfStream
+                    If reader.ReadLine.Trim() = "GENERAL {" Then
+                        Dim ret As String = reader.ReadLine.Trim
+                        reader.Close()
                         Return ret
                     End If
                 End While
-                str.Close()
+                reader.Close()
             Catch ex As System.Exception
-                str.Close()
+                reader.Close()
                 Return ""
             End Try
             Return ""
@@ -330,10 +329,10 @@ Partial Public Class FormMain
     ''' </summary>
     Private Sub LateLoading()
         Const app As String = "DALSATIX FTP Site Manager"
-        Dim r As New Rectangle(CInt(GetSetting(app, "Disposition", "FormMain_Left", Left)), CInt(GetSetting(app, "Disposition", "FormMain_Top", Top)),
+        Dim savedBounds As New Rectangle(CInt(GetSetting(app, "Disposition", "FormMain_Left", Left)), CInt(GetSetting(app, "Disposition", "FormMain_Top", Top)),
                                CInt(GetSetting(app, "Disposition", "FormMain_Width", Width)), CInt(GetSetting(app, "Disposition", "FormMain_Height", Height)))
         ' Bounds saved while minimized may lie off every screen.
-        If Screen.AllScreens.Any(Function(s) s.WorkingArea.IntersectsWith(r)) Then Bounds = r
+        If Screen.AllScreens.Any(Function(s) s.WorkingArea.IntersectsWith(savedBounds)) Then Bounds = savedBounds
         Dim localView As View = CType(CInt(GetSetting(app, "Disposition", "LocalView", CInt(listLocal.View))), View)
         localViewStyle.SelectedIndex = Array.IndexOf(New View() {View.LargeIcon, View.SmallIcon, View.Details, View.List}, localView)
         Dim columns() As ColumnHeader = {ColumnLocalFile, ColumnLocalSize, ColumnLocalType, ColumnLocalDate, ColumnServerFile, ColumnServerSize, ColumnServerType, ColumnServerDate}
@@ -527,8 +526,7 @@ Partial Public Class FormMain
     Public Function DeleteFailure(ByVal fileName As String) As Integer
         If multiXceed.Aborted Then Return 0
 
-        Dim rep As Integer = MsgBox(ResMan.GetString("remoteDeleteFailure") & " " & fileName, MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.Critical)
-        Return rep
+        Return MsgBox(ResMan.GetString("remoteDeleteFailure") & " " & fileName, MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.Critical)
     End Function
     Public Sub Disconnected()
         CheckControlContext()
@@ -602,7 +600,7 @@ Partial Public Class FormMain
     ''' One item must be selected in the list of the current tab.
     ''' </summary>
     Private Sub OpenProject()
-        Dim sDbValue As String
+        Dim iniValue As String
         Dim projectname As String
         Dim sIniFile As String
         Dim displayName As String
@@ -627,9 +625,9 @@ Partial Public Class FormMain
         sIniFile = projectname + "lmftp.ini"
         ' GetPrivateProfileString fills this 250-character buffer. The value ends at the first
         ' Chr(0).
-        sDbValue = Space(250)
-        Call GetPrivateProfileString("Connection", "DisplayName", "", sDbValue, 250, sIniFile)
-        displayName = sDbValue.Remove(sDbValue.IndexOf(Chr(0)))
+        iniValue = Space(250)
+        Call GetPrivateProfileString("Connection", "DisplayName", "", iniValue, 250, sIniFile)
+        displayName = iniValue.Remove(iniValue.IndexOf(Chr(0)))
         If displayName <> "" Then
             Dim i As Integer
             Dim c As FtpConnection
@@ -642,9 +640,9 @@ Partial Public Class FormMain
                     If c.localDir = "" Then
                         c.localDir = projectname + "Web"
                     End If
-                    sDbValue = Space(250)
-                    Call GetPrivateProfileString("Connection", "RemoteFolder", "", sDbValue, 250, sIniFile)
-                    c.remoteDir = FixRemoteDir(sDbValue.Remove(sDbValue.IndexOf(Chr(0))))
+                    iniValue = Space(250)
+                    Call GetPrivateProfileString("Connection", "RemoteFolder", "", iniValue, 250, sIniFile)
+                    c.remoteDir = FixRemoteDir(iniValue.Remove(iniValue.IndexOf(Chr(0))))
                     If Not EstablishConnection(c, True) Then RibbonFile.CurrentTabPage = RibbonTabConnection
                     BackstageView1.Hide()
                     projectOpened = True
