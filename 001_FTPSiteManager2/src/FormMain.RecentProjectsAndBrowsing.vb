@@ -397,7 +397,7 @@ Partial Public Class FormMain
             LmSystemCombo1.CurrentDir = _lastFolder.Pop
         End If
     End Sub
-    Private Sub contextualBoutonRefreshLocal_Click_1(ByVal sender As Object, ByVal e As System.EventArgs) Handles contextualBoutonRefreshLocal.Click
+    Private Sub contextualBoutonRefreshLocal_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles contextualBoutonRefreshLocal.Click
         RefreshLocalFiles()
     End Sub
     Private Sub listLocal_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles listLocal.Leave
