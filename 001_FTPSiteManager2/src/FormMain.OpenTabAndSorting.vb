@@ -62,12 +62,12 @@ Partial Public Class FormMain
         Dim files As String()
         files = UcExplorerBrowser1.GetProjects()
         ListView1.BeginUpdate()
-        Dim bm, img As Bitmap
-        For Each s As String In files
+        Dim tile, img As Bitmap
+        For Each projectFile As String In files
             Try
                 Dim thumbnail As String
 
-                thumbnail = GetThumbnailFilename(s)
+                thumbnail = GetThumbnailFilename(projectFile)
                 ' An empty thumbnail name falls back to notfound.bmp. If neither bitmap loads, the
                 ' project is skipped and gets no item and no image.
                 If (thumbnail <> "") Then
@@ -85,20 +85,20 @@ Partial Public Class FormMain
 
             ' Each tile is 255 x 255. The picture is fitted into 235 x 235 and offset by 10, which
             ' leaves a 10-pixel margin on each side (235 + 2 * 10 = 255).
-            bm = New Bitmap(255, 255, Imaging.PixelFormat.Format32bppArgb)
+            tile = New Bitmap(255, 255, Imaging.PixelFormat.Format32bppArgb)
 
             Dim rect As Rectangle
 
             GetBmpBestFitRect(img, 235, 235, rect)
 
-            Dim g As Graphics = Graphics.FromImage(bm)
-            Dim p As Drawing2D.GraphicsPath = New Drawing2D.GraphicsPath()
+            Dim g As Graphics = Graphics.FromImage(tile)
+            Dim gpath As Drawing2D.GraphicsPath = New Drawing2D.GraphicsPath()
 
-            AddRoundRect(p, 0, 0, 254, 254, 15)
+            AddRoundRect(gpath, 0, 0, 254, 254, 15)
             Dim brush As New SolidBrush(Drawing.Color.FromArgb(239, 246, 253))
             Dim pen As New Pen(Drawing.Color.FromArgb(139, 160, 188))
-            g.FillPath(brush, p)
-            g.DrawPath(pen, p)
+            g.FillPath(brush, gpath)
+            g.DrawPath(pen, gpath)
 
             ' A failed draw still adds the tile with only its rounded background, so the project
             ' stays listed.
@@ -106,18 +106,18 @@ Partial Public Class FormMain
                 g.DrawImage(img, rect.X + 10, rect.Y + 10, rect.Width, rect.Height)
             Catch
             End Try
-            img.Dispose() : g.Dispose() : p.Dispose() : brush.Dispose() : pen.Dispose()
+            img.Dispose() : g.Dispose() : gpath.Dispose() : brush.Dispose() : pen.Dispose()
 
             ' The image is added before the item, so Count - 1 is this tile's index. The image
             ' list and the items stay one-to-one.
-            Me.ImageListBrowse.Images.Add(bm)
+            Me.ImageListBrowse.Images.Add(tile)
 
-            Dim info As New IO.FileInfo(s)
+            Dim info As New IO.FileInfo(projectFile)
             ' Shows the file name without its extension, e.g. "site.prj" becomes "site". Tag keeps
             ' the full path for opening.
             Dim li As ListViewItem = Me.ListView1.Items.Add(info.Name.Substring(0, info.Name.Length - info.Extension.Length))
             li.ToolTipText = info.FullName
-            li.Tag = s
+            li.Tag = projectFile
             li.ImageIndex = Me.ImageListBrowse.Images.Count - 1
         Next
         ListView1.EndUpdate()
@@ -151,13 +151,9 @@ Partial Public Class FormMain
     End Sub
 #End Region
 
-#Region "Ribbon Launcher"
-
-#End Region
-
 #Region "Ribbon file tab events "
 
-    Private Sub RibbonTabPage1_Click(sender As Object, e As EventArgs) Handles RibbonTabPage1.MouseDown
+    Private Sub RibbonTabPage1_MouseDown(sender As Object, e As EventArgs) Handles RibbonTabPage1.MouseDown
         If listLocal.Focused = False Then
             listLocal.Focus()
         End If
