@@ -18,11 +18,11 @@ Public Class MultiXceedFtp
 
     Private ReadOnly _frmMain As FormMain
     ''' <summary>
-    ''' Bounds of 9 give indices 0 to 9, so ten slots; _keyDic maps each client back to its index
-    ''' because all ten share the same event handlers.
+    ''' Bounds of 9 give indices 0 to 9, so ten slots; _clientSlots maps each client back to its
+    ''' index because all ten share the same event handlers.
     ''' </summary>
-    Private ReadOnly _xceedDic(9) As AsyncFtpClient
-    Private ReadOnly _keyDic As New Dictionary(Of AsyncFtpClient, Integer)
+    Private ReadOnly _clients(9) As AsyncFtpClient
+    Private ReadOnly _clientSlots As New Dictionary(Of AsyncFtpClient, Integer)
     Private ReadOnly connected(9) As Boolean
     ''' <summary>
     ''' Each semaphore starts at 0, so a slot cannot be taken until a successful connect releases
@@ -52,22 +52,22 @@ Public Class MultiXceedFtp
         If Not Directory.Exists(logPath) Then Directory.CreateDirectory(logPath)
 
         For i As Integer = 0 To 9
-            _xceedDic(i) = New AsyncFtpClient
-            _keyDic.Add(_xceedDic(i), i)
+            _clients(i) = New AsyncFtpClient
+            _clientSlots.Add(_clients(i), i)
             ' Created empty, so no slot can be taken before it connects.
             semaphores(i) = New Semaphore(0, 1)
             connected(i) = False
             Try
-                _xceedDic(i).TraceWriter =
+                _clients(i).TraceWriter =
                     New System.IO.StreamWriter(logPath & "FtpLog" & (i + 1) & ".log") With {.AutoFlush = True}
             Catch
                 'DO NOTHING
             End Try
-            _xceedDic(i).Timeout = TIMEOUT
-            _xceedDic(i).KeepAliveInterval = 0
-            AddHandler _xceedDic(i).FileTransferStatus, AddressOf Me.FileTransferStatus
-            AddHandler _xceedDic(i).Disconnected, AddressOf Me.Disconnected
-            AddHandler _xceedDic(i).ReplyReceived, AddressOf Me.ReplyReceived
+            _clients(i).Timeout = TIMEOUT
+            _clients(i).KeepAliveInterval = 0
+            AddHandler _clients(i).FileTransferStatus, AddressOf Me.FileTransferStatus
+            AddHandler _clients(i).Disconnected, AddressOf Me.Disconnected
+            AddHandler _clients(i).ReplyReceived, AddressOf Me.ReplyReceived
         Next
 
     End Sub
@@ -75,7 +75,7 @@ Public Class MultiXceedFtp
     Private Sub ReplyReceived(sender As Object, e As ReplyReceivedEventArgs)
 
         Dim xceed As AsyncFtpClient = DirectCast(sender, AsyncFtpClient)
-        Dim key As Integer = _keyDic(xceed)
+        Dim key As Integer = _clientSlots(xceed)
 
         ' 421 is the FTP reply for a server closing the control connection. It is handled on a
         ' background task so the reply event is not held up.
@@ -94,7 +94,7 @@ Public Class MultiXceedFtp
     Private Sub FileTransferStatus(ByVal sender As System.Object,
                                    ByVal e As Xceed.Ftp.FileTransferStatusEventArgs)
 
-        Dim key As Integer = _keyDic((DirectCast(sender, AsyncFtpClient)))
+        Dim key As Integer = _clientSlots((DirectCast(sender, AsyncFtpClient)))
         _frmMain.FileTransfer(DirectCast(sender, AsyncFtpClient), key, e)
 
     End Sub
@@ -103,7 +103,7 @@ Public Class MultiXceedFtp
                              ByVal e As System.EventArgs)
 
         Dim xceed As AsyncFtpClient = DirectCast(sender, AsyncFtpClient)
-        Dim key As Integer = _keyDic(xceed)
+        Dim key As Integer = _clientSlots(xceed)
 
 
         ' Takes the slot if it is idle. If an operation holds it, clearing connected(key) stops
@@ -112,7 +112,7 @@ Public Class MultiXceedFtp
             semaphores(key).WaitOne(0)
             connected(key) = False
             ' Skipped while Disconnect() is tearing down, because it clears _connected first.
-            If _Connected Then CheckConnection()
+            If _connected Then CheckConnection()
         End If
 
     End Sub
@@ -160,10 +160,10 @@ Public Class MultiXceedFtp
     Public Function SetCurrentFolder(
         ByVal folder As String) As Boolean
 
-        If _Connected Then
+        If _connected Then
             semaphores(0).WaitOne()
             Try
-                _xceedDic(0).ChangeCurrentFolder(folder)
+                _clients(0).ChangeCurrentFolder(folder)
                 ' An absolute path replaces the tracked folder. A relative one is appended: "/pub"
                 ' + "docs" gives "/pub/docs", and "/" + "docs" gives "/docs".
                 If folder(0) = "/" Then
@@ -186,14 +186,14 @@ Public Class MultiXceedFtp
 
     Public Function ChangeToParentFolder() As Boolean
 
-        If _Connected Then
+        If _connected Then
 
             ' At the root there is no parent, so this returns False without a server call.
             If _currentFolder = "/" Then Return False
 
             semaphores(0).WaitOne()
             Try
-                _xceedDic(0).ChangeToParentFolder()
+                _clients(0).ChangeToParentFolder()
                 ' Cuts at the last slash: "/pub/docs" becomes "/pub", and "/pub" becomes "", which
                 ' is then mapped back to "/".
                 _currentFolder = _currentFolder.Remove(_currentFolder.LastIndexOf("/",
@@ -214,7 +214,7 @@ Public Class MultiXceedFtp
 
     Public ReadOnly Property IsBusy() As Boolean
         Get
-            Return _xceedDic.Any(Function(x) x.Busy)
+            Return _clients.Any(Function(x) x.Busy)
         End Get
     End Property
 
@@ -223,7 +223,7 @@ Public Class MultiXceedFtp
             Dim key As Integer = 0
             For key = 0 To 9
                 If connected(key) Then
-                    If _xceedDic(key).Busy Then Return key
+                    If _clients(key).Busy Then Return key
                 End If
             Next
             Return 0
@@ -232,15 +232,15 @@ Public Class MultiXceedFtp
 
     Public ReadOnly Property IsConnected() As Boolean
         Get
-            Return _Connected
+            Return _connected
         End Get
     End Property
 
     Public ReadOnly Property ServerAddress() As String
         Get
             ' Nothing before the first connect.
-            If _xceedDic(0).ServerAddress Is Nothing Then Return Nothing
-            Return _xceedDic(0).ServerAddress.Address.ToString
+            If _clients(0).ServerAddress Is Nothing Then Return Nothing
+            Return _clients(0).ServerAddress.Address.ToString
         End Get
     End Property
 
@@ -252,7 +252,7 @@ Public Class MultiXceedFtp
             If connected(i) Then
                 semaphores(i).WaitOne()
                 Try
-                    _xceedDic(i).ChangeCurrentFolder(_currentFolder)
+                    _clients(i).ChangeCurrentFolder(_currentFolder)
                 Catch x As Exception
                     Abort()
                     _frmMain.Exception(x)
@@ -272,7 +272,7 @@ Public Class MultiXceedFtp
         ' The slot is taken on the calling thread and handed to the task by index. The task then
         ' owns it, so the representation type can be set here without a race.
         Dim key As Integer = GetAvailableXceed()
-        _xceedDic(key).RepresentationType = GetRepresentationType(localFileName)
+        _clients(key).RepresentationType = GetRepresentationType(localFileName)
 
         Task.Factory.StartNew(
             Function() TransferFile(
@@ -288,7 +288,7 @@ Public Class MultiXceedFtp
                            ByVal entry As DirEntry)
 
         Dim key As Integer = GetAvailableXceed()
-        _xceedDic(key).RepresentationType = GetRepresentationType(remoteFileName)
+        _clients(key).RepresentationType = GetRepresentationType(remoteFileName)
 
         Task.Factory.StartNew(
             Function() TransferFile(
@@ -305,7 +305,7 @@ Public Class MultiXceedFtp
 
         semaphores(0).WaitOne()
         Try
-            _xceedDic(0).RenameFile(fileName, newFileName)
+            _clients(0).RenameFile(fileName, newFileName)
             Return True
         Catch x As Exception
             If _dropped = False Then _frmMain.Exception(x)
@@ -321,7 +321,7 @@ Public Class MultiXceedFtp
 
         semaphores(0).WaitOne()
         Try
-            _frmMain.SetRemoteFiles(_xceedDic(0).GetFolderContents(folderMask))
+            _frmMain.SetRemoteFiles(_clients(0).GetFolderContents(folderMask))
         Catch x As Exception
             If _dropped = False Then _frmMain.Exception(x)
         Finally
@@ -335,7 +335,7 @@ Public Class MultiXceedFtp
 
         semaphores(0).WaitOne()
         Try
-            Return _xceedDic(0).GetFolderContents(folderMask)
+            Return _clients(0).GetFolderContents(folderMask)
         Catch
             Return Nothing
         Finally
@@ -348,7 +348,7 @@ Public Class MultiXceedFtp
 
         _abort = True
 
-        For Each xceed As AsyncFtpClient In _xceedDic
+        For Each xceed As AsyncFtpClient In _clients
             If xceed.Busy Then
                 Try
                     xceed.Abort()
@@ -373,7 +373,7 @@ Public Class MultiXceedFtp
         End If
 
         Try
-            _xceedDic(key).CreateFolder(newFolder)
+            _clients(key).CreateFolder(newFolder)
             Return True
         Catch x As Exception
             If _frmMain.TransferInProgress Then Abort()
@@ -398,9 +398,9 @@ Public Class MultiXceedFtp
         While Not deleted
             Try
                 If folder Then
-                    _xceedDic(0).DeleteFolder(fileName)
+                    _clients(0).DeleteFolder(fileName)
                 Else
-                    _xceedDic(0).DeleteFile(fileName)
+                    _clients(0).DeleteFile(fileName)
                 End If
                 deleted = True
             Catch x As Exception
@@ -451,7 +451,7 @@ Public Class MultiXceedFtp
 
     Public Sub Dropped()
 
-        If _Connected AndAlso (Not connected(0)) Then
+        If _connected AndAlso (Not connected(0)) Then
 
             ' Set before Disconnect() so errors from the aborted operations are not reported to
             ' the user.
@@ -470,7 +470,7 @@ Public Class MultiXceedFtp
     Public Function Connect() As KeyValuePair(Of Integer, String)
 
         Try
-            _xceedDic(0).Connect(_connection.hostName, CInt(_connection.port))
+            _clients(0).Connect(_connection.hostName, CInt(_connection.port))
         Catch x As Exception
             ' Result code 1 means the connect failed, 2 means the login failed, and 0 means
             ' success.
@@ -479,12 +479,12 @@ Public Class MultiXceedFtp
 
         Try
             If _connection.username <> "" Then
-                _xceedDic(0).Login(_connection.username, _connection.password)
+                _clients(0).Login(_connection.username, _connection.password)
             Else
-                _xceedDic(0).Login()
+                _clients(0).Login()
             End If
         Catch x As Exception
-            _xceedDic(0).Disconnect()
+            _clients(0).Disconnect()
             If x.InnerException IsNot Nothing Then x = x.InnerException
             Return New KeyValuePair(Of Integer, String)(2, x.Message)
         End Try
@@ -510,7 +510,7 @@ Public Class MultiXceedFtp
         connected(key) = False
 
         Try
-            _xceedDic(key).Disconnect()
+            _clients(key).Disconnect()
         Catch
             Dim i As Integer = 5
         End Try
@@ -531,9 +531,9 @@ Public Class MultiXceedFtp
             End If
             ' Also closes clients that still report Connected while their flag is false, ignoring
             ' errors.
-            If _xceedDic(i).Connected Then
+            If _clients(i).Connected Then
                 Try
-                    _xceedDic(i).Disconnect()
+                    _clients(i).Disconnect()
                 Catch
                 End Try
             End If
@@ -558,7 +558,7 @@ Public Class MultiXceedFtp
                 g_ftpConfig.firewallPassword)
         End If
 
-        For Each xceed As AsyncFtpClient In _xceedDic
+        For Each xceed As AsyncFtpClient In _clients
             xceed.PassiveTransfer = (_connection.passiveMode)
             If Not xceed.Connected Then xceed.Proxy = proxy
         Next
