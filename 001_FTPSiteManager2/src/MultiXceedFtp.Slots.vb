@@ -15,7 +15,7 @@ Partial Public Class MultiXceedFtp
         If _connected AndAlso semaphores(nb).WaitOne(0) Then
             connected(nb) = False
             Try
-                CType(_clients(nb), FtpClient).Disconnect()
+                _clients(nb).Disconnect()
             Catch
             End Try
             ' Slot 0 is rebuilt through the parameterless CheckConnection rather than Connect.
@@ -36,7 +36,7 @@ Partial Public Class MultiXceedFtp
         ' exits before the wait.
         For attempt As Integer = 1 To 3
             Try
-                CType(_clients(nb), FtpClient).Connect(_connection.hostName, CInt(_connection.port))
+                _clients(nb).Connect(_connection.hostName, _connection.port)
                 Exit For
             Catch ex As Exception
                 If attempt = 3 Then
@@ -49,21 +49,21 @@ Partial Public Class MultiXceedFtp
         Try
             ' An empty username uses the parameterless Login.
             If _connection.username <> "" Then
-                CType(_clients(nb), FtpClient).Login(_connection.username, _connection.password)
+                _clients(nb).Login(_connection.username, _connection.password)
             Else
-                CType(_clients(nb), FtpClient).Login()
+                _clients(nb).Login()
             End If
         Catch ex As Exception
-            Try : CType(_clients(nb), FtpClient).Disconnect() : Catch : End Try
+            Try : _clients(nb).Disconnect() : Catch : End Try
             CheckConnection()
             Return False
         End Try
         ' A fresh connection starts at the root, so it is moved to the shared current folder.
         If _currentFolder <> "/" Then
             Try
-                CType(_clients(nb), FtpClient).ChangeCurrentFolder(_currentFolder)
+                _clients(nb).ChangeCurrentFolder(_currentFolder)
             Catch ex As Exception
-                Try : CType(_clients(nb), FtpClient).Disconnect() : Catch : End Try
+                Try : _clients(nb).Disconnect() : Catch : End Try
                 CheckConnection()
                 Return False
             End Try
@@ -88,7 +88,7 @@ Partial Public Class MultiXceedFtp
             For i As Integer = 0 To _connection.maxConnections - 1
                 If connected(i) Then
                     Try
-                        CType(_clients(i), FtpClient).Disconnect()
+                        _clients(i).Disconnect()
                     Catch ex As Exception
                     End Try
                 End If
@@ -173,9 +173,9 @@ Partial Public Class MultiXceedFtp
         Dim lastFtpException As FtpException = Nothing
         Try
             If upload Then
-                CType(_clients(nb), FtpClient).SendFile(source, dest, False) 'This call blocks until the transfer is done
+                _clients(nb).SendFile(source, dest, False) 'This call blocks until the transfer is done
             Else
-                CType(_clients(nb), FtpClient).ReceiveFile(dest, source) 'This call blocks until the transfer is done
+                _clients(nb).ReceiveFile(dest, source) 'This call blocks until the transfer is done
             End If
             ' On success the slot is released here and True is returned.
             _frmMain.FileTransfered()
@@ -202,11 +202,11 @@ Partial Public Class MultiXceedFtp
             If lastFtpException.InnerException IsNot Nothing AndAlso TypeOf lastFtpException.InnerException Is FtpTimeoutException Then
                 connected(nb) = False
                 Try
-                    CType(_clients(nb), FtpClient).Abort()
+                    _clients(nb).Abort()
                 Catch
                 End Try
                 Try
-                    CType(_clients(nb), FtpClient).Disconnect()
+                    _clients(nb).Disconnect()
                 Catch
                 End Try
                 If Await Connect(nb) Then
@@ -218,7 +218,7 @@ Partial Public Class MultiXceedFtp
                     nb = GetAvailableXceed()
                     ' The new slot may have last carried a different file, so the representation
                     ' type is set again for this source.
-                    CType(_clients(nb), FtpClient).RepresentationType = Globals.GetRepresentationType(source)
+                    _clients(nb).RepresentationType = Globals.GetRepresentationType(source)
                     Return Await TransferFile(source, dest, filename, nb, upload, count + 1)
                 End If
             End If
@@ -261,13 +261,13 @@ Partial Public Class MultiXceedFtp
         Dim x As FtpClient
         If nb = -1 Then
             For i As Integer = 0 To _connection.maxConnections - 1
-                x = CType(_clients(i), FtpClient)
+                x = _clients(i)
                 If x.TransferState <> TransferState.NotTransferring Then
                     x.Abort()
                 End If
             Next
         Else
-            x = CType(_clients(nb), FtpClient)
+            x = _clients(nb)
             If x.TransferState <> TransferState.NotTransferring Then
                 x.Abort()
             End If

@@ -94,7 +94,7 @@ Public Class MultiXceedFtp
     Private Sub FileTransferStatus(ByVal sender As System.Object,
                                    ByVal e As Xceed.Ftp.FileTransferStatusEventArgs)
 
-        Dim key As Integer = _clientSlots((DirectCast(sender, AsyncFtpClient)))
+        Dim key As Integer = _clientSlots(DirectCast(sender, AsyncFtpClient))
         _frmMain.FileTransfer(DirectCast(sender, AsyncFtpClient), key, e)
 
     End Sub
@@ -470,7 +470,7 @@ Public Class MultiXceedFtp
     Public Function Connect() As KeyValuePair(Of Integer, String)
 
         Try
-            _clients(0).Connect(_connection.hostName, CInt(_connection.port))
+            _clients(0).Connect(_connection.hostName, _connection.port)
         Catch x As Exception
             ' Result code 1 means the connect failed, 2 means the login failed, and 0 means
             ' success.
