@@ -34,12 +34,12 @@ Partial Public Class MultiXceedFtp
         End If
         ' Up to three connect attempts, waiting RECONNECT_DELAY after each failure. A success
         ' exits before the wait.
-        For attempt As Integer = 1 To 3
+        For attempt As Integer = 1 To MAX_RECONNECTS
             Try
                 _clients(nb).Connect(_connection.hostName, _connection.port)
                 Exit For
             Catch ex As Exception
-                If attempt = 3 Then
+                If attempt = MAX_RECONNECTS Then
                     CheckConnection()
                     Return False
                 End If
@@ -214,7 +214,7 @@ Partial Public Class MultiXceedFtp
                 End If
                 ' count caps the retry: the first call passes count 0, so a second timeout is not
                 ' retried.
-                If _connected AndAlso count < 1 Then
+                If _connected AndAlso count < MAX_RETRIES Then
                     nb = GetAvailableXceed()
                     ' The new slot may have last carried a different file, so the representation
                     ' type is set again for this source.

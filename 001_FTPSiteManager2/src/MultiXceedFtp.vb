@@ -407,16 +407,16 @@ Public Class MultiXceedFtp
                 If _abort Then
                     deleted = True
                 Else
-                    ' The choice comes from the UI thread. 3 aborts the whole run, 4 retries the
-                    ' same item, and any other value skips it. Slot 0 stays held across all
-                    ' retries and prompts.
+                    ' The choice comes from the UI thread. Abort ends the whole run, Retry tries
+                    ' the same item again, and any other value skips it. Slot 0 stays held across
+                    ' all retries and prompts.
                     Dim action As Integer _
                         = CInt(_frmMain.Invoke(Function() _frmMain.DeleteFailure(fileName)))
                     Select Case action
-                        Case 3
+                        Case MsgBoxResult.Abort
                             _abort = True
                             deleted = True
-                        Case 4
+                        Case MsgBoxResult.Retry
                         Case Else
                             deleted = True
                     End Select
