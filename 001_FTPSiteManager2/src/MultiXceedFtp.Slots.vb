@@ -182,11 +182,6 @@ Partial Public Class MultiXceedFtp
             Release(nb)
             Return True
         Catch abortException As FtpAbortException
-            Try
-                If upload Then
-                End If
-            Catch
-            End Try
 
         Catch ex As FtpException
             lastFtpException = ex

@@ -512,7 +512,6 @@ Public Class MultiXceedFtp
         Try
             _clients(key).Disconnect()
         Catch
-            Dim i As Integer = 5
         End Try
 
     End Sub
