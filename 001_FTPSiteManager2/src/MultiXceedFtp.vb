@@ -577,7 +577,7 @@ Public Class MultiXceedFtp
     End Function
 
     Public Sub DeleteFiles(
-        ByVal col As Collection,
+        ByVal items As Collection,
         ByVal olderThan As String)
 
         ' Worker thread takes the form's culture so ResMan strings match the UI.
@@ -585,15 +585,15 @@ Public Class MultiXceedFtp
         Thread.CurrentThread.CurrentUICulture = _frmMain.m_cultureInfo
 
         Dim entry As DirEntry
-        Dim entry2 As DirEntry
+        Dim branchEntry As DirEntry
         Dim remoteList As Collection
         _abort = False
 
         ' Items carry their DirEntry in Tag, unlike the upload and download collections.
-        For i As Integer = 1 To col.Count
+        For i As Integer = 1 To items.Count
 
             If _abort Then Exit Sub
-            entry = DirectCast(col.Item(i).Tag, DirEntry)
+            entry = DirectCast(items.Item(i).Tag, DirEntry)
 
             If entry.dType = DirEntryType.DET_FILE Then
 
@@ -614,23 +614,23 @@ Public Class MultiXceedFtp
                     Exit For
                 End Try
 
-                For ii = remoteList.Count To 1 Step -1
+                For j = remoteList.Count To 1 Step -1
 
                     If _abort Then Exit Sub
-                    entry2 = DirectCast(remoteList.Item(ii), DirEntry)
+                    branchEntry = DirectCast(remoteList.Item(j), DirEntry)
 
-                    If entry2.dType = DirEntryType.DET_FILE Then
+                    If branchEntry.dType = DirEntryType.DET_FILE Then
 
-                        If olderThan = Nothing Or entry2.sDate < olderThan Then
-                            Delete(entry.filename & "/" & entry2.filename, False)
+                        If olderThan = Nothing Or branchEntry.sDate < olderThan Then
+                            Delete(entry.filename & "/" & branchEntry.filename, False)
                         End If
 
-                    ElseIf entry2.dType = DirEntryType.DET_DIRECTORY Then
+                    ElseIf branchEntry.dType = DirEntryType.DET_DIRECTORY Then
 
                         ' Folders are removed only without an age filter, since filtering can
                         ' leave files inside.
                         If olderThan = Nothing Then
-                            Delete(entry.filename & "/" & entry2.filename, True)
+                            Delete(entry.filename & "/" & branchEntry.filename, True)
                         End If
 
                     End If
@@ -646,7 +646,7 @@ Public Class MultiXceedFtp
     End Sub
 
     Public Sub UploadFiles(
-        ByVal col As Collection,
+        ByVal entries As Collection,
         renames As Dictionary(Of String, String))
 
         Dim entry As DirEntry
@@ -654,10 +654,10 @@ Public Class MultiXceedFtp
         _abort = False
         ChangeToCurrentFolder()
 
-        For i As Integer = 1 To col.Count
+        For i As Integer = 1 To entries.Count
 
             If _abort Then Exit Sub
-            entry = DirectCast(col.Item(i), DirEntry)
+            entry = DirectCast(entries.Item(i), DirEntry)
             If entry.dType = DirEntryType.DET_FILE Then
                 remoteFilename = entry.filename
                 ' Renames are keyed by the local file name, and the new name is used remotely.
@@ -673,7 +673,7 @@ Public Class MultiXceedFtp
     End Sub
 
     Public Sub DownloadFiles(
-        ByVal col As Collection,
+        ByVal entries As Collection,
         renames As Dictionary(Of String, String),
         ByVal localDir As String)
 
@@ -682,10 +682,10 @@ Public Class MultiXceedFtp
         _abort = False
         ChangeToCurrentFolder()
 
-        For i As Integer = 1 To col.Count
+        For i As Integer = 1 To entries.Count
 
             If _abort Then Exit Sub
-            entry = DirectCast(col.Item(i), DirEntry)
+            entry = DirectCast(entries.Item(i), DirEntry)
             If entry.dType = DirEntryType.DET_FILE Then
                 localFilename = entry.filename
                 If renames.ContainsKey(localFilename) Then localFilename = renames(localFilename)
