@@ -123,9 +123,9 @@ Public Class FormProgress
     ''' </summary>
     Private Sub chkCloseWhenDone_CheckedChanged(sender As Object, e As EventArgs) Handles chkCloseWhenDone.CheckedChanged
         If Me.chkCloseWhenDone.Checked Then
-            SaveSetting("DALSATIX FTP Site Manager", "Config", "CloseWhenDone", CType(1, String))
+            SaveSetting("DALSATIX FTP Site Manager", "Config", "CloseWhenDone", "1")
         Else
-            SaveSetting("DALSATIX FTP Site Manager", "Config", "CloseWhenDone", CType(0, String))
+            SaveSetting("DALSATIX FTP Site Manager", "Config", "CloseWhenDone", "0")
         End If
     End Sub
 
@@ -214,7 +214,7 @@ lblFilename.Width, lblFilename.Height), style)
         For j = 1 To col2.Count - 1
             Dim curEntry As DirEntry = col2(j - 1)
             If curEntry.filename = filename Then
-                Me.listFileTransfer.UpdateProgressBar("Progressbar" & CType(j, String) _
+                Me.listFileTransfer.UpdateProgressBar("Progressbar" & j _
                                                       , i)
             End If
         Next
@@ -225,10 +225,9 @@ lblFilename.Width, lblFilename.Height), style)
     Sub resetProgressBar(i As Integer)
         Dim j As Integer = 1
         For j = 1 To col2.Count - 1
-            Dim curEntry As DirEntry = col2(j - 1)
-            Me.listFileTransfer.UpdateProgressBar("Progressbar" & CType(j, String) _
+            Me.listFileTransfer.UpdateProgressBar("Progressbar" & j _
                                                   , i)
-            RefreshProgressBarValue(Me.listFileTransfer.getPB("Progressbar" & CType(j, String)))
+            RefreshProgressBarValue(Me.listFileTransfer.getPB("Progressbar" & j))
         Next
     End Sub
 
@@ -248,9 +247,9 @@ lblFilename.Width, lblFilename.Height), style)
             For j = 1 To listFileTransfer.Items.Count
                 ' Bars are numbered from 1, one per row, placed in row j - 1 and column 4, the
                 ' status column.
-                Me.listFileTransfer.AddProgressBar("Progressbar" & CType(j, String) _
+                Me.listFileTransfer.AddProgressBar("Progressbar" & j _
                                                    , CType(j - 1, Short) _
-                                                   , CType(4, Short))
+                                                   , 4)
             Next
             n = Me.listFileTransfer.Items.Count
             ' One slot more than there are rows is allocated and left Nothing. updateProgressBar
@@ -332,25 +331,25 @@ lblFilename.Width, lblFilename.Height), style)
             If Not remote Then
                 displayName = de.filename
             End If
-            Return CType(IMAGE_INDEXES.IMG_DESKTOP, Integer)
+            Return IMAGE_INDEXES.IMG_DESKTOP
 
         ElseIf de.dType = DirEntryType.DET_MY_DOCUMENTS Then
             If Not remote Then
                 displayName = de.filename
             End If
-            Return CType(IMAGE_INDEXES.IMG_MY_DOCUMENTS, Integer)
+            Return IMAGE_INDEXES.IMG_MY_DOCUMENTS
 
         ElseIf de.dType = DirEntryType.DET_MY_COMPUTER Then
             If Not remote Then
                 displayName = de.filename
             End If
-            Return CType(IMAGE_INDEXES.IMG_MY_COMPUTER, Integer)
+            Return IMAGE_INDEXES.IMG_MY_COMPUTER
 
         ElseIf de.dType = DirEntryType.DET_DIRECTORY Then
             If Not remote Then
                 displayName = de.filename
             End If
-            Return CType(IMAGE_INDEXES.IMG_FOLDER, Integer)
+            Return IMAGE_INDEXES.IMG_FOLDER
         End If
 
         Dim f1 As New System.IO.FileInfo(fname)
