@@ -20,8 +20,8 @@ Public Class FormProgress
         InitializeComponent()
         ' The setting is stored as the text "0" or "1" by chkCloseWhenDone_CheckedChanged. Any
         ' non-zero number counts as checked, and a non-numeric value fails the conversion.
-        Dim lval As Integer = GetSetting("DALSATIX FTP Site Manager", "Config", "CloseWhenDone", "0")
-        Me.chkCloseWhenDone.Checked = (lval <> 0)
+        Dim storedValue As Integer = GetSetting("DALSATIX FTP Site Manager", "Config", "CloseWhenDone", "0")
+        Me.chkCloseWhenDone.Checked = (storedValue <> 0)
         ' Add any initialization after the InitializeComponent() call.
     End Sub
 
@@ -206,40 +206,39 @@ lblFilename.Width, lblFilename.Height), style)
     End Function
 
     ''' <summary>
-    ''' Every row whose entry has this filename gets value i. col2 is Nothing until the form has
-    ''' first become visible.
+    ''' Every row whose entry has this filename gets value. rowEntries is Nothing until the form
+    ''' has first become visible.
     ''' </summary>
-    Sub updateProgressBar(i As Short, filename As String)
+    Sub updateProgressBar(value As Short, filename As String)
         Dim j As Integer = 1
-        For j = 1 To col2.Count - 1
-            Dim curEntry As DirEntry = col2(j - 1)
+        For j = 1 To rowEntries.Count - 1
+            Dim curEntry As DirEntry = rowEntries(j - 1)
             If curEntry.filename = filename Then
                 Me.listFileTransfer.UpdateProgressBar("Progressbar" & j _
-                                                      , i)
+                                                      , value)
             End If
         Next
     End Sub
     ''' <summary>
-    ''' Sets every bar to i and forces each one to repaint.
+    ''' Sets every bar to value and forces each one to repaint.
     ''' </summary>
-    Sub resetProgressBar(i As Integer)
+    Sub resetProgressBar(value As Integer)
         Dim j As Integer = 1
-        For j = 1 To col2.Count - 1
+        For j = 1 To rowEntries.Count - 1
             Me.listFileTransfer.UpdateProgressBar("Progressbar" & j _
-                                                  , i)
+                                                  , value)
             RefreshProgressBarValue(Me.listFileTransfer.getPB("Progressbar" & j))
         Next
     End Sub
 
-    Private n As Integer
-    Private col2() As DirEntry
+    Private rowCount As Integer
+    Private rowEntries() As DirEntry
 
     Private relativeLocalPath As String
     ''' <summary>
-    ''' Despite its name this handles VisibleChanged, so the list and bars are rebuilt each time the
-    ''' dialog is shown; hiding does nothing here.
+    ''' The list and bars are rebuilt each time the dialog is shown; hiding does nothing here.
     ''' </summary>
-    Private Sub Form1_Shown(sender As Object, e As EventArgs) Handles Me.VisibleChanged
+    Private Sub FormProgress_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
         If Me.Visible Then
             RefreshList()
             Dim i As Integer
@@ -251,16 +250,16 @@ lblFilename.Width, lblFilename.Height), style)
                                                    , CType(j - 1, Short) _
                                                    , 4)
             Next
-            n = Me.listFileTransfer.Items.Count
+            rowCount = Me.listFileTransfer.Items.Count
             ' One slot more than there are rows is allocated and left Nothing. updateProgressBar
-            ' and resetProgressBar loop to col2.Count - 1, which equals n only because of that
-            ' extra slot.
-            ReDim Me.col2(0 To n)
+            ' and resetProgressBar loop to rowEntries.Count - 1, which equals rowCount only
+            ' because of that extra slot.
+            ReDim Me.rowEntries(0 To rowCount)
             i = 0
-            ' col2 follows list order, so col2(j - 1) is the entry in the row that carries bar
-            ' "Progressbar" & j.
+            ' rowEntries follows list order, so rowEntries(j - 1) is the entry in the row that
+            ' carries bar "Progressbar" & j.
             For Each listviewItem As ListViewItem In Me.listFileTransfer.Items
-                Me.col2(i) = CType(listviewItem.Tag, DirEntry)
+                Me.rowEntries(i) = CType(listviewItem.Tag, DirEntry)
                 i = i + 1
             Next
         End If
