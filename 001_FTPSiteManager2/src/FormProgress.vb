@@ -276,9 +276,9 @@ lblFilename.Width, lblFilename.Height), style)
     Private Function GetFileType(filename As String) As String
 
         Dim fileext As String
-        Dim key1 As Microsoft.Win32.RegistryKey
-        Dim key2 As Microsoft.Win32.RegistryKey
-        Dim file2 As String
+        Dim extensionKey As Microsoft.Win32.RegistryKey
+        Dim typeKey As Microsoft.Win32.RegistryKey
+        Dim typeKeyName As String
         Dim parts As String()
         parts = filename.Split(New Char() {"."c})
         ' A name without a dot has one part and is reported as a plain file. Otherwise the last
@@ -287,27 +287,27 @@ lblFilename.Width, lblFilename.Height), style)
             Return ResMan.GetString("File")
         Else
             fileext = "." & LCase(parts(UBound(parts)))
-            key1 = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(fileext, False)
-            If key1 Is Nothing Then
-                Dim m As String = ResMan.GetString("UnknownExtension")
-                m = m.Replace("ZZZ", UCase(Mid(fileext, 2)))
-                Return m
+            extensionKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(fileext, False)
+            If extensionKey Is Nothing Then
+                Dim message As String = ResMan.GetString("UnknownExtension")
+                message = message.Replace("ZZZ", UCase(Mid(fileext, 2)))
+                Return message
             Else
-                file2 = key1.GetValue(Nothing)
-                key1.Close()
-                If file2 = Nothing Then
-                    Dim m As String = ResMan.GetString("UnknownExtension")
-                    m = m.Replace("ZZZ", UCase(Mid(fileext, 2)))
-                    Return m
+                typeKeyName = extensionKey.GetValue(Nothing)
+                extensionKey.Close()
+                If typeKeyName = Nothing Then
+                    Dim message As String = ResMan.GetString("UnknownExtension")
+                    message = message.Replace("ZZZ", UCase(Mid(fileext, 2)))
+                    Return message
                 Else
                     ' The extension key's default value names a second key, whose default value is
                     ' the type description. Nothing is returned if that key is missing.
-                    key2 = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(file2, False)
-                    If key2 Is Nothing Then
+                    typeKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(typeKeyName, False)
+                    If typeKey Is Nothing Then
                         Return Nothing
                     Else
-                        Using key2
-                            Return key2.GetValue(Nothing)
+                        Using typeKey
+                            Return typeKey.GetValue(Nothing)
                         End Using
                     End If
                 End If
@@ -318,43 +318,43 @@ lblFilename.Width, lblFilename.Height), style)
     ''' Desktop, My Documents, My Computer and folder entries use fixed icons. displayName is set
     ''' only for local entries.
     ''' </summary>
-    Private Function GetLocalBitmap(ByVal de As DirEntry, ByRef displayName As String, remote As Boolean) As Integer
+    Private Function GetLocalBitmap(ByVal entry As DirEntry, ByRef displayName As String, remote As Boolean) As Integer
         Dim fname As String
         If remote = True Then
-            fname = de.filename
+            fname = entry.filename
         Else
-            fname = de.fullpath
+            fname = entry.fullpath
         End If
 
-        If de.dType = DirEntryType.DET_DESKTOP Then
+        If entry.dType = DirEntryType.DET_DESKTOP Then
             If Not remote Then
-                displayName = de.filename
+                displayName = entry.filename
             End If
             Return IMAGE_INDEXES.IMG_DESKTOP
 
-        ElseIf de.dType = DirEntryType.DET_MY_DOCUMENTS Then
+        ElseIf entry.dType = DirEntryType.DET_MY_DOCUMENTS Then
             If Not remote Then
-                displayName = de.filename
+                displayName = entry.filename
             End If
             Return IMAGE_INDEXES.IMG_MY_DOCUMENTS
 
-        ElseIf de.dType = DirEntryType.DET_MY_COMPUTER Then
+        ElseIf entry.dType = DirEntryType.DET_MY_COMPUTER Then
             If Not remote Then
-                displayName = de.filename
+                displayName = entry.filename
             End If
             Return IMAGE_INDEXES.IMG_MY_COMPUTER
 
-        ElseIf de.dType = DirEntryType.DET_DIRECTORY Then
+        ElseIf entry.dType = DirEntryType.DET_DIRECTORY Then
             If Not remote Then
-                displayName = de.filename
+                displayName = entry.filename
             End If
             Return IMAGE_INDEXES.IMG_FOLDER
         End If
 
-        Dim f1 As New System.IO.FileInfo(fname)
+        Dim fileInfo As New System.IO.FileInfo(fname)
 
-        Dim iIcon As Long
-        Dim szExt As String = f1.Extension.ToUpper()
+        Dim hBitmap As Long
+        Dim szExt As String = fileInfo.Extension.ToUpper()
         Dim szKey As String
 
         ' Executables, shortcuts and drives are keyed by full name because each may carry its own
@@ -367,10 +367,10 @@ lblFilename.Width, lblFilename.Height), style)
         ElseIf szExt = ".LNK" Then
             szKey = fname
         Else
-            szKey = f1.Extension.ToUpper()
+            szKey = fileInfo.Extension.ToUpper()
         End If
 
-        If de.dType = DirEntryType.DET_DRIVE Then
+        If entry.dType = DirEntryType.DET_DRIVE Then
             szKey = fname
         End If
 
@@ -390,25 +390,25 @@ lblFilename.Width, lblFilename.Height), style)
         End If
         ' Remote entries are looked up by name only, as there is no local file to read.
         If remote Then
-            m_iconExtractor.GetIconFromName(fname, 0, iIcon)
+            m_iconExtractor.GetIconFromName(fname, 0, hBitmap)
         Else
-            m_iconExtractor.GetIconFromFilename(fname, 0, iIcon, displayName)
+            m_iconExtractor.GetIconFromFilename(fname, 0, hBitmap, displayName)
         End If
 
         'Add the icon to our list.
-        imgIconsSmall.Images.Add(Image.FromHbitmap(New IntPtr(iIcon)))
+        imgIconsSmall.Images.Add(Image.FromHbitmap(New IntPtr(hBitmap)))
         ' The bitmap handle is deleted once the Image has been created from it.
-        m_iconExtractor.DeleteBitmap(iIcon)
+        m_iconExtractor.DeleteBitmap(hBitmap)
 
         If remote Then
-            m_iconExtractor.GetIconFromName(fname, -1, iIcon)
+            m_iconExtractor.GetIconFromName(fname, -1, hBitmap)
         Else
-            m_iconExtractor.GetIconFromFilename(fname, -1, iIcon, displayName)
+            m_iconExtractor.GetIconFromFilename(fname, -1, hBitmap, displayName)
         End If
 
         'Add the icon to our list.
-        imgIconsLarge.Images.Add(Image.FromHbitmap(New IntPtr(iIcon)))
-        m_iconExtractor.DeleteBitmap(iIcon)
+        imgIconsLarge.Images.Add(Image.FromHbitmap(New IntPtr(hBitmap)))
+        m_iconExtractor.DeleteBitmap(hBitmap)
         'Save index in our collection.
         colExtensions.Add(imgIconsSmall.Images.Count - 1, szKey)
         Return imgIconsSmall.Images.Count - 1
@@ -430,14 +430,14 @@ lblFilename.Width, lblFilename.Height), style)
             ' Directories are left out, so only files get a row, a bar and a size.
             If curEntry.dType <> DirEntryType.DET_DIRECTORY Then
                 Dim fileDispName As String = ""
-                Dim iIcon As Integer
+                Dim imageIndex As Integer
                 If action = Actions.Upload Then
-                    iIcon = GetLocalBitmap(curEntry, fileDispName, False)
+                    imageIndex = GetLocalBitmap(curEntry, fileDispName, False)
                 Else
-                    iIcon = GetLocalBitmap(curEntry, fileDispName, True)
+                    imageIndex = GetLocalBitmap(curEntry, fileDispName, True)
                 End If
 
-                Dim lvItem As New ListViewItem(curEntry.filename.Substring(curEntry.filename.LastIndexOf("\") + 1), iIcon)
+                Dim lvItem As New ListViewItem(curEntry.filename.Substring(curEntry.filename.LastIndexOf("\") + 1), imageIndex)
                 If action <> Actions.Upload Then
                     Dim currentDir As String = m_frmMain.multiXceed.GetCurrentFolder()
                     ' The root "/" already ends in a slash. "/pub" becomes "/pub/", so a file
@@ -476,8 +476,8 @@ lblFilename.Width, lblFilename.Height), style)
     ''' both.
     ''' </summary>
     Public Sub InitBitmaps()
-        Dim iIcon As Long
-        Dim p As String = ""
+        Dim hBitmap As Long
+        Dim displayName As String = ""
 
         If imgIconsSmall.Images.Count > 0 Then
             Return
@@ -493,73 +493,73 @@ lblFilename.Width, lblFilename.Height), style)
             .TransparentColor = Color.FromArgb(255, 255, 255)
         End With
 
-        Me.m_iconExtractor.GetIconFromCLSID(0, 0, iIcon, Me.permanentDisplayNames(0))
+        Me.m_iconExtractor.GetIconFromCLSID(0, 0, hBitmap, Me.permanentDisplayNames(0))
 
         'Add the icon to our list.
-        imgIconsSmall.Images.Add(Image.FromHbitmap(New IntPtr(iIcon)))
-        m_iconExtractor.DeleteBitmap(iIcon)
+        imgIconsSmall.Images.Add(Image.FromHbitmap(New IntPtr(hBitmap)))
+        m_iconExtractor.DeleteBitmap(hBitmap)
 
-        Me.m_iconExtractor.GetIconFromCLSID(0, -1, iIcon, Me.permanentDisplayNames(0))
+        Me.m_iconExtractor.GetIconFromCLSID(0, -1, hBitmap, Me.permanentDisplayNames(0))
 
         'Add the icon to our list.
-        imgIconsLarge.Images.Add(Image.FromHbitmap(New IntPtr(iIcon)))
-        m_iconExtractor.DeleteBitmap(iIcon)
+        imgIconsLarge.Images.Add(Image.FromHbitmap(New IntPtr(hBitmap)))
+        m_iconExtractor.DeleteBitmap(hBitmap)
 
         'My Documents.
-        m_iconExtractor.GetIconFromCLSID(5, 0, iIcon, Me.permanentDisplayNames(1))
+        m_iconExtractor.GetIconFromCLSID(5, 0, hBitmap, Me.permanentDisplayNames(1))
 
         'Add the icon to our list.
-        imgIconsSmall.Images.Add(Image.FromHbitmap(New IntPtr(iIcon)))
+        imgIconsSmall.Images.Add(Image.FromHbitmap(New IntPtr(hBitmap)))
 
-        m_iconExtractor.DeleteBitmap(iIcon)
+        m_iconExtractor.DeleteBitmap(hBitmap)
 
-        Me.m_iconExtractor.GetIconFromCLSID(5, -1, iIcon, Me.permanentDisplayNames(1))
+        Me.m_iconExtractor.GetIconFromCLSID(5, -1, hBitmap, Me.permanentDisplayNames(1))
 
         'Add the icon to our list.
-        imgIconsLarge.Images.Add(Image.FromHbitmap(New IntPtr(iIcon)))
-        m_iconExtractor.DeleteBitmap(iIcon)
+        imgIconsLarge.Images.Add(Image.FromHbitmap(New IntPtr(hBitmap)))
+        m_iconExtractor.DeleteBitmap(hBitmap)
 
         'My Computer.
-        m_iconExtractor.GetIconFromCLSID(17, 0, iIcon, Me.permanentDisplayNames(2))
+        m_iconExtractor.GetIconFromCLSID(17, 0, hBitmap, Me.permanentDisplayNames(2))
 
         'Add the icon to our list.
-        imgIconsSmall.Images.Add(Image.FromHbitmap(New IntPtr(iIcon)))
+        imgIconsSmall.Images.Add(Image.FromHbitmap(New IntPtr(hBitmap)))
 
-        m_iconExtractor.DeleteBitmap(iIcon)
+        m_iconExtractor.DeleteBitmap(hBitmap)
 
-        m_iconExtractor.GetIconFromCLSID(17, -1, iIcon, Me.permanentDisplayNames(2))
+        m_iconExtractor.GetIconFromCLSID(17, -1, hBitmap, Me.permanentDisplayNames(2))
 
         'Add the icon to our list.
-        imgIconsLarge.Images.Add(Image.FromHbitmap(New IntPtr(iIcon)))
-        m_iconExtractor.DeleteBitmap(iIcon)
+        imgIconsLarge.Images.Add(Image.FromHbitmap(New IntPtr(hBitmap)))
+        m_iconExtractor.DeleteBitmap(hBitmap)
 
         'folder 
         m_iconExtractor.GetIconFromFilename(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles), _
-                                                 0, iIcon, p)
+                                                 0, hBitmap, displayName)
 
         'Add the icon to our list.
-        imgIconsSmall.Images.Add(Image.FromHbitmap(New IntPtr(iIcon)))
-        m_iconExtractor.DeleteBitmap(iIcon)
+        imgIconsSmall.Images.Add(Image.FromHbitmap(New IntPtr(hBitmap)))
+        m_iconExtractor.DeleteBitmap(hBitmap)
 
         m_iconExtractor.GetIconFromFilename(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles), _
-                             -1, iIcon, p)
+                             -1, hBitmap, displayName)
 
         'Add the icon to our list.
-        imgIconsLarge.Images.Add(Image.FromHbitmap(New IntPtr(iIcon)))
-        m_iconExtractor.DeleteBitmap(iIcon)
+        imgIconsLarge.Images.Add(Image.FromHbitmap(New IntPtr(hBitmap)))
+        m_iconExtractor.DeleteBitmap(hBitmap)
 
         'Internet connection.
-        m_iconExtractor.GetIconFromCLSID(18, 0, iIcon, p)
+        m_iconExtractor.GetIconFromCLSID(18, 0, hBitmap, displayName)
 
         'Add the icon to our list.
-        imgIconsSmall.Images.Add(Image.FromHbitmap(New IntPtr(iIcon)))
-        m_iconExtractor.DeleteBitmap(iIcon)
+        imgIconsSmall.Images.Add(Image.FromHbitmap(New IntPtr(hBitmap)))
+        m_iconExtractor.DeleteBitmap(hBitmap)
 
-        m_iconExtractor.GetIconFromCLSID(18, -1, iIcon, p)
+        m_iconExtractor.GetIconFromCLSID(18, -1, hBitmap, displayName)
 
         'Add the icon to our list.
-        imgIconsLarge.Images.Add(Image.FromHbitmap(New IntPtr(iIcon)))
-        m_iconExtractor.DeleteBitmap(iIcon)
+        imgIconsLarge.Images.Add(Image.FromHbitmap(New IntPtr(hBitmap)))
+        m_iconExtractor.DeleteBitmap(hBitmap)
 
         listFileTransfer.SmallImageList = imgIconsSmall
         listFileTransfer.LargeImageList = imgIconsLarge
