@@ -422,8 +422,7 @@ lblFilename.Width, lblFilename.Height), style)
         If imgIconsSmall.Images.Count = 0 Then
             InitBitmaps()
         End If
-        Dim colFilesToTransfer As New Collection
-        colFilesToTransfer = m_frmMain.GetColFilesToTransfer()
+        Dim colFilesToTransfer As Collection = m_frmMain.GetColFilesToTransfer()
         For i = 1 To colFilesToTransfer.Count
 
             Dim curEntry As DirEntry = colFilesToTransfer.Item(i)
