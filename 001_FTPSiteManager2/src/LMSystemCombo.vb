@@ -204,13 +204,13 @@ Public Class LMSystemCombo
         ComboBox1.Items.Clear()
 
         'first two entries are in registry somewhere.  DESKTOP.
-        ComboBox1.Items.Add(New LMSystemComboItem(permanentDisplayNames(0), 0, LMSystemCombo.LM_ENTRY_LEVEL.DESKTOP, VD_DESKTOP))
+        ComboBox1.Items.Add(New LMSystemComboItem(permanentDisplayNames(0), IMAGE_INDEXES.IMG_DESKTOP, LMSystemCombo.LM_ENTRY_LEVEL.DESKTOP, VD_DESKTOP))
 
         'PERSONAL
-        ComboBox1.Items.Add(New LMSystemComboItem(permanentDisplayNames(1), 1, LMSystemCombo.LM_ENTRY_LEVEL.COMPUTER, Environment.GetFolderPath(Environment.SpecialFolder.Personal)))
+        ComboBox1.Items.Add(New LMSystemComboItem(permanentDisplayNames(1), IMAGE_INDEXES.IMG_MY_DOCUMENTS, LMSystemCombo.LM_ENTRY_LEVEL.COMPUTER, Environment.GetFolderPath(Environment.SpecialFolder.Personal)))
 
         'MY.COMPUTER
-        ComboBox1.Items.Add(New LMSystemComboItem(permanentDisplayNames(2), 2, LMSystemCombo.LM_ENTRY_LEVEL.COMPUTER, VD_MY_COMPUTER))
+        ComboBox1.Items.Add(New LMSystemComboItem(permanentDisplayNames(2), IMAGE_INDEXES.IMG_MY_COMPUTER, LMSystemCombo.LM_ENTRY_LEVEL.COMPUTER, VD_MY_COMPUTER))
 
         'now that we have the drives under MY COMPUTER, we add the sub items of My Computer
         Dim dirDisplay As String = ""
@@ -426,7 +426,7 @@ Public Class LMSystemCombo
 
         Dim itemDisplay As String
         ' In the closed box, folder rows show their full path without indent.
-        If Not blnDrawBox And CType(thisCbx.m_level, Integer) >= 3 Then
+        If Not blnDrawBox And thisCbx.m_level >= LMSystemCombo.LM_ENTRY_LEVEL.FOLDER Then
             itemDisplay = thisCbx.m_fullPath
         Else
             itemDisplay = thisCbx.m_text
@@ -438,10 +438,10 @@ Public Class LMSystemCombo
             leftmargin = 0
         Else
             ' 10 pixels per level, so level 2 is indented 20.
-            leftmargin = CType(thisCbx.m_level, Integer) * 10
+            leftmargin = thisCbx.m_level * 10
         End If
 
-        Dim textSize As SizeF = CType(e.Graphics.MeasureString(itemDisplay, ComboBox1.Font), SizeF)
+        Dim textSize As SizeF = e.Graphics.MeasureString(itemDisplay, ComboBox1.Font)
 
         Dim textBrush As Brush
         Dim focusRect As Rectangle = New Rectangle(e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height)
