@@ -14,9 +14,9 @@ Public Class LMSystemCombo
         InitializeComponent()
 
         'since we know which index goes where, we must now add them in from 0 to 2.
-        Dim dummy As String = ""
+        Dim displayName As String = ""
 
-        Dim i_idx As Long
+        Dim hBitmap As Long
 
         ' These settings apply to the icons added below, including the per-folder icons added
         ' later by GetBitmap. Pure white pixels are drawn as transparent.
@@ -25,18 +25,18 @@ Public Class LMSystemCombo
         imgSmallIcons.TransparentColor = Color.FromArgb(255, 255, 255)
 
         ' The order here must match IMAGE_INDEXES and permanentDisplayNames: desktop at 0,
-        ' documents at 1, computer at 2. i_idx receives a bitmap handle, not a list index.
-        m_iconExtractor.GetIconFromCLSID(0, 0, i_idx, dummy)
-        imgSmallIcons.Images.Add(Drawing.Image.FromHbitmap(New IntPtr(i_idx)))
-        permanentDisplayNames(0) = dummy
+        ' documents at 1, computer at 2. hBitmap receives a bitmap handle, not a list index.
+        m_iconExtractor.GetIconFromCLSID(0, 0, hBitmap, displayName)
+        imgSmallIcons.Images.Add(Drawing.Image.FromHbitmap(New IntPtr(hBitmap)))
+        permanentDisplayNames(0) = displayName
 
-        m_iconExtractor.GetIconFromCLSID(5, 0, i_idx, dummy)
-        imgSmallIcons.Images.Add(Drawing.Image.FromHbitmap(New IntPtr(i_idx)))
-        permanentDisplayNames(1) = dummy
+        m_iconExtractor.GetIconFromCLSID(5, 0, hBitmap, displayName)
+        imgSmallIcons.Images.Add(Drawing.Image.FromHbitmap(New IntPtr(hBitmap)))
+        permanentDisplayNames(1) = displayName
 
-        m_iconExtractor.GetIconFromCLSID(17, 0, i_idx, dummy)
-        imgSmallIcons.Images.Add(Drawing.Image.FromHbitmap(New IntPtr(i_idx)))
-        permanentDisplayNames(2) = dummy
+        m_iconExtractor.GetIconFromCLSID(17, 0, hBitmap, displayName)
+        imgSmallIcons.Images.Add(Drawing.Image.FromHbitmap(New IntPtr(hBitmap)))
+        permanentDisplayNames(2) = displayName
 
         ' m_currentDir is still Nothing here, so no item matches and the list falls back to
         ' selecting index 0.
@@ -159,11 +159,11 @@ Public Class LMSystemCombo
 
     Public Sub ChangeToParentDir()
 
-        Dim l As LMSystemComboItem = ComboBox1.SelectedItem
+        Dim item As LMSystemComboItem = ComboBox1.SelectedItem
         ' The Documents entry and desktop folders are tagged COMPUTER, so their parent is the
         ' desktop. m_level is the row's indent depth: from depth 2 on, a drive root is DRIVES and
         ' any other row is a folder under a drive, Documents or a desktop folder.
-        Select Case If(l.m_level < LMSystemCombo.LM_ENTRY_LEVEL.DRIVES OrElse System.IO.Directory.GetLogicalDrives().Contains(l.m_fullPath), l.m_level, LMSystemCombo.LM_ENTRY_LEVEL.FOLDER)
+        Select Case If(item.m_level < LMSystemCombo.LM_ENTRY_LEVEL.DRIVES OrElse System.IO.Directory.GetLogicalDrives().Contains(item.m_fullPath), item.m_level, LMSystemCombo.LM_ENTRY_LEVEL.FOLDER)
             Case LMSystemCombo.LM_ENTRY_LEVEL.DESKTOP
                 'do not change to parent from the desktop as it is already the root.
                 Exit Sub
@@ -183,9 +183,9 @@ Public Class LMSystemCombo
 
     Private Function GetBitmap(ByVal itemName As String, ByRef displayName As String) As Integer
 
-        Dim tempIdx As Long
-        m_iconExtractor.GetIconFromFilename(itemName, 0, tempIdx, displayName)
-        imgSmallIcons.Images.Add(Drawing.Image.FromHbitmap(New IntPtr(tempIdx)))
+        Dim hBitmap As Long
+        m_iconExtractor.GetIconFromFilename(itemName, 0, hBitmap, displayName)
+        imgSmallIcons.Images.Add(Drawing.Image.FromHbitmap(New IntPtr(hBitmap)))
 
         ' This index is valid only until the next RefreshComboItems trims the list back to three.
         Return imgSmallIcons.Images.Count - 1
@@ -216,7 +216,7 @@ Public Class LMSystemCombo
         Dim dirDisplay As String = ""
 
         'then shared directories.
-        Dim curItem As String
+        Dim drive As String
 
         'Go into the document and settings and get into the desktop represented.
         Dim desktop As String = FixDirBackSlash(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
@@ -229,9 +229,9 @@ Public Class LMSystemCombo
             ' advances.
             Try
                 If GetAttr(desktop & desktopDir) And FileAttribute.Directory Then
-                    Dim i_index As Integer = Me.GetBitmap(desktop & desktopDir, dirDisplay)
+                    Dim imageIndex As Integer = Me.GetBitmap(desktop & desktopDir, dirDisplay)
 
-                    ComboBox1.Items.Add(New LMSystemComboItem(dirDisplay, i_index, LMSystemCombo.LM_ENTRY_LEVEL.COMPUTER, desktop & desktopDir))
+                    ComboBox1.Items.Add(New LMSystemComboItem(dirDisplay, imageIndex, LMSystemCombo.LM_ENTRY_LEVEL.COMPUTER, desktop & desktopDir))
 
                     If Not m_currentDir Is Nothing AndAlso m_currentDir.StartsWith(desktop & desktopDir) Then
                         'parse it to get the extended parts and add those combobox items as well.
@@ -243,12 +243,12 @@ Public Class LMSystemCombo
                         Dim remainParts() As String = remainItem.Split(New Char() {"\"})
 
                         Dim partCtr As Integer
-                        Dim tempPartial As String = desktop & desktopDir & "\"
+                        Dim partialPath As String = desktop & desktopDir & "\"
                         For partCtr = 1 To UBound(remainParts) - 1
-                            tempPartial = FixDirBackSlash(tempPartial & remainParts(partCtr))
-                            i_index = Me.GetBitmap(tempPartial, dirDisplay)
+                            partialPath = FixDirBackSlash(partialPath & remainParts(partCtr))
+                            imageIndex = Me.GetBitmap(partialPath, dirDisplay)
 
-                            ComboBox1.Items.Add(New LMSystemComboItem(dirDisplay, i_index, partCtr + 1, tempPartial))
+                            ComboBox1.Items.Add(New LMSystemComboItem(dirDisplay, imageIndex, partCtr + 1, partialPath))
 
                         Next
                     End If
@@ -276,9 +276,9 @@ Public Class LMSystemCombo
             Try
                 If GetAttr(desktop & desktopDir) And FileAttribute.Directory Then
 
-                    Dim i_index As Integer = Me.GetBitmap(desktop & desktopDir, dirDisplay)
+                    Dim imageIndex As Integer = Me.GetBitmap(desktop & desktopDir, dirDisplay)
 
-                    ComboBox1.Items.Add(New LMSystemComboItem(dirDisplay, i_index, LMSystemCombo.LM_ENTRY_LEVEL.COMPUTER, desktop & desktopDir))
+                    ComboBox1.Items.Add(New LMSystemComboItem(dirDisplay, imageIndex, LMSystemCombo.LM_ENTRY_LEVEL.COMPUTER, desktop & desktopDir))
 
                     If Not m_currentDir Is Nothing AndAlso m_currentDir.StartsWith(desktop & desktopDir) Then
                         'parse it to get the extended parts and add those combobox items as well.
@@ -287,12 +287,12 @@ Public Class LMSystemCombo
                         Dim remainParts() As String = remainItem.Split(New Char() {"\"})
 
                         Dim partCtr As Integer
-                        Dim tempPartial As String = desktop & desktopDir & "\"
+                        Dim partialPath As String = desktop & desktopDir & "\"
                         For partCtr = 1 To UBound(remainParts) - 1
-                            tempPartial = FixDirBackSlash(tempPartial & remainParts(partCtr))
-                            i_index = Me.GetBitmap(tempPartial, dirDisplay)
+                            partialPath = FixDirBackSlash(partialPath & remainParts(partCtr))
+                            imageIndex = Me.GetBitmap(partialPath, dirDisplay)
 
-                            ComboBox1.Items.Add(New LMSystemComboItem(dirDisplay, i_index, partCtr + 1, tempPartial))
+                            ComboBox1.Items.Add(New LMSystemComboItem(dirDisplay, imageIndex, partCtr + 1, partialPath))
 
                         Next
                     End If
@@ -305,8 +305,8 @@ Public Class LMSystemCombo
 
         'now we can add the folders under my computer. continue to look to see if there is still a match in the current dir.
         For idx As Integer = 0 To ComboBox1.Items.Count - 1
-            Dim l As LMSystemComboItem = ComboBox1.Items(idx)
-            If l.m_fullPath = m_currentDir Then
+            Dim item As LMSystemComboItem = ComboBox1.Items(idx)
+            If item.m_fullPath = m_currentDir Then
                 'we have our match
                 ComboBox1.SelectedIndex = idx
                 Exit For
@@ -326,12 +326,12 @@ Public Class LMSystemCombo
             Dim remainParts() As String = remainItem.Split(New Char() {"\"})
 
             Dim partCtr As Integer
-            Dim tempPartial As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal) + "\"
+            Dim partialPath As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal) + "\"
             For partCtr = 1 To UBound(remainParts) - 1
-                tempPartial = FixDirBackSlash(tempPartial & remainParts(partCtr))
-                Dim i_index As Integer = Me.GetBitmap(tempPartial, dirDisplay)
+                partialPath = FixDirBackSlash(partialPath & remainParts(partCtr))
+                Dim imageIndex As Integer = Me.GetBitmap(partialPath, dirDisplay)
 
-                ComboBox1.Items.Insert(1 + partCtr, New LMSystemComboItem(dirDisplay, i_index, partCtr + 1, tempPartial))
+                ComboBox1.Items.Insert(1 + partCtr, New LMSystemComboItem(dirDisplay, imageIndex, partCtr + 1, partialPath))
             Next
 
             ' After the loop, partCtr is one past the last inserted part. For {"", "a", "b", ""}
@@ -342,15 +342,15 @@ Public Class LMSystemCombo
         Dim drivectr As Integer = subDirCtr - 1
 
         Dim myComputerDirs() As String = System.IO.Directory.GetLogicalDrives()
-        For Each curItem In myComputerDirs
-            Dim indx As Integer = Me.GetBitmap(curItem, dirDisplay)
+        For Each drive In myComputerDirs
+            Dim driveImageIndex As Integer = Me.GetBitmap(drive, dirDisplay)
 
-            ComboBox1.Items.Insert(3 + drivectr, New LMSystemComboItem(dirDisplay, indx, LMSystemCombo.LM_ENTRY_LEVEL.DRIVES, curItem))
+            ComboBox1.Items.Insert(3 + drivectr, New LMSystemComboItem(dirDisplay, driveImageIndex, LMSystemCombo.LM_ENTRY_LEVEL.DRIVES, drive))
             drivectr += 1
 
             ' Matches a path on this drive ("C:\" or "/") but not the drive root itself, which is
             ' the drive entry just inserted.
-            If ComboBox1.SelectedIndex = -1 And Not m_currentDir = "" AndAlso (UCase(Mid(m_currentDir, 1, Len(curItem))) = curItem And Not UCase(m_currentDir) = curItem) Then
+            If ComboBox1.SelectedIndex = -1 And Not m_currentDir = "" AndAlso (UCase(Mid(m_currentDir, 1, Len(drive))) = drive And Not UCase(m_currentDir) = drive) Then
                 'we have our match
                 Dim remainDir As String = m_currentDir
                 Dim remainParts() As String = remainDir.Split(New Char() {"\", "/"})
@@ -359,16 +359,16 @@ Public Class LMSystemCombo
                 ' current path up to the next part, with its own separators ("/tmp/a\" gives
                 ' "/tmp\" and "/tmp/a\"). The loop stops at the empty part left by the trailing
                 ' backslash.
-                Dim tempPartial As String = curItem
+                Dim partialPath As String = drive
 
                 For idx = 1 To UBound(remainParts)
                     If remainParts(idx) = "" Then Exit For
-                    tempPartial = FixDirBackSlash(Mid(m_currentDir, 1, Len(tempPartial) + Len(remainParts(idx))))
-                    Dim i_index As Integer = Me.GetBitmap(tempPartial, dirDisplay)
+                    partialPath = FixDirBackSlash(Mid(m_currentDir, 1, Len(partialPath) + Len(remainParts(idx))))
+                    Dim imageIndex As Integer = Me.GetBitmap(partialPath, dirDisplay)
 
                     ' Each subfolder goes right after its drive and before the next drive. The
                     ' first level is depth 3.
-                    ComboBox1.Items.Insert(3 + drivectr, New LMSystemComboItem(dirDisplay, i_index, idx + 2, tempPartial))
+                    ComboBox1.Items.Insert(3 + drivectr, New LMSystemComboItem(dirDisplay, imageIndex, idx + 2, partialPath))
                     drivectr += 1
 
                 Next
@@ -378,8 +378,8 @@ Public Class LMSystemCombo
 
         ' Second pass, now including Documents subfolders and drive subfolders.
         For idx As Integer = 0 To ComboBox1.Items.Count - 1
-            Dim l As LMSystemComboItem = ComboBox1.Items(idx)
-            If m_currentDir = l.m_fullPath Then
+            Dim item As LMSystemComboItem = ComboBox1.Items(idx)
+            If m_currentDir = item.m_fullPath Then
                 'we have our match
                 ComboBox1.SelectedIndex = idx
                 Exit For
@@ -414,7 +414,7 @@ Public Class LMSystemCombo
 
         ' Index is -1 when the list is empty.
         If e.Index = -1 Then Exit Sub
-        Dim thisCbx As LMSystemComboItem = ComboBox1.Items(e.Index)
+        Dim item As LMSystemComboItem = ComboBox1.Items(e.Index)
 
 
         Dim Selected As Boolean = (e.State And DrawItemState.Selected) <> 0
@@ -426,10 +426,10 @@ Public Class LMSystemCombo
 
         Dim itemDisplay As String
         ' In the closed box, folder rows show their full path without indent.
-        If Not blnDrawBox And thisCbx.m_level >= LMSystemCombo.LM_ENTRY_LEVEL.FOLDER Then
-            itemDisplay = thisCbx.m_fullPath
+        If Not blnDrawBox And item.m_level >= LMSystemCombo.LM_ENTRY_LEVEL.FOLDER Then
+            itemDisplay = item.m_fullPath
         Else
-            itemDisplay = thisCbx.m_text
+            itemDisplay = item.m_text
         End If
 
         Dim leftmargin As Integer
@@ -438,7 +438,7 @@ Public Class LMSystemCombo
             leftmargin = 0
         Else
             ' 10 pixels per level, so level 2 is indented 20.
-            leftmargin = thisCbx.m_level * 10
+            leftmargin = item.m_level * 10
         End If
 
         Dim textSize As SizeF = e.Graphics.MeasureString(itemDisplay, ComboBox1.Font)
@@ -466,7 +466,7 @@ Public Class LMSystemCombo
             e.Graphics.FillRectangle(SystemBrushes.Highlight, focusRect)
         End If
 
-        e.Graphics.DrawImage(imgSmallIcons.Images(thisCbx.m_imgIndex), leftmargin + e.Bounds.Left + 2, e.Bounds.Top)
+        e.Graphics.DrawImage(imgSmallIcons.Images(item.m_imgIndex), leftmargin + e.Bounds.Left + 2, e.Bounds.Top)
 
         e.Graphics.DrawString(itemDisplay, ComboBox1.Font, textBrush, leftmargin + e.Bounds.Left + imgSmallIcons.ImageSize.Width + 5, e.Bounds.Top + 1)
 
