@@ -37,14 +37,14 @@ Public Class nListView 'Version 2015.01.15
     Protected Overrides Sub WndProc(ByRef m As Message)
         MyBase.WndProc(m)
         If m.Msg = 277 Then
-            Dim lv As ListViewItem = Me.TopItem
+            Dim topItem As ListViewItem = Me.TopItem
             For Each row As PbarData In Pbar.Keys
-                Dim Top As Integer = (CType(row.Tag.Remove(0, 11), Integer) - lv.Index) * lv.Bounds.Height + 7
-                If Top < 24 Then
+                Dim barTop As Integer = (CType(row.Tag.Remove(0, 11), Integer) - topItem.Index) * topItem.Bounds.Height + 7
+                If barTop < 24 Then
                     Pbar(row).Visible = False
                 Else
                     Pbar(row).Visible = True
-                    Pbar(row).Top = Top
+                    Pbar(row).Top = barTop
                 End If
             Next
         End If
@@ -56,8 +56,8 @@ Public Class nListView 'Version 2015.01.15
     Public Sub AddProgressBar(ByVal ProgressBarName As String, ByVal Row As Integer, ByVal Column As Integer)
         ' Names are unique across all columns. A repeat throws DuplicateNameException before
         ' anything is added.
-        For Each row2 As PbarData In Pbar.Keys ' optional: check Tag dupplicate
-            If (row2.Tag = ProgressBarName) Then
+        For Each existing As PbarData In Pbar.Keys ' optional: check Tag dupplicate
+            If (existing.Tag = ProgressBarName) Then
                 Throw New System.Data.DuplicateNameException()
             End If
         Next
@@ -71,35 +71,35 @@ Public Class nListView 'Version 2015.01.15
         Pb.Width = Columns(Column).Width
         Pb.Height = Items(Row).SubItems(Column).Bounds.Height
 
-        Dim str As New PbarData
-        str.Tag = ProgressBarName
-        str.Column = Column
+        Dim key As New PbarData
+        key.Tag = ProgressBarName
+        key.Column = Column
         Me.Controls.Add(Pb)
-        Pbar.Add(str, Pb)
+        Pbar.Add(key, Pb)
 
     End Sub
     Public Sub removeAllBars()
         ' This removes every child control, not only the bars; the bars are disposed.
-        For Each b As ProgressBar In Pbar.Values
-            b.Dispose()
+        For Each bar As ProgressBar In Pbar.Values
+            bar.Dispose()
         Next
         Me.Controls.Clear()
         Pbar.Clear()
     End Sub
     Public Function getPB(name As String) As ProgressBar
-        For Each p As PbarData In Pbar.Keys
-            If name = p.Tag Then
-                Return Pbar(p)
+        For Each key As PbarData In Pbar.Keys
+            If name = key.Tag Then
+                Return Pbar(key)
             End If
         Next
         ' Nothing when no bar has this name.
         Return Nothing
     End Function
     Public Sub RemoveProgressBar(ByVal ProgressBarName As String)
-        For Each c As Control In Me.Controls
-            If c.Tag = ProgressBarName Then
-                Me.Controls.Remove(c)
-                c.Dispose()
+        For Each child As Control In Me.Controls
+            If child.Tag = ProgressBarName Then
+                Me.Controls.Remove(child)
+                child.Dispose()
 
                 For Each row As PbarData In Pbar.Keys
                     If row.Tag = ProgressBarName Then
@@ -132,20 +132,20 @@ Public Class nListView 'Version 2015.01.15
     ''' </summary>
     Private Sub PbarSize_changed()
         For Each row As PbarData In Pbar.Keys
-            Dim Width As Integer
+            Dim barLeft As Integer
             Dim i As Integer
             For i = 0 To Columns.Count - 1
                 If i <> row.Column Then
-                    Width += Columns(i).Width
+                    barLeft += Columns(i).Width
                 Else
-                    Pbar(row).Left = Width
+                    Pbar(row).Left = barLeft
                     Pbar(row).Width = Columns(i).Width
                     Exit For
                 End If
             Next
-            ' Width is declared inside the loop but keeps its value across passes, so it must be
+            ' barLeft is declared inside the loop but keeps its value across passes, so it must be
             ' reset for each bar.
-            Width = 0
+            barLeft = 0
         Next
     End Sub
 #End Region
