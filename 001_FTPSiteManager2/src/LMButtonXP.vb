@@ -55,7 +55,7 @@ Public Class LMButtonXP
 
     ' create the bitmap disable
     Private Sub CreateBitmapDisable(ByRef img As Image)
-        Dim newc As Integer
+        Dim grey As Integer
 
         bmpdisable = New Bitmap(img)
 
@@ -71,8 +71,8 @@ Public Class LMButtonXP
                     ' The weights add up to 129, so every visible pixel becomes a grey between 97
                     ' and 226 (white gives 226). FromArgb without alpha makes those pixels opaque,
                     ' while fully transparent pixels keep their value.
-                    newc = col.R * 54 / 255 + col.G * 66 / 255 + col.B * 9 / 255 + 97
-                    col = Color.FromArgb(newc, newc, newc)
+                    grey = col.R * 54 / 255 + col.G * 66 / 255 + col.B * 9 / 255 + 97
+                    col = Color.FromArgb(grey, grey, grey)
                     bmpdisable.SetPixel(i, j, col)
                 End If
             Next
@@ -82,8 +82,8 @@ Public Class LMButtonXP
     Private Sub PictureBox_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         Dim img As Image
         Dim background As Image
-        Dim imgWidth As Integer
-        Dim imgHeight As Integer
+        Dim imgLeft As Integer
+        Dim imgTop As Integer
 
         ' islarge chooses the 31 background over the 24 one, and that background is drawn whenever
         ' no image is set or the pointer is over the button.
@@ -103,8 +103,8 @@ Public Class LMButtonXP
 
         ' Centres the image; an image larger than the control gets negative offsets and is
         ' clipped.
-        imgWidth = (Me.Width - img.Width) / 2
-        imgHeight = (Me.Height - img.Height) / 2
+        imgLeft = (Me.Width - img.Width) / 2
+        imgTop = (Me.Height - img.Height) / 2
 
         ' draw image
         If Me.Enabled = False Then
@@ -114,13 +114,10 @@ Public Class LMButtonXP
                 CreateBitmapDisable(img)
             End If
 
-            e.Graphics.DrawImage(bmpdisable, imgWidth, imgHeight)
+            e.Graphics.DrawImage(bmpdisable, imgLeft, imgTop)
         ElseIf inside = True Then
             Dim ia As New Imaging.ImageAttributes
             Dim cm As New Imaging.ColorMatrix
-            Dim col As Color
-
-            col = Color.Yellow
 
             cm.Matrix00 = 1.0F
             cm.Matrix11 = 1.0F
@@ -139,9 +136,9 @@ Public Class LMButtonXP
                                  GraphicsUnit.Pixel, ia)
             ia.Dispose()
 
-            e.Graphics.DrawImage(img, imgWidth, imgHeight)
+            e.Graphics.DrawImage(img, imgLeft, imgTop)
         Else
-            e.Graphics.DrawImage(img, imgWidth, imgHeight)
+            e.Graphics.DrawImage(img, imgLeft, imgTop)
         End If
         ' Each read of the image list gives a new copy of the image.
         img.Dispose()
