@@ -11,23 +11,23 @@ Module Program
     Const Legacy As String = "Software\DalsaTix\FTPCoyDirConfiguration"
 
     Sub Main(ByVal args() As String)
-        Dim dxh As New DALSATIXHosting(args(0), args(1))
-        dxh.LoadAllServers() : Show("LoadAllServers", dxh)
-        dxh.FetchDemoHosting(args(2)) : Show("FetchDemoHosting " & args(2), dxh)
+        Dim hosting As New DALSATIXHosting(args(0), args(1))
+        hosting.LoadAllServers() : Show("LoadAllServers", hosting)
+        hosting.FetchDemoHosting(args(2)) : Show("FetchDemoHosting " & args(2), hosting)
         Dim sample As Boolean = Registry.CurrentUser.OpenSubKey(Legacy) Is Nothing
         If sample Then
             With Registry.CurrentUser.CreateSubKey(Legacy)
                 .SetValue("Server", "ftp.legacy.example") : .SetValue("Login", "copydir") : .SetValue("Password", "s3cret") : .SetValue("ServerPath", "/htdocs") : .Close()
             End With
         End If
-        dxh.LoadFTPCopyDirConnection() : Show("LoadFTPCopyDirConnection", dxh)
+        hosting.LoadFTPCopyDirConnection() : Show("LoadFTPCopyDirConnection", hosting)
         If sample Then Registry.CurrentUser.DeleteSubKeyTree(Legacy)
     End Sub
 
-    Sub Show(ByVal what As String, ByVal dxh As DALSATIXHosting)
-        Console.WriteLine(what & ": m_lastError = """ & dxh.m_lastError & """")
-        For Each c As FtpConnection In dxh.m_servers
-            Console.WriteLine("  " & String.Join(" | ", c.entryName, c.hostName, c.port, c.username, c.password, c.defaultFolder, c.type, c.creationDate.ToString("yyyy-MM-dd")))
+    Sub Show(ByVal what As String, ByVal hosting As DALSATIXHosting)
+        Console.WriteLine(what & ": m_lastError = """ & hosting.m_lastError & """")
+        For Each connection As FtpConnection In hosting.m_servers
+            Console.WriteLine("  " & String.Join(" | ", connection.entryName, connection.hostName, connection.port, connection.username, connection.password, connection.defaultFolder, connection.type, connection.creationDate.ToString("yyyy-MM-dd")))
         Next
     End Sub
 End Module
