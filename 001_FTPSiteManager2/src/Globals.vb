@@ -130,8 +130,8 @@ Public Module Globals
 
                 ' display name
                 ' -------------
-                Dim sname As String = GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & i, "EntryName")
-                Dim displayName As String = sname
+                Dim entryName As String = GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & i, "EntryName")
+                Dim displayName As String = entryName
                 ' A duplicate name gets a suffix starting at " (2)". Each rename rescans the
                 ' existing entries, so "Site" becomes "Site (3)" when "Site" and "Site (2)" are
                 ' both taken. Only entries that existed before this migration are compared.
@@ -142,7 +142,7 @@ Public Module Globals
                         Using subkey As RegistryKey = rootKey.OpenSubKey("Connection" & j)
                             If displayName = subkey.GetValue("displayName") Then
                                 forbidden = True
-                                displayName = sname & " (" & connIndex & ")"
+                                displayName = entryName & " (" & connIndex & ")"
                                 Exit For
                             End If
                         End Using
@@ -205,23 +205,23 @@ Public Module Globals
         For i As Integer = 1 To CInt(keyLMFTP.GetValue("count", 0))
             Dim key As RegistryKey = keyLMFTP.OpenSubKey("Connection" & i)
             If key Is Nothing Then Continue For
-            Dim crt As New FtpConnection
-            crt.creationDate = CDate(key.GetValue("creationDate", Now))
-            crt.defaultFolder = key.GetValue("defaultFolder", "")
-            crt.entryName = key.GetValue("displayName", "")
-            crt.domain = key.GetValue("domain", "")
-            crt.remoteDir = key.GetValue("folder", "/")
-            crt.hostName = key.GetValue("host", "")
-            crt.localDir = key.GetValue("localDir", "")
-            crt.passiveMode = key.GetValue("passiveMode", 0)
-            crt.password = g_crypto.Decrypt(key.GetValue("password", ""), "Password")
-            crt.port = key.GetValue("port", 21)
-            crt.startPage = key.GetValue("startPage", "")
-            crt.type = key.GetValue("type", 3)
-            crt.useFirewall = key.GetValue("useFirewall", 0)
-            crt.username = key.GetValue("username", "")
+            Dim connection As New FtpConnection
+            connection.creationDate = CDate(key.GetValue("creationDate", Now))
+            connection.defaultFolder = key.GetValue("defaultFolder", "")
+            connection.entryName = key.GetValue("displayName", "")
+            connection.domain = key.GetValue("domain", "")
+            connection.remoteDir = key.GetValue("folder", "/")
+            connection.hostName = key.GetValue("host", "")
+            connection.localDir = key.GetValue("localDir", "")
+            connection.passiveMode = key.GetValue("passiveMode", 0)
+            connection.password = g_crypto.Decrypt(key.GetValue("password", ""), "Password")
+            connection.port = key.GetValue("port", 21)
+            connection.startPage = key.GetValue("startPage", "")
+            connection.type = key.GetValue("type", 3)
+            connection.useFirewall = key.GetValue("useFirewall", 0)
+            connection.username = key.GetValue("username", "")
             ' A repeated name would make Collection.Add throw; the first entry wins.
-            If Not g_connections.Contains(crt.entryName) Then g_connections.Add(crt, crt.entryName)
+            If Not g_connections.Contains(connection.entryName) Then g_connections.Add(connection, connection.entryName)
         Next
     End Sub
 
@@ -235,7 +235,7 @@ Public Module Globals
         'new connection which should immediately appear is at the end of the list. the
         ' New connection are loaded by reading the windows registry
         ' Temp variables for reading each connections
-        Dim crt As FtpConnection
+        Dim connection As FtpConnection
         Dim keyLMFTP As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\DALSATIX\LMFTP")
         ' The flag is read before the key tree is deleted so that its value can be written back
         ' afterwards.
@@ -243,35 +243,35 @@ Public Module Globals
         keyLMFTP.SetValue("scannedFTP1Connections", True)
 
         ' Save the connections in the file system
-        Dim keysoftLM As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\DALSATIX")
+        Dim keyDalsatix As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\DALSATIX")
 
         ' Empty the LMFTP
         ' ---------------
-        keysoftLM.DeleteSubKeyTree("LMFTP", False)
-        Dim keyUcroot As RegistryKey = keysoftLM.CreateSubKey("LMFTP")
-        Dim keyucConnection As RegistryKey
+        keyDalsatix.DeleteSubKeyTree("LMFTP", False)
+        Dim keyRoot As RegistryKey = keyDalsatix.CreateSubKey("LMFTP")
+        Dim keyConnection As RegistryKey
 
         ' Rewrite
         ' ---------------
-        keyUcroot.SetValue("count", g_connections.Count)
+        keyRoot.SetValue("count", g_connections.Count)
         ' g_connections is a 1-based Collection.
         For i As Integer = 1 To g_connections.Count
-            crt = g_connections(i)
-            keyucConnection = keyUcroot.CreateSubKey("Connection" & i)
-            keyucConnection.SetValue("creationDate", crt.creationDate.ToString("yyyy-MM-dd"))
-            keyucConnection.SetValue("defaultFolder", crt.defaultFolder)
-            keyucConnection.SetValue("displayName", crt.entryName)
-            keyucConnection.SetValue("domain", crt.domain)
-            keyucConnection.SetValue("folder", crt.remoteDir)
-            keyucConnection.SetValue("host", crt.hostName)
-            keyucConnection.SetValue("localDir", crt.localDir)
-            keyucConnection.SetValue("passiveMode", crt.passiveMode)
-            keyucConnection.SetValue("password", g_crypto.Encrypt(crt.password, "Password"))
-            keyucConnection.SetValue("port", crt.port)
-            keyucConnection.SetValue("startPage", crt.startPage)
-            keyucConnection.SetValue("type", crt.type)
-            keyucConnection.SetValue("useFirewall", crt.useFirewall)
-            keyucConnection.SetValue("username", crt.username)
+            connection = g_connections(i)
+            keyConnection = keyRoot.CreateSubKey("Connection" & i)
+            keyConnection.SetValue("creationDate", connection.creationDate.ToString("yyyy-MM-dd"))
+            keyConnection.SetValue("defaultFolder", connection.defaultFolder)
+            keyConnection.SetValue("displayName", connection.entryName)
+            keyConnection.SetValue("domain", connection.domain)
+            keyConnection.SetValue("folder", connection.remoteDir)
+            keyConnection.SetValue("host", connection.hostName)
+            keyConnection.SetValue("localDir", connection.localDir)
+            keyConnection.SetValue("passiveMode", connection.passiveMode)
+            keyConnection.SetValue("password", g_crypto.Encrypt(connection.password, "Password"))
+            keyConnection.SetValue("port", connection.port)
+            keyConnection.SetValue("startPage", connection.startPage)
+            keyConnection.SetValue("type", connection.type)
+            keyConnection.SetValue("useFirewall", connection.useFirewall)
+            keyConnection.SetValue("username", connection.username)
         Next
 
         ' The key is opened again because the earlier handle refers to the deleted tree.
@@ -289,17 +289,17 @@ Public Module Globals
     End Function
 
     Function ValidatePort(ByVal port As String) As Boolean
-        Dim p As Integer
+        Dim portNumber As Integer
         Try
             ' CInt rounds fractional text, so "80.6" becomes 81. Empty or non-numeric text throws
             ' and returns False.
-            p = CInt(port)
+            portNumber = CInt(port)
         Catch
             Return False
         End Try
 
         ' The accepted port range is 1 to 65535.
-        If p < 1 Or p > 65535 Then Return False Else Return True
+        If portNumber < 1 Or portNumber > 65535 Then Return False Else Return True
     End Function
 
     ''' <summary>
@@ -308,15 +308,15 @@ Public Module Globals
     ''' </summary>
     Function GetRepresentationType(ByVal filename As String) As Ftp.RepresentationType
         Try
-            Dim strTest As String
+            Dim suffix As String
             Dim i As Integer
 
             For i = 1 To g_ftpConfig.colTextExt.Count
-                strTest = "." + g_ftpConfig.colTextExt.Item(i)
+                suffix = "." + g_ftpConfig.colTextExt.Item(i)
 
                 ' Right gives the whole name when it is shorter than the extension, so such a name
                 ' simply does not match and the remaining extensions are still checked.
-                If Right(filename, Len(strTest)) = strTest Then
+                If Right(filename, Len(suffix)) = suffix Then
                     Return Ftp.RepresentationType.Ascii
                 End If
             Next
@@ -330,10 +330,10 @@ Public Module Globals
     ''' Copies the indices into a 1-based Collection so they no longer depend on the list view's
     ''' live selection.
     ''' </summary>
-    Function CopySelectedIndexCollection(ByVal col As ListView.SelectedIndexCollection) As Collection
+    Function CopySelectedIndexCollection(ByVal indices As ListView.SelectedIndexCollection) As Collection
         Dim ret As New Collection
-        For i As Integer = 0 To col.Count - 1
-            ret.Add(col.Item(i))
+        For i As Integer = 0 To indices.Count - 1
+            ret.Add(indices.Item(i))
         Next
         Return ret
     End Function
