@@ -163,7 +163,7 @@ Public Module Globals
                                                 , "DalsaTix.LMFtp.Globals") _
                                             , "Password"))
                 connection.SetValue("port", CInt(GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & i, "Port")))
-                connection.SetValue("type", 3)
+                connection.SetValue("type", CInt(FtpConnection.ConnectionType.FTP))
                 connection.SetValue("username", GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & i, "Username"))
                 connection.SetValue("localDir", GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & i, "LocalDir"))
                 connection.SetValue("passiveMode", CInt(GetSetting("DALSATIX FTP Site Manager", "Connections\Connection" & i, "PassiveMode")))
@@ -217,7 +217,7 @@ Public Module Globals
             connection.password = g_crypto.Decrypt(key.GetValue("password", ""), "Password")
             connection.port = key.GetValue("port", 21)
             connection.startPage = key.GetValue("startPage", "")
-            connection.type = key.GetValue("type", 3)
+            connection.type = key.GetValue("type", CInt(FtpConnection.ConnectionType.FTP))
             connection.useFirewall = key.GetValue("useFirewall", 0)
             connection.username = key.GetValue("username", "")
             ' A repeated name would make Collection.Add throw; the first entry wins.
