@@ -94,8 +94,7 @@ Public Module Globals
 #End If
         Else
             ' start application
-            Dim frm As New FormMain
-            Application.Run(frm)
+            Application.Run(New FormMain)
 
             ' one day it will be allowed for the user to use multiple sessions
             g_ftpConfig.nbTransferString = "1"
