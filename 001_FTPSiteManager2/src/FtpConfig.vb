@@ -19,15 +19,15 @@ Public Class FtpConfig
         defTransferMode = GetSetting("DALSATIX FTP Site Manager 2", "Config", "defTransferMode", 1)
 
         colTextExt = New Collection
-        Dim ext() As String
-        Dim strExt As String
+        Dim extensions() As String
+        Dim extensionList As String
         Dim i As Integer
-        strExt = GetSetting("DALSATIX FTP Site Manager 2", "Config", "textModeExtensions", "html;htm;txt;css;js;asp;vbs;php;bat;cgi;conf;ini;htaccess;c;cpp;h;hpp;java;lua;md5;mak;nfo;patch;pl;py;sql;svg;xml")
+        extensionList = GetSetting("DALSATIX FTP Site Manager 2", "Config", "textModeExtensions", "html;htm;txt;css;js;asp;vbs;php;bat;cgi;conf;ini;htaccess;c;cpp;h;hpp;java;lua;md5;mak;nfo;patch;pl;py;sql;svg;xml")
 
         ' Extensions are separated by semicolons. An empty stored string gives one empty entry.
-        ext = strExt.Split(";")
-        For i = 0 To UBound(ext)
-            colTextExt.Add(ext(i))
+        extensions = extensionList.Split(";")
+        For i = 0 To UBound(extensions)
+            colTextExt.Add(extensions(i))
         Next i
 
         useFirewall = Convert.ToBoolean(GetSetting("DALSATIX FTP Site Manager 2", "Firewall", "useFirewall", Boolean.FalseString))
@@ -56,34 +56,34 @@ Public Class FtpConfig
     Public Sub Save()
         SaveSetting("DALSATIX FTP Site Manager 2", "Config", "defTransferMode", defTransferMode)
         Dim i As Integer
-        Dim str As String
+        Dim extensionList As String
 
-        str = ""
+        extensionList = ""
 
         ' Collection indexes start at 1. The loop rebuilds the semicolon-joined form that Load
         ' splits.
         For i = 1 To colTextExt.Count
-            If str <> "" Then
-                str = str & ";"
+            If extensionList <> "" Then
+                extensionList = extensionList & ";"
             End If
-            str = str + colTextExt.Item(i)
+            extensionList = extensionList + colTextExt.Item(i)
         Next
 
-        SaveSetting("DALSATIX FTP Site Manager 2", "Config", "textModeExtensions", str)
+        SaveSetting("DALSATIX FTP Site Manager 2", "Config", "textModeExtensions", extensionList)
 
         SaveSetting("DALSATIX FTP Site Manager 2", "Firewall", "useFirewall", useFirewall.ToString())
         SaveSetting("DALSATIX FTP Site Manager 2", "Firewall", "firewallAddress", firewallAddress)
         SaveSetting("DALSATIX FTP Site Manager 2", "Firewall", "firewallPort", firewallPort)
         SaveSetting("DALSATIX FTP Site Manager 2", "Firewall", "firewallUsername", firewallUsername)
 
-        Dim strTmp As String
+        Dim storedPassword As String
         If firewallPassword <> "" Then
-            strTmp = g_crypto.Encrypt(firewallPassword, "DalsaTix.GalleTo.FtpConfig")
+            storedPassword = g_crypto.Encrypt(firewallPassword, "DalsaTix.GalleTo.FtpConfig")
         Else
-            strTmp = ""
+            storedPassword = ""
         End If
         
-        SaveSetting("DALSATIX FTP Site Manager 2", "Firewall", "firewallPassword", strTmp)
+        SaveSetting("DALSATIX FTP Site Manager 2", "Firewall", "firewallPassword", storedPassword)
 
         SaveSetting("DALSATIX FTP Site Manager 2", "Config", "ConfirmDisconnect", confirmDisconnect)
         SaveSetting("DALSATIX FTP Site Manager 2", "Config", "WarningFileSize", warningFileSize)
