@@ -318,7 +318,7 @@ Friend Class FormConnection2
 
 
     ' ================================================================================
-    ' FormConnection_Load
+    ' FormConnection2_Load
     '
     ' Abstract:
     '   Fill in the presets and copy the connection properties into the dialog.
@@ -326,7 +326,7 @@ Friend Class FormConnection2
 
     ' ================================================================================
     ' ================================================================================
-    Private Sub FormConnection_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+    Private Sub FormConnection2_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         ' Presets are filled first, then the fields are copied from m_connection so they show the
         ' saved values.
         InitPresets()
@@ -466,7 +466,7 @@ Friend Class FormConnection2
     End Sub
 
     ' ================================================================================
-    ' FormRegister_HelpRequested
+    ' FormConnection2_HelpRequested
     '
     ' Abstract:
     '   This event is triggered when the user presses the F1 key to request help
@@ -476,7 +476,7 @@ Friend Class FormConnection2
 
     ' ================================================================================
     ' ================================================================================
-    Private Sub FormRegister_HelpRequested(ByVal sender As System.Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs) Handles MyBase.HelpRequested
+    Private Sub FormConnection2_HelpRequested(ByVal sender As System.Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs) Handles MyBase.HelpRequested
         ' *** Open Connection Page ***
         HelpDlg()
     End Sub

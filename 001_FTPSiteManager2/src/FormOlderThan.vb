@@ -42,7 +42,7 @@ Public Class FormOlderThan
         HelpDlg()
     End Sub
 
-    Private Sub FormRegister_HelpRequested(ByVal sender As System.Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs) Handles MyBase.HelpRequested
+    Private Sub FormOlderThan_HelpRequested(ByVal sender As System.Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs) Handles MyBase.HelpRequested
         HelpDlg()
 
     End Sub

@@ -102,7 +102,7 @@ Public Class FormUploadSite
     Private Sub ButHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButHelp.Click
         HelpDlg()
     End Sub
-    Private Sub FormRegister_HelpRequested(ByVal sender As System.Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs) Handles Me.HelpRequested
+    Private Sub FormUploadSite_HelpRequested(ByVal sender As System.Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs) Handles Me.HelpRequested
         HelpDlg()
     End Sub
     ''' <summary>
