@@ -164,9 +164,9 @@ Friend Class FormConnection2
 
         cboProfile.Items.Clear()
         For index = 1 To colPresets.Count
-            Dim myConPreset As ConnectionPreset
-            myConPreset = colPresets.Item(index)
-            cboProfile.Items.Add(myConPreset.m_name)
+            Dim preset As ConnectionPreset
+            preset = colPresets.Item(index)
+            cboProfile.Items.Add(preset.m_name)
         Next index
 
 
@@ -371,33 +371,33 @@ Friend Class FormConnection2
         ' Note - cbpProfile.SelectedIndex is a zero based index, the
         ' collection is one based indexed.
 
-        Dim myConPreset As ConnectionPreset
+        Dim preset As ConnectionPreset
 
         ' The combo items were added in the same order as colPresets, so SelectedIndex + 1 picks
         ' the matching preset; index 0 maps to the blank first preset, which clears host, remote
         ' folder and start page.
-        myConPreset = colPresets.Item(cboProfile.SelectedIndex + 1)
+        preset = colPresets.Item(cboProfile.SelectedIndex + 1)
 
         ' *** Set Start Page ***
-        cboStartPage.Text = myConPreset.m_startPage
+        cboStartPage.Text = preset.m_startPage
 
         ' *** Set Host ***
-        txtHost.Text = myConPreset.m_ftpAddress
+        txtHost.Text = preset.m_ftpAddress
 
         ' *** Set Remote Dir ***
-        txtRemoteDir.Text = myConPreset.m_remoteDir
+        txtRemoteDir.Text = preset.m_remoteDir
 
         ' *** Set username (unless it is a blank) ***
-        If Not myConPreset.m_username = "" Then
+        If Not preset.m_username = "" Then
             ' Built-in presets have no credentials, so choosing one keeps whatever username was
             ' typed.
-            txtUsername.Text = myConPreset.m_username
+            txtUsername.Text = preset.m_username
         End If
 
         ' *** Set password (unless it is a blank) ***
-        If Not myConPreset.m_password = "" Then
+        If Not preset.m_password = "" Then
             ' Same rule as the username: an empty preset password leaves the typed one in place.
-            txtPassword.Text = myConPreset.m_password
+            txtPassword.Text = preset.m_password
         End If
 
     End Sub
