@@ -55,25 +55,25 @@ Public Class FormUploadSite
     End Sub
 
     Public Sub LoadPreviousDateTime()
-        Dim dtmp As Date
+        Dim storedDate As Date
         ' Stored strings are converted to Date on assignment. Now is used when no value has been
         ' saved.
-        dtmp = GetSetting("DALSATIX FTP Site Manager", "SiteUpload", "LastDate", Now)
-        dtDate.Value = dtmp
-        dtmp = GetSetting("DALSATIX FTP Site Manager", "SiteUpload", "LastTime", Now)
-        dtTime.Value = dtmp
+        storedDate = GetSetting("DALSATIX FTP Site Manager", "SiteUpload", "LastDate", Now)
+        dtDate.Value = storedDate
+        storedDate = GetSetting("DALSATIX FTP Site Manager", "SiteUpload", "LastTime", Now)
+        dtTime.Value = storedDate
 
-        Dim strTmp As String
+        Dim storedDir As String
 
-        strTmp = GetSetting("DALSATIX FTP Site Manager", "SiteUpload", "SrcDir", "")
+        storedDir = GetSetting("DALSATIX FTP Site Manager", "SiteUpload", "SrcDir", "")
         ' An empty stored value leaves any text already set, for example by SetSourceDir.
-        If strTmp <> "" Then
-            txtSourceDir.Text = strTmp
+        If storedDir <> "" Then
+            txtSourceDir.Text = storedDir
         End If
 
-        strTmp = GetSetting("DALSATIX FTP Site Manager", "SiteUpload", "DestDir", "")
-        If strTmp <> "" Then
-            txtDestDir.Text = strTmp
+        storedDir = GetSetting("DALSATIX FTP Site Manager", "SiteUpload", "DestDir", "")
+        If storedDir <> "" Then
+            txtDestDir.Text = storedDir
         End If
     End Sub
 
@@ -84,10 +84,8 @@ Public Class FormUploadSite
     Private Sub butBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butBrowse.Click
         Dim theFolder As FolderDialog
         theFolder = New FolderDialog
-        Dim res As DialogResult
-        res = theFolder.DisplayDialog("Select directory")
 
-        If res = DialogResult.OK Then txtSourceDir.Text = theFolder.Path
+        If theFolder.DisplayDialog("Select directory") = DialogResult.OK Then txtSourceDir.Text = theFolder.Path
     End Sub
 
     Private Sub radByDateTime_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radByDateTime.CheckedChanged
