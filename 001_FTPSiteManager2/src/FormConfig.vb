@@ -41,8 +41,8 @@ Public Class FormConfig
 
     Private Sub butOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles butOK.Click
         ' Ten pooled connections exist; an empty field means one.
-        Dim n As Integer
-        If txtMaxTransfer.Text.Trim() <> "" AndAlso Not (Integer.TryParse(txtMaxTransfer.Text.Trim(), n) AndAlso n >= 1 AndAlso n <= 10) Then
+        Dim maxTransfers As Integer
+        If txtMaxTransfer.Text.Trim() <> "" AndAlso Not (Integer.TryParse(txtMaxTransfer.Text.Trim(), maxTransfers) AndAlso maxTransfers >= 1 AndAlso maxTransfers <= 10) Then
             MsgBox("The maximum number of transfers must be between 1 and 10.", MsgBoxStyle.Exclamation)
             txtMaxTransfer.Focus()
             Exit Sub

@@ -12,27 +12,27 @@ Public Class RecentWCProjects
 
     Public Function GetNbHistoryFiles() As Integer
 
-        Dim k As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\DALSATIX\Web Creator Pro 6\HistoriqueFichiers", True)
+        Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\DALSATIX\Web Creator Pro 6\HistoriqueFichiers", True)
 
         Dim currentFileName As String
 
         Dim nbfile As Integer = 0
-        If k IsNot Nothing Then
+        If key IsNot Nothing Then
 
             ' Counting stops at the first empty or missing value, so entries after a gap are not
             ' counted. At most 20 are counted, and a missing key gives 0.
             For i As Integer = 1 To 20
 
-                currentFileName = k.GetValue("Fichier" & i, "")
+                currentFileName = key.GetValue("Fichier" & i, "")
 
                 If currentFileName = "" Then
-                    k.Close()
+                    key.Close()
                     Return nbfile
                 Else
                     nbfile = nbfile + 1
                 End If
             Next
-            k.Close()
+            key.Close()
         End If
 
         Return nbfile
@@ -40,15 +40,15 @@ Public Class RecentWCProjects
 
     Public Function GetHistoryFile(index As Integer) As String
 
-        Dim k As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\DALSATIX\Web Creator Pro 6\HistoriqueFichiers", True)
+        Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\DALSATIX\Web Creator Pro 6\HistoriqueFichiers", True)
 
-        If Not k Is Nothing Then
+        If Not key Is Nothing Then
             ' index is zero-based, so index 0 reads Fichier1. The result is "" when the key or
             ' value is missing.
-            Dim g = k.GetValue("Fichier" & (index + 1), "")
-            k.Close()
+            Dim fileName = key.GetValue("Fichier" & (index + 1), "")
+            key.Close()
 
-            Return g
+            Return fileName
         Else
             Return ""
         End If
@@ -61,25 +61,25 @@ Public Class RecentWCProjects
     ''' </summary>
     Public Function GetNbHistoryFilesMC() As Integer
 
-        Dim k As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\DALSATIX\Mobile Creator 1\HistoriqueFichiers", True)
+        Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\DALSATIX\Mobile Creator 1\HistoriqueFichiers", True)
 
         Dim currentFileName As String
 
         Dim nbfile As Integer = 0
-        If k IsNot Nothing Then
+        If key IsNot Nothing Then
 
             For i As Integer = 1 To 20
 
-                currentFileName = k.GetValue("Fichier" & i, "")
+                currentFileName = key.GetValue("Fichier" & i, "")
 
                 If currentFileName = "" Then
-                    k.Close()
+                    key.Close()
                     Return nbfile
                 Else
                     nbfile = nbfile + 1
                 End If
             Next
-            k.Close()
+            key.Close()
         End If
 
         Return nbfile
@@ -87,13 +87,13 @@ Public Class RecentWCProjects
 
     Public Function GetHistoryFileMC(index As Integer) As String
 
-        Dim k As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\DALSATIX\Mobile Creator 1\HistoriqueFichiers", True)
+        Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\DALSATIX\Mobile Creator 1\HistoriqueFichiers", True)
 
-        If Not k Is Nothing Then
-            Dim g = k.GetValue("Fichier" & (index + 1), "")
-            k.Close()
+        If Not key Is Nothing Then
+            Dim fileName = key.GetValue("Fichier" & (index + 1), "")
+            key.Close()
 
-            Return g
+            Return fileName
         Else
             Return ""
         End If

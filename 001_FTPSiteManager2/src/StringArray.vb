@@ -14,9 +14,9 @@ Public Class StringArray
       ByVal buff As String)
         ' The buffer is split on line feed alone, and Trim then strips the CR of CRLF endings. A
         ' trailing newline adds an empty last entry, and an empty buffer yields one empty entry.
-        Dim arr As String() = buff.Split(New Char(0) {ControlChars.Lf})
+        Dim lines As String() = buff.Split(New Char(0) {ControlChars.Lf})
 
-        For Each s As String In arr
+        For Each s As String In lines
             Me.Add(s.Trim)
         Next s
 
@@ -68,12 +68,12 @@ Public Class StringArray
     Public Function ParseValue( _
       ByVal tag As String) As String
         ' Only the first colon splits, so "Time: 10:30" gives "10:30". No colon gives "".
-        Dim ndx As Integer = tag.IndexOf(":")
-        If ndx = (-1) Then
+        Dim colonIndex As Integer = tag.IndexOf(":")
+        If colonIndex = (-1) Then
             Return ""
         End If
 
-        Dim value As String = tag.Substring(ndx + 1)
+        Dim value As String = tag.Substring(colonIndex + 1)
         ' Spaces, double quotes and commas are stripped from both ends, so ` "abc",` gives abc.
         value = value.Trim(New Char() {" "c, """"c, ","c})
         Return value

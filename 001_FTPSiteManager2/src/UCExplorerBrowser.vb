@@ -33,12 +33,12 @@ Public Class UCExplorerBrowser
         If e.Node.Nodes.Count <> 1 OrElse e.Node.Nodes(0).Tag IsNot Nothing Then Return
         e.Node.Nodes.Clear()
         Try
-            Dim dirs As String() = Directory.GetDirectories(CStr(e.Node.Tag))
-            Array.Sort(dirs, StringComparer.OrdinalIgnoreCase)
-            For Each d As String In dirs
-                Dim name As String = Path.GetFileName(d)
+            Dim subFolders As String() = Directory.GetDirectories(CStr(e.Node.Tag))
+            Array.Sort(subFolders, StringComparer.OrdinalIgnoreCase)
+            For Each subFolder As String In subFolders
+                Dim name As String = Path.GetFileName(subFolder)
                 ' Hidden folders are left out.
-                If Not name.StartsWith(".") Then AddNode(e.Node.Nodes, d, name)
+                If Not name.StartsWith(".") Then AddNode(e.Node.Nodes, subFolder, name)
             Next
         Catch ex As Exception
             ' An unreadable folder stays empty.
