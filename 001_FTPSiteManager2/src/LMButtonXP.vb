@@ -61,19 +61,19 @@ Public Class LMButtonXP
 
         Dim i As Integer
         Dim j As Integer
-        Dim col As Color
+        Dim pixel As Color
 
         For i = 0 To bmpdisable.Width - 1
             For j = 0 To bmpdisable.Height - 1
-                col = bmpdisable.GetPixel(i, j)
+                pixel = bmpdisable.GetPixel(i, j)
 
-                If col.A <> 0 Then
+                If pixel.A <> 0 Then
                     ' The weights add up to 129, so every visible pixel becomes a grey between 97
                     ' and 226 (white gives 226). FromArgb without alpha makes those pixels opaque,
                     ' while fully transparent pixels keep their value.
-                    grey = col.R * 54 / 255 + col.G * 66 / 255 + col.B * 9 / 255 + 97
-                    col = Color.FromArgb(grey, grey, grey)
-                    bmpdisable.SetPixel(i, j, col)
+                    grey = pixel.R * 54 / 255 + pixel.G * 66 / 255 + pixel.B * 9 / 255 + 97
+                    pixel = Color.FromArgb(grey, grey, grey)
+                    bmpdisable.SetPixel(i, j, pixel)
                 End If
             Next
         Next
