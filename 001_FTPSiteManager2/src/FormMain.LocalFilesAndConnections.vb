@@ -5,14 +5,6 @@ Imports System.IO.Path
 Partial Public Class FormMain
     Inherits Form
 
-    ' API utility
-
-    ' Local search
-
-    ' Local file collection used for transfers
-
-    ' Local images management
-
     Private Sub GetLocalFiles(ByRef colFiles As Collection, ByVal path As String, ByVal append As Boolean)
         ' colFiles is ByRef: without append the caller's collection is replaced, not cleared.
         If Not append Then colFiles = New Collection
@@ -372,10 +364,6 @@ Partial Public Class FormMain
             If pushed Then _lastFolder.Pop()
         End Try
     End Sub
-
-#Region "Browse remote and local renames"
-
-#End Region
 
     Private Sub boutonAdd_Click(ByVal sender As Object, ByVal e As EventArgs) _
     Handles boutonAdd.Click
