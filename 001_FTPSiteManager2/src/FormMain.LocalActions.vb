@@ -749,7 +749,7 @@ Partial Public Class FormMain
 
         limat = listLocal.Items.Add(nombreRepertoire)
         ' Index 3 is the folder icon loaded fourth in InitBitmaps.
-        limat.ImageIndex = 3
+        limat.ImageIndex = IMAGE_INDEXES.IMG_FOLDER
         limat.SubItems.Add("")
         limat.SubItems.Add(ResMan.GetString("FileFolder"))
         ' Subitems are size, type and date, so the date lands at SubItems(3) and is read back from

@@ -138,22 +138,22 @@ Partial Public Class FormMain
             If Not remote Then
                 displayName = de.filename
             End If
-            Return 0
+            Return IMAGE_INDEXES.IMG_DESKTOP
         ElseIf de.dType = DirEntryType.DET_MY_DOCUMENTS Then
             If Not remote Then
                 displayName = de.filename
             End If
-            Return 1
+            Return IMAGE_INDEXES.IMG_MY_DOCUMENTS
         ElseIf de.dType = DirEntryType.DET_MY_COMPUTER Then
             If Not remote Then
                 displayName = de.filename
             End If
-            Return 2
+            Return IMAGE_INDEXES.IMG_MY_COMPUTER
         ElseIf de.dType = DirEntryType.DET_DIRECTORY Then
             If Not remote Then
                 displayName = de.filename
             End If
-            Return 3
+            Return IMAGE_INDEXES.IMG_FOLDER
         End If
 
         ' This is a normal file
@@ -387,7 +387,7 @@ Partial Public Class FormMain
             If m_atRootRemote Then
                 Dim lvitem As ListViewItem
                 lvitem = listServer.Items.Add(ftpConn.entryName)
-                lvitem.ImageIndex = 4                      ' the computer icon
+                lvitem.ImageIndex = IMAGE_INDEXES.IMG_CONNECTION     ' the computer icon
                 lvitem.Selected = True
             End If
             SaveConnections()

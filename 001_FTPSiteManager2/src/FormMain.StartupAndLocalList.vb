@@ -341,7 +341,7 @@ Partial Public Class FormMain
 
             DispName = permanentDisplayNames(1)
             Dim tempim As ListViewItem = Me.listLocal.Items.Add(DispName)
-            tempim.ImageIndex = 1
+            tempim.ImageIndex = IMAGE_INDEXES.IMG_MY_DOCUMENTS
             tempim.Tag = myDocuments
             tempim.SubItems.Add("")
             tempim.SubItems.Add(ResMan.GetString("SystemFolder"))
@@ -355,7 +355,7 @@ Partial Public Class FormMain
 
             DispName = permanentDisplayNames(2)
             Dim item3 As ListViewItem = Me.listLocal.Items.Add(DispName)
-            item3.ImageIndex = 2
+            item3.ImageIndex = IMAGE_INDEXES.IMG_MY_COMPUTER
             item3.Tag = computer
             item3.SubItems.Add("")
             item3.SubItems.Add(ResMan.GetString("SystemFolder"))
@@ -405,7 +405,7 @@ Partial Public Class FormMain
             If info.Exists AndAlso info.Parent.Exists Then
                 Dim itemUp As ListViewItem
                 itemUp = Me.listLocal.Items.Insert(0, "..")
-                itemUp.ImageIndex = 3
+                itemUp.ImageIndex = IMAGE_INDEXES.IMG_FOLDER
             End If
         Catch
         End Try

@@ -367,7 +367,7 @@ Partial Public Class FormMain
                 Dim con As FtpConnection = g_connections.Item(i)
                 If Not con.isLinkedToWcProject Then
                     Dim Item = listServer.Items.Add(con.entryName)
-                    Item.ImageIndex = 4
+                    Item.ImageIndex = IMAGE_INDEXES.IMG_CONNECTION
                 End If
             Next
             Exit Sub
@@ -399,7 +399,7 @@ Partial Public Class FormMain
 
         If multiXceed.GetCurrentFolder() <> "/" Then
             Dim item As ListViewItem = listServer.Items.Add("..")
-            item.ImageIndex = 3
+            item.ImageIndex = IMAGE_INDEXES.IMG_FOLDER
         End If
 
         For i As Integer = 1 To colRemoteFiles.Count
