@@ -754,7 +754,7 @@ Partial Public Class FormMain
         limat.SubItems.Add(ResMan.GetString("FileFolder"))
         ' Subitems are size, type and date, so the date lands at SubItems(3) and is read back from
         ' there. The same text is stored as the entry's date, in the form Compare then sees.
-        limat.SubItems.Add(Format(Now(), "yyyy-MM-dd HH:mm:ss"))
+        limat.SubItems.Add(Format(Now(), DATE_FORMAT))
         newlyCreatedDir = New DirEntry()
         newlyCreatedDir.dType = DirEntryType.DET_DIRECTORY
         newlyCreatedDir.filename = nombreRepertoire

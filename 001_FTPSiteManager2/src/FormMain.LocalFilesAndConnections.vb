@@ -49,14 +49,14 @@ Partial Public Class FormMain
 
                         DirEntry.dType = DirEntryType.DET_DIRECTORY
                         DirEntry.lSize = 0
-                        DirEntry.sDate = Format(dirInfos.CreationTime, "yyyy-MM-dd HH:mm:ss")
+                        DirEntry.sDate = Format(dirInfos.CreationTime, DATE_FORMAT)
                         ' Folder paths get a trailing "\"; CheckOverwrites relies on it to find
                         ' the parent folder.
                         DirEntry.fullpath = DirEntry.fullpath & "\"
                     Else
                         DirEntry.dType = DirEntryType.DET_FILE
                         DirEntry.lSize = FileLen(path & filename)
-                        DirEntry.sDate = Format(FileDateTime(path & filename), "yyyy-MM-dd HH:mm:ss")
+                        DirEntry.sDate = Format(FileDateTime(path & filename), DATE_FORMAT)
                     End If
                     colFiles.Add(DirEntry)                          ' add to collection
                 Catch
@@ -278,12 +278,12 @@ Partial Public Class FormMain
 
                 de.dType = DirEntryType.DET_DIRECTORY
                 de.lSize = 0
-                de.sDate = Format(dirInfos.CreationTime, "yyyy-MM-dd HH:mm:ss")
+                de.sDate = Format(dirInfos.CreationTime, DATE_FORMAT)
                 de.fullpath = de.fullpath & "\"
             Else
                 de.dType = DirEntryType.DET_FILE
                 de.lSize = FileLen(linkTarget)
-                de.sDate = Format(FileDateTime(linkTarget), "yyyy-MM-dd HH:mm:ss")
+                de.sDate = Format(FileDateTime(linkTarget), DATE_FORMAT)
             End If
         End If
     End Sub
@@ -559,12 +559,12 @@ Partial Public Class FormMain
                 de.fullpath = filenames(i) & "\"
                 de.lSize = 0
                 Dim m_infos As New DirectoryInfo(filenames(i))
-                de.sDate = Format(m_infos.CreationTime, "yyyy-MM-dd HH:mm:ss")
+                de.sDate = Format(m_infos.CreationTime, DATE_FORMAT)
             Else
                 de.dType = DirEntryType.DET_FILE
                 de.fullpath = filenames(i)
                 de.lSize = FileLen(filenames(i))
-                de.sDate = Format(FileDateTime(filenames(i)), "yyyy-MM-dd HH:mm:ss")
+                de.sDate = Format(FileDateTime(filenames(i)), DATE_FORMAT)
             End If
 
             de.filename = System.IO.Path.GetFileName(filenames(i))

@@ -336,7 +336,7 @@ Partial Public Class FormMain
 
             Dim fileDate As DirectoryInfo
             fileDate = New DirectoryInfo(myDocuments.fullpath)
-            myDocuments.sDate = Format(fileDate.CreationTime, "yyyy-MM-dd HH:mm:ss")
+            myDocuments.sDate = Format(fileDate.CreationTime, DATE_FORMAT)
             fileDate = Nothing
 
             DispName = permanentDisplayNames(1)

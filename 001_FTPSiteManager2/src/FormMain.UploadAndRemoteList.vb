@@ -28,7 +28,7 @@ Partial Public Class FormMain
             de.filename = path + "\" + fi.Name
             de.fullpath = fi.FullName
             de.lSize = fi.Length
-            de.sDate = Format(fi.LastWriteTime(), "yyyy-MM-dd HH:mm:ss")
+            de.sDate = Format(fi.LastWriteTime(), DATE_FORMAT)
 
             If remoteInfo IsNot Nothing Then
                 Dim iterate As Boolean = True
@@ -123,7 +123,7 @@ Partial Public Class FormMain
                 de.filename = path + "\" + dirInfo.Name
                 de.fullpath = dirInfo.FullName
                 de.lSize = 0
-                de.sDate = Format(dirInfo.CreationTime(), "yyyy-MM-dd HH:mm:ss")
+                de.sDate = Format(dirInfo.CreationTime(), DATE_FORMAT)
                 colFilestoTransfer.Add(de)
             End If
 
@@ -284,7 +284,7 @@ Partial Public Class FormMain
                     de.dType = DirEntryType.DET_SYMBOLIC_LINK
                     de.lSize = 0
                 End If
-                de.sDate = Format(item.DateTime, "yyyy-MM-dd HH:mm:ss")
+                de.sDate = Format(item.DateTime, DATE_FORMAT)
                 colRemoteFiles.Add(de)
             End If
         Next
