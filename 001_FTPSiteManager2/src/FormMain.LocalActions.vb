@@ -209,7 +209,7 @@ Partial Public Class FormMain
                 ' "<DESKTOP>" is the combo's marker for the desktop, mapped to the real desktop
                 ' path with a trailing "\". Other values of CurrentDir are used as they are, so
                 ' they must already end with "\".
-                If LmSystemCombo1.CurrentDir = "<DESKTOP>" Then
+                If LmSystemCombo1.CurrentDir = LMSystemCombo.VD_DESKTOP Then
                     newName = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory) & "\"
                 Else
                     newName = LmSystemCombo1.CurrentDir()
@@ -721,7 +721,7 @@ Partial Public Class FormMain
         Dim nombreRepertoire As String
         Dim i As Integer
 
-        If LmSystemCombo1.CurrentDir = "<DESKTOP>" Then
+        If LmSystemCombo1.CurrentDir = LMSystemCombo.VD_DESKTOP Then
             Target = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory) & "\"
         Else
             Target = LmSystemCombo1.CurrentDir()

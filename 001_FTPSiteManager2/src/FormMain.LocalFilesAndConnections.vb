@@ -9,7 +9,7 @@ Partial Public Class FormMain
         ' colFiles is ByRef: without append the caller's collection is replaced, not cleared.
         If Not append Then colFiles = New Collection
 
-        If path = "<DESKTOP>" Then
+        If path = LMSystemCombo.VD_DESKTOP Then
             ' The user desktop starts a fresh collection; the all-users desktop is then appended
             ' to it.
             GetLocalFiles(colFiles, Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory) & "\", False)

@@ -291,8 +291,8 @@ Partial Public Class FormMain
         If Mid(Me.LmSystemCombo1.CurrentDir, 1, 1) = "<" Then
 
             Select Case Me.LmSystemCombo1.CurrentDir
-                Case "<DESKTOP>"
-                Case "<MY.COMPUTER>"
+                Case LMSystemCombo.VD_DESKTOP
+                Case LMSystemCombo.VD_MY_COMPUTER
                     'Mounted drives
                     listLocal.Items.Clear()
                     Dim mountedVolumes() As String = Directory.GetLogicalDrives()
@@ -312,9 +312,9 @@ Partial Public Class FormMain
                         listItem.SubItems.Add("")
                         listIndex += 1
                     Next
-                Case "<MY.NETWORK.PLACES>"
+                Case LMSystemCombo.VD_MY_NETWORK_PLACES
             End Select
-            If Me.LmSystemCombo1.CurrentDir <> "<DESKTOP>" Then
+            If Me.LmSystemCombo1.CurrentDir <> LMSystemCombo.VD_DESKTOP Then
                 CheckControlContext()
                 Return
             End If
@@ -324,7 +324,7 @@ Partial Public Class FormMain
 
         listLocal.Items.Clear()
 
-        If GetLocalDirectory() = "<DESKTOP>" Then
+        If GetLocalDirectory() = LMSystemCombo.VD_DESKTOP Then
 
             Dim DispName As String
 
