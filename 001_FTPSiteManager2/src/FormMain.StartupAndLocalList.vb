@@ -182,45 +182,45 @@ Partial Public Class FormMain
         If g_connections.Count = 0 Then
             Dim subReg As RegistryKey
 
-            Dim ftpsiteRoot As FtpConnection
+            Dim importedConnection As FtpConnection
 
             subReg = Registry.CurrentUser.OpenSubKey("Software\DalsaTix\FTPCoyDirConfiguration", False)
             If Not subReg Is Nothing Then
 
-                ftpsiteRoot = New FtpConnection
+                importedConnection = New FtpConnection
 
                 ' Each value is read in its own Try so a missing or mistyped entry leaves that
                 ' field unset without stopping the rest.
                 Try
-                    ftpsiteRoot.hostName = subReg.GetValue("Server")
+                    importedConnection.hostName = subReg.GetValue("Server")
                 Catch
                 End Try
 
                 Try
-                    ftpsiteRoot.username = subReg.GetValue("Login")
+                    importedConnection.username = subReg.GetValue("Login")
                 Catch
                 End Try
 
                 Try
-                    ftpsiteRoot.password = subReg.GetValue("Password")
+                    importedConnection.password = subReg.GetValue("Password")
                 Catch
                 End Try
 
                 Try
-                    ftpsiteRoot.remoteDir = subReg.GetValue("ServerPath")
+                    importedConnection.remoteDir = subReg.GetValue("ServerPath")
                 Catch
                 End Try
 
                 Try
-                    ftpsiteRoot.passiveMode = subReg.GetValue("Passive")
+                    importedConnection.passiveMode = subReg.GetValue("Passive")
                 Catch
                 End Try
 
-                ftpsiteRoot.entryName = "DALSATIX FTP"
-                ftpsiteRoot.localDir = ""
-                ftpsiteRoot.port = 21
-                ftpsiteRoot.startPage = ""
-                ftpsiteRoot.useFirewall = 0
+                importedConnection.entryName = "DALSATIX FTP"
+                importedConnection.localDir = ""
+                importedConnection.port = 21
+                importedConnection.startPage = ""
+                importedConnection.useFirewall = 0
                 Try
                     g_ftpConfig.firewallAddress = subReg.GetValue("ProxyServer")
                 Catch
@@ -251,7 +251,7 @@ Partial Public Class FormMain
 
                 Elegant.Ui.MessageBox.Show(Me, Message, "", Elegant.Ui.MessageBoxButtons.OK, Elegant.Ui.MessageBoxIcon.Information)
 
-                g_connections.Add(ftpsiteRoot)
+                g_connections.Add(importedConnection)
 
                 ' Saving means the next start finds a connection and skips this import.
                 SaveConnections()
@@ -276,7 +276,7 @@ Partial Public Class FormMain
 
     Private Sub RefreshLocalFiles()
         Dim entries As New Collection
-        Dim subKey As Integer
+        Dim i As Integer
 
         'Nouvelle methode pas de recherche 
         searchText.Text = ""
@@ -299,16 +299,16 @@ Partial Public Class FormMain
                     Dim listIndex As Integer = 0
                     For Each drive As String In mountedVolumes
                         Dim DispName As String = ""
-                        Dim item2 As New DirEntry
-                        item2.dType = DirEntryType.DET_DRIVE
-                        item2.filename = DispName
-                        item2.fullpath = drive
-                        item2.lSize = 0
-                        item2.sDate = ""
-                        Dim lIcon As Integer = GetLocalBitmap(item2, DispName, False)
+                        Dim driveEntry As New DirEntry
+                        driveEntry.dType = DirEntryType.DET_DRIVE
+                        driveEntry.filename = DispName
+                        driveEntry.fullpath = drive
+                        driveEntry.lSize = 0
+                        driveEntry.sDate = ""
+                        Dim lIcon As Integer = GetLocalBitmap(driveEntry, DispName, False)
                         Dim listItem As ListViewItem = Me.listLocal.Items.Add(DispName)
                         listItem.ImageIndex = lIcon
-                        listItem.Tag = item2
+                        listItem.Tag = driveEntry
                         listItem.SubItems.Add("")
                         listIndex += 1
                     Next
@@ -334,17 +334,17 @@ Partial Public Class FormMain
             myDocuments.fullpath = Environment.GetFolderPath(System.Environment.SpecialFolder.Personal) & "\"
             myDocuments.lSize = 0
 
-            Dim fileDate As DirectoryInfo
-            fileDate = New DirectoryInfo(myDocuments.fullpath)
-            myDocuments.sDate = Format(fileDate.CreationTime, DATE_FORMAT)
-            fileDate = Nothing
+            Dim myDocumentsInfo As DirectoryInfo
+            myDocumentsInfo = New DirectoryInfo(myDocuments.fullpath)
+            myDocuments.sDate = Format(myDocumentsInfo.CreationTime, DATE_FORMAT)
+            myDocumentsInfo = Nothing
 
             DispName = permanentDisplayNames(1)
-            Dim tempim As ListViewItem = Me.listLocal.Items.Add(DispName)
-            tempim.ImageIndex = IMAGE_INDEXES.IMG_MY_DOCUMENTS
-            tempim.Tag = myDocuments
-            tempim.SubItems.Add("")
-            tempim.SubItems.Add(ResMan.GetString("SystemFolder"))
+            Dim myDocumentsItem As ListViewItem = Me.listLocal.Items.Add(DispName)
+            myDocumentsItem.ImageIndex = IMAGE_INDEXES.IMG_MY_DOCUMENTS
+            myDocumentsItem.Tag = myDocuments
+            myDocumentsItem.SubItems.Add("")
+            myDocumentsItem.SubItems.Add(ResMan.GetString("SystemFolder"))
 
             Dim computer As New DirEntry()
             computer.dType = DirEntryType.DET_MY_COMPUTER
@@ -354,42 +354,42 @@ Partial Public Class FormMain
             computer.sDate = ""
 
             DispName = permanentDisplayNames(2)
-            Dim item3 As ListViewItem = Me.listLocal.Items.Add(DispName)
-            item3.ImageIndex = IMAGE_INDEXES.IMG_MY_COMPUTER
-            item3.Tag = computer
-            item3.SubItems.Add("")
-            item3.SubItems.Add(ResMan.GetString("SystemFolder"))
+            Dim computerItem As ListViewItem = Me.listLocal.Items.Add(DispName)
+            computerItem.ImageIndex = IMAGE_INDEXES.IMG_MY_COMPUTER
+            computerItem.Tag = computer
+            computerItem.SubItems.Add("")
+            computerItem.SubItems.Add(ResMan.GetString("SystemFolder"))
 
         End If
 
-        For subKey = 1 To entries.Count
+        For i = 1 To entries.Count
 
             Dim localItem As ListViewItem
-            Dim item1 As DirEntry = DirectCast(entries.Item(subKey), DirEntry)
+            Dim entry As DirEntry = DirectCast(entries.Item(i), DirEntry)
 
             Dim fileType As String = ""
 
-            Dim lIcon As Integer = GetLocalBitmap(item1, fileType, False)
+            Dim lIcon As Integer = GetLocalBitmap(entry, fileType, False)
 
-            localItem = New ListViewItem(item1.filename, lIcon)
+            localItem = New ListViewItem(entry.filename, lIcon)
 
-            If item1.dType = DirEntryType.DET_DIRECTORY Then
+            If entry.dType = DirEntryType.DET_DIRECTORY Then
                 localItem.SubItems.Add("")
             Else
-                If item1.dType = DirEntryType.DET_FILE Then
+                If entry.dType = DirEntryType.DET_FILE Then
                     ' Adding 0.5 before CLng rounds to the nearest KB: 1536 bytes gives 2 KB, 100
                     ' bytes gives 1 KB, and 0 bytes gives 0 KB.
-                    localItem.SubItems.Add(FormatBigNum(CLng(item1.lSize / 1024 + 0.5)) & " " & ResMan.GetString("KB"))
+                    localItem.SubItems.Add(FormatBigNum(CLng(entry.lSize / 1024 + 0.5)) & " " & ResMan.GetString("KB"))
                 End If
             End If
 
-            If item1.dType = DirEntryType.DET_FILE Then
-                localItem.SubItems.Add(GetFileType(item1.filename))
+            If entry.dType = DirEntryType.DET_FILE Then
+                localItem.SubItems.Add(GetFileType(entry.filename))
             Else
                 localItem.SubItems.Add(ResMan.GetString("FileFolder"))
             End If
-            localItem.SubItems.Add(item1.sDate)
-            localItem.Tag = item1
+            localItem.SubItems.Add(entry.sDate)
+            localItem.Tag = entry
             listLocal.Items.Add(localItem)
         Next
 
