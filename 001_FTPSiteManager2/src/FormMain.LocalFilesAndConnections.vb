@@ -29,36 +29,36 @@ Partial Public Class FormMain
             ' without arguments continues this same enumeration, so no other Dir search may start
             ' inside the loop.
             Dim filename As String = Dir$(path & "*.*", vbDirectory + vbHidden)
-            Dim DirEntry As DirEntry
+            Dim entry As DirEntry
 
             ' parse the directory
             Do While filename <> ""
                 ' An entry whose attributes, size or date can't be read is dropped, and listing
                 ' goes on.
                 Try
-                    DirEntry = New DirEntry
+                    entry = New DirEntry
 
                     If relativeLocalPath <> "" Then
-                        DirEntry.filename = relativeLocalPath & "\" & filename
+                        entry.filename = relativeLocalPath & "\" & filename
                     Else
-                        DirEntry.filename = filename
+                        entry.filename = filename
                     End If
-                    DirEntry.fullpath = path & filename
+                    entry.fullpath = path & filename
                     If GetAttr(path & filename) And vbDirectory Then
                         Dim dirInfos As New DirectoryInfo(path & filename)
 
-                        DirEntry.dType = DirEntryType.DET_DIRECTORY
-                        DirEntry.lSize = 0
-                        DirEntry.sDate = Format(dirInfos.CreationTime, DATE_FORMAT)
+                        entry.dType = DirEntryType.DET_DIRECTORY
+                        entry.lSize = 0
+                        entry.sDate = Format(dirInfos.CreationTime, DATE_FORMAT)
                         ' Folder paths get a trailing "\"; CheckOverwrites relies on it to find
                         ' the parent folder.
-                        DirEntry.fullpath = DirEntry.fullpath & "\"
+                        entry.fullpath = entry.fullpath & "\"
                     Else
-                        DirEntry.dType = DirEntryType.DET_FILE
-                        DirEntry.lSize = FileLen(path & filename)
-                        DirEntry.sDate = Format(FileDateTime(path & filename), DATE_FORMAT)
+                        entry.dType = DirEntryType.DET_FILE
+                        entry.lSize = FileLen(path & filename)
+                        entry.sDate = Format(FileDateTime(path & filename), DATE_FORMAT)
                     End If
-                    colFiles.Add(DirEntry)                          ' add to collection
+                    colFiles.Add(entry)                             ' add to collection
                 Catch
                 End Try
                 filename = Dir()                                    ' get next entry
