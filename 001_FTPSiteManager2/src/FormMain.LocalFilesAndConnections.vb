@@ -67,10 +67,7 @@ Partial Public Class FormMain
     End Sub
 
     Public Function GetLocalDirectory() As String
-        Dim referencePath As String
-
-        referencePath = LmSystemCombo1.CurrentDir
-        Return referencePath
+        Return LmSystemCombo1.CurrentDir
     End Function
 
     Public Function GetColFilesToTransfer() As Collection
@@ -191,7 +188,7 @@ Partial Public Class FormMain
                 ' Retrieve display name
                 Call m_iconExtractor.GetDisplayNameFromFilename(filename, displayName)
             End If
-            Return CInt(extensionNumber)
+            Return extensionNumber
         End If
 
         ' The data was not in the cache => get the icon and save it in the cache

@@ -138,12 +138,8 @@ Partial Public Class FormMain
     End Function
 
     Private Function RemoteUploadFiles(colde As Collection, Optional siteUploadDate As String = "", Optional action As Integer = 0) As Task
-        Dim asynctester = New Func(Of Collection, String, Integer, Boolean)(Function(x, y, z)
-                                                                                Return RemoteUploadFilesAsync(x, y, z)
-                                                                            End Function)
-
         ' The Task's result is the Boolean from RemoteUploadFilesAsync.
-        Return Task.Run(Function() asynctester(colde, siteUploadDate, action))
+        Return Task.Run(Function() RemoteUploadFilesAsync(colde, siteUploadDate, action))
     End Function
 
     ''' <summary>
