@@ -78,17 +78,17 @@ Partial Public Class FormMain
         'first, get the extension
         Dim tmpStr As String = filename
         Dim ext As String
-        Dim FileExtSplitted() As String = tmpStr.Split(".")
+        Dim nameParts() As String = tmpStr.Split(".")
         ' A name with no dot gives one element, e.g. "readme", and gets the generic description.
-        If UBound(FileExtSplitted) = 0 Then
+        If UBound(nameParts) = 0 Then
             Return ResMan.GetString("File")   ' can't determine description
         End If
         ' Only the last part counts, e.g. "archive.tar.gz" gives ".gz".
-        ext = "." & LCase(FileExtSplitted(UBound(FileExtSplitted)))
+        ext = "." & LCase(nameParts(UBound(nameParts)))
 
         'then see if that extension exists in the Windows Registry
-        Dim entry As RegistryKey = Registry.ClassesRoot.OpenSubKey(ext, False)
-        If entry Is Nothing Then
+        Dim extensionKey As RegistryKey = Registry.ClassesRoot.OpenSubKey(ext, False)
+        If extensionKey Is Nothing Then
             tmpStr = ResMan.GetString("UnknownExtension")
             ' "ZZZ" in the resource text is replaced by the bare upper-case extension, e.g. "TXT".
             tmpStr = tmpStr.Replace("ZZZ", UCase$(Mid$(ext, 2)))
@@ -96,22 +96,22 @@ Partial Public Class FormMain
         End If
 
         'then look for the value in the entry
-        Dim val As String = CType(entry.GetValue(Nothing), String)
-        entry.Close()
-        If val = Nothing Then
+        Dim progId As String = CType(extensionKey.GetValue(Nothing), String)
+        extensionKey.Close()
+        If progId = Nothing Then
             tmpStr = ResMan.GetString("UnknownExtension")
             tmpStr = tmpStr.Replace("ZZZ", UCase$(ext.Substring(1)))
             Return tmpStr
         End If
 
         'then see if that value exists in the Windows Registry
-        Dim nextEntry As RegistryKey = Registry.ClassesRoot.OpenSubKey(val, False)
+        Dim progIdKey As RegistryKey = Registry.ClassesRoot.OpenSubKey(progId, False)
         ' A missing second key gives Nothing rather than the unknown-extension text.
-        If nextEntry Is Nothing Then Return Nothing
+        If progIdKey Is Nothing Then Return Nothing
 
         'then try to get the strValue
-        Using nextEntry
-            Return CType(nextEntry.GetValue(Nothing), String)
+        Using progIdKey
+            Return CType(progIdKey.GetValue(Nothing), String)
         End Using
     End Function
 
@@ -158,37 +158,37 @@ Partial Public Class FormMain
         ext = Path.GetExtension(filename)
 
         '    => test for specific icon files
-        Dim extension As String
+        Dim cacheKey As String
         ' EXE and LNK files carry their own icons, so they are cached by full name; other files
         ' share one icon per extension, and files without an extension share "<NONE>".
         Select Case ext.ToUpper
             Case ""
-                extension = "<NONE>"
+                cacheKey = "<NONE>"
             Case ".EXE"
-                extension = filename
+                cacheKey = filename
             Case ".LNK"
-                extension = filename
+                cacheKey = filename
             Case Else
-                extension = ext.ToUpper
+                cacheKey = ext.ToUpper
         End Select
 
         If de.dType = DirEntryType.DET_DRIVE Then     ' unlikely to be of concern...
-            extension = filename
+            cacheKey = filename
         End If
 
-        Dim extensionNumber As Integer
-        extensionNumber = -1
+        Dim cachedIndex As Integer
+        cachedIndex = -1
         ' colExtensions maps a cache key to an image index, so each icon is extracted only once.
-        If colExtensions.Contains(extension) Then
-            extensionNumber = colExtensions.Item(extension)
+        If colExtensions.Contains(cacheKey) Then
+            cachedIndex = colExtensions.Item(cacheKey)
         End If
 
-        If extensionNumber <> -1 Then
+        If cachedIndex <> -1 Then
             If Not remote Then
                 ' Retrieve display name
                 Call m_iconExtractor.GetDisplayNameFromFilename(filename, displayName)
             End If
-            Return extensionNumber
+            Return cachedIndex
         End If
 
         ' The data was not in the cache => get the icon and save it in the cache
@@ -213,7 +213,7 @@ Partial Public Class FormMain
         Call m_iconExtractor.DeleteBitmap(hBitmap)
 
         ' Add the data to the cache
-        colExtensions.Add(imgIconsSmall.Images.Count - 1, extension)
+        colExtensions.Add(imgIconsSmall.Images.Count - 1, cacheKey)
 
         ' Return the index of the last entry in the list
         Return imgIconsSmall.Images.Count - 1
@@ -255,10 +255,10 @@ Partial Public Class FormMain
 
         If de.fullpath = "" Then Exit Sub
 
-        Dim FI As FileInfo
-        FI = New FileInfo(de.fullpath)
+        Dim entryInfo As FileInfo
+        entryInfo = New FileInfo(de.fullpath)
 
-        If LCase(FI.Extension) = ".lnk" Then
+        If LCase(entryInfo.Extension) = ".lnk" Then
             ' Now de is a link
             Dim linkTarget As String = ""
             m_util.LnkResolve(Me.Handle, de.fullpath, linkTarget)
@@ -269,8 +269,8 @@ Partial Public Class FormMain
             de = New DirEntry
             de.filename = System.IO.Path.GetFileName(linkTarget)
             de.fullpath = linkTarget
-            Dim m_infos As New DirectoryInfo(linkTarget)
-            If m_infos.Exists Then
+            Dim targetInfo As New DirectoryInfo(linkTarget)
+            If targetInfo.Exists Then
                 Dim dirInfos As New DirectoryInfo(linkTarget)
 
                 de.dType = DirEntryType.DET_DIRECTORY
@@ -416,15 +416,15 @@ Partial Public Class FormMain
 
     Private Function getConnectionFromDisplayName(ByVal displayName As String) As FtpConnection
         Dim index As Integer
-        Dim _ftpConn As FtpConnection
+        Dim ftpConn As FtpConnection
         ' The Collection is 1-based. Nothing is returned when no entry matches.
         For index = 1 To g_connections.Count
             If g_connections.Item(index).entryName = displayName Then
-                _ftpConn = CType(g_connections.Item(index), FtpConnection)
+                ftpConn = CType(g_connections.Item(index), FtpConnection)
                 Exit For
             End If
         Next
-        getConnectionFromDisplayName = _ftpConn
+        getConnectionFromDisplayName = ftpConn
     End Function
 
     Private Sub EditConnectionProperties()
@@ -468,9 +468,9 @@ Partial Public Class FormMain
             End If
         Next
 
-        For Each objItem As ListViewItem In listLocal.Items.Cast(Of ListViewItem).ToArray()
-            If Not objItem.Selected Then
-                objItem.Remove()
+        For Each item As ListViewItem In listLocal.Items.Cast(Of ListViewItem).ToArray()
+            If Not item.Selected Then
+                item.Remove()
             End If
         Next
 
@@ -486,9 +486,9 @@ Partial Public Class FormMain
             End If
         Next
 
-        For Each objItem As ListViewItem In listServer.Items.Cast(Of ListViewItem).ToArray()
-            If Not objItem.Selected Then
-                objItem.Remove()
+        For Each item As ListViewItem In listServer.Items.Cast(Of ListViewItem).ToArray()
+            If Not item.Selected Then
+                item.Remove()
             End If
         Next
 
@@ -536,18 +536,18 @@ Partial Public Class FormMain
         form.ShowDialog()
         If form.blnOkPressed AndAlso (form.txtDestDir.Text = "" OrElse multiXceed.SetCurrentFolder(FixRemoteDir(form.txtDestDir.Text))) Then
             UpdateRemoteBar(multiXceed.GetCurrentFolder())
-            Dim colde As New Collection
-            GetLocalFiles(colde, LMSystemCombo.FixDirBackSlash(form.txtSourceDir.Text), False)
+            Dim localEntries As New Collection
+            GetLocalFiles(localEntries, LMSystemCombo.FixDirBackSlash(form.txtSourceDir.Text), False)
             Dim siteUploadDate As String = ""
             If form.radByDateTime.Checked Then siteUploadDate = Format(form.dtDate.Value, "yyyy-MM-dd") & " " & Format(form.dtTime.Value, "HH:mm:ss")
-            Await RemoteUploadFiles(colde, siteUploadDate, If(form.radNewerFiles.Checked, 2, 1))
+            Await RemoteUploadFiles(localEntries, siteUploadDate, If(form.radNewerFiles.Checked, 2, 1))
         End If
         form.Dispose()
     End Function
 
 
     Public Function CreateDirEntryCollectionFromFilenames(ByRef filenames() As String) As Collection
-        Dim collObjects As New Collection
+        Dim entries As New Collection
         For i = 0 To filenames.Length - 1
             Dim de As DirEntry
             de = New DirEntry
@@ -555,8 +555,8 @@ Partial Public Class FormMain
                 de.dType = DirEntryType.DET_DIRECTORY
                 de.fullpath = filenames(i) & "\"
                 de.lSize = 0
-                Dim m_infos As New DirectoryInfo(filenames(i))
-                de.sDate = Format(m_infos.CreationTime, DATE_FORMAT)
+                Dim folderInfo As New DirectoryInfo(filenames(i))
+                de.sDate = Format(folderInfo.CreationTime, DATE_FORMAT)
             Else
                 de.dType = DirEntryType.DET_FILE
                 de.fullpath = filenames(i)
@@ -565,44 +565,44 @@ Partial Public Class FormMain
             End If
 
             de.filename = System.IO.Path.GetFileName(filenames(i))
-            collObjects.Add(de)
+            entries.Add(de)
         Next
 
-        Return collObjects
+        Return entries
     End Function
 
     Private Function CheckOverwrites(ByVal transfer As Collection, ByRef renames As Dictionary(Of String, String)) As Boolean
         ' Results of any earlier check are discarded; the list is rebuilt on every call.
         colFilestoTransfer.Clear()
         Dim newName As String
-        Dim de As DirEntry
+        Dim serverEntry As DirEntry
 
         ' Walk backwards because transfer.Remove(i) uses the 1-based index: removing the current
         ' item only shifts entries that were already visited.
         For i As Integer = transfer.Count To 1 Step -1
-            Dim de0 As DirEntry
-            de0 = transfer(i)
-            If de0.dType = DirEntryType.DET_FILE Then  ' Is de0 a file in local collection ?
+            Dim localEntry As DirEntry
+            localEntry = transfer(i)
+            If localEntry.dType = DirEntryType.DET_FILE Then  ' Is localEntry a file in local collection ?
                 Dim tryAgain As Boolean = True
 
                 ' The loop runs again only after a rename, so the new name is checked against the
                 ' server list until it is free, skipped or cancelled.
                 While (tryAgain)      'Do while will stop on cancel, skip actions depending on settings with a break.
                     tryAgain = False
-                    newName = de0.filename
-                    If renames.ContainsKey(de0.filename) Then
-                        newName = renames(de0.filename)
+                    newName = localEntry.filename
+                    If renames.ContainsKey(localEntry.filename) Then
+                        newName = renames(localEntry.filename)
                     End If
                     For Each lvItem As ListViewItem In listServer.Items
                         If lvItem.Text = newName Then
-                            de = lvItem.Tag               ' de is a possible overwrite on server
+                            serverEntry = lvItem.Tag               ' serverEntry is a possible overwrite on server
                             ' Once action is set, the dialog stays hidden and the choice already
                             ' held in its flags is applied to every later conflict.
                             If (Not m_frmFileAlreadyExists.action) Then
-                                m_frmFileAlreadyExists.sourceNameLabel.Text = de0.fullpath
+                                m_frmFileAlreadyExists.sourceNameLabel.Text = localEntry.fullpath
                                 m_frmFileAlreadyExists.targetNameLabel.Text = lvItem.Text
-                                m_frmFileAlreadyExists.sourceSizeLabel.Text = CStr(de0.lSize) & " Bytes"
-                                m_frmFileAlreadyExists.targetSizeLabel.Text = CStr(de.lSize) & " Bytes"
+                                m_frmFileAlreadyExists.sourceSizeLabel.Text = CStr(localEntry.lSize) & " Bytes"
+                                m_frmFileAlreadyExists.targetSizeLabel.Text = CStr(serverEntry.lSize) & " Bytes"
                                 m_frmFileAlreadyExists.ShowDialog()
                             End If
                             If (m_frmFileAlreadyExists.canceled) Then
@@ -612,7 +612,7 @@ Partial Public Class FormMain
                                 ' sDate values are compared as strings. Local dates use
                                 ' "yyyy-MM-dd HH:mm:ss", where text order matches time order, so
                                 ' the test holds only if the server date uses the same layout.
-                                If de.sDate > de0.sDate Then    ' remote copy is newer than the local one
+                                If serverEntry.sDate > localEntry.sDate Then    ' remote copy is newer than the local one
                                     transfer.Remove(i)                ' remove item
                                 End If
                             ElseIf m_frmFileAlreadyExists.rename Then
@@ -624,11 +624,11 @@ Partial Public Class FormMain
                                 If (m_frmTextPopup.canceled) Then    ' Stopped
                                     transfer.Remove(i)                ' remove item
                                 Else 'Enable rename
-                                    Dim extension As String = GetExtension(de0.filename)
+                                    Dim extension As String = GetExtension(localEntry.filename)
                                     ' Renames are keyed by the original local name and keep its
                                     ' extension, e.g. "index.html" renamed to "home" is stored as
                                     ' "home.html".
-                                    renames(de0.filename) = m_frmTextPopup.getnameText() + extension
+                                    renames(localEntry.filename) = m_frmTextPopup.getnameText() + extension
                                     tryAgain = True    ' Check the new name against the server again
                                 End If
                             ElseIf m_frmFileAlreadyExists.skip Then
@@ -642,42 +642,42 @@ Partial Public Class FormMain
                         End If
                     Next
                 End While
-            ElseIf de0.dType = DirEntryType.DET_DIRECTORY Then      ' Is de0 a folder in local collection ?
+            ElseIf localEntry.dType = DirEntryType.DET_DIRECTORY Then      ' Is localEntry a folder in local collection ?
                 Dim bFolderFoundRemote As Boolean = False
                 For Each lvItem As ListViewItem In listServer.Items
-                    If lvItem.Text = de0.filename Then        ' if folder found remotely
-                        de = lvItem.Tag
-                        If de.dType = DirEntryType.DET_DIRECTORY Then
+                    If lvItem.Text = localEntry.filename Then        ' if folder found remotely
+                        serverEntry = lvItem.Tag
+                        If serverEntry.dType = DirEntryType.DET_DIRECTORY Then
                             bFolderFoundRemote = True
                         End If
                         Exit For
                     End If
                 Next
                 If Not bFolderFoundRemote Then        ' there is no folder on the server
-                    colFilestoTransfer.Add(de0)
+                    colFilestoTransfer.Add(localEntry)
                 End If
 
                 Dim j As Integer
                 ' Start one character before the trailing "\" that folder paths always carry, e.g.
-                ' "C:\site\img\" (length 12) scans from index 10 back to 7, and p0 becomes
+                ' "C:\site\img\" (length 12) scans from index 10 back to 7, and parentPath becomes
                 ' "C:\site\". This requires fullpath to end with "\" and contain an earlier one, or
                 ' an earlier "/" in a path dropped from the desktop here.
-                j = de0.fullpath.Length - 2
-                Do While de0.fullpath(j) <> "\" AndAlso de0.fullpath(j) <> "/"
+                j = localEntry.fullpath.Length - 2
+                Do While localEntry.fullpath(j) <> "\" AndAlso localEntry.fullpath(j) <> "/"
                     j = j - 1
                 Loop
 
-                Dim p0 As String = de0.fullpath.Remove(j + 1)
+                Dim parentPath As String = localEntry.fullpath.Remove(j + 1)
                 ' Recurse with the parent path, the folder name and whether the folder exists on
                 ' the server; a False result (cancel) ends the whole check with False.
-                If Not CheckOverwrites(p0, de0.filename, renames, bFolderFoundRemote) Then Return False
+                If Not CheckOverwrites(parentPath, localEntry.filename, renames, bFolderFoundRemote) Then Return False
             End If
         Next
 
         ' colFilestoTransfer ends with folders missing on the server, added during the loop,
         ' followed by the files left after skips and removals.
-        For Each de3 As DirEntry In transfer
-            If de3.dType = DirEntryType.DET_FILE Then colFilestoTransfer.Add(de3)
+        For Each entry As DirEntry In transfer
+            If entry.dType = DirEntryType.DET_FILE Then colFilestoTransfer.Add(entry)
         Next
 
         Return True
