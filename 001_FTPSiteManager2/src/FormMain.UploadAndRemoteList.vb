@@ -137,25 +137,25 @@ Partial Public Class FormMain
         Return True
     End Function
 
-    Private Function RemoteUploadFiles(colde As Collection, Optional siteUploadDate As String = "", Optional action As Integer = 0) As Task
+    Private Function RemoteUploadFiles(localEntries As Collection, Optional siteUploadDate As String = "", Optional action As Integer = 0) As Task
         ' The Task's result is the Boolean from RemoteUploadFilesAsync.
-        Return Task.Run(Function() RemoteUploadFilesAsync(colde, siteUploadDate, action))
+        Return Task.Run(Function() RemoteUploadFilesAsync(localEntries, siteUploadDate, action))
     End Function
 
     ''' <summary>
-    ''' Uploads colde, local DirEntry items, into the current server folder. action: 0 asks on each
-    ''' clash, 1 replaces every server copy, 2 only those older than the local file. A
+    ''' Uploads localEntries, local DirEntry items, into the current server folder. action: 0 asks
+    ''' on each clash, 1 replaces every server copy, 2 only those older than the local file. A
     ''' siteUploadDate keeps only the files modified since then. Returns False when cancelled.
     ''' </summary>
-    Private Function RemoteUploadFilesAsync(colde As Collection, siteUploadDate As String, action As Integer) As Boolean
-        If InvokeRequired Then Return CBool(Invoke(Function() RemoteUploadFilesAsync(colde, siteUploadDate, action)))
+    Private Function RemoteUploadFilesAsync(localEntries As Collection, siteUploadDate As String, action As Integer) As Boolean
+        If InvokeRequired Then Return CBool(Invoke(Function() RemoteUploadFilesAsync(localEntries, siteUploadDate, action)))
 
         ClearTransferData()
         If action > 0 Then
             m_frmFileAlreadyExists.action = True
             m_frmFileAlreadyExists.overwriteNewer = (action = 2)
         End If
-        Dim ok As Boolean = CheckOverwrites(colde, renames)
+        Dim ok As Boolean = CheckOverwrites(localEntries, renames)
         If ok Then
             If siteUploadDate <> "" Then
                 For i As Integer = colFilestoTransfer.Count To 1 Step -1
@@ -191,10 +191,10 @@ Partial Public Class FormMain
         ' colFiles grows while it is read. A While re-reads Count each pass, so folders appended
         ' by GetLocalFiles are walked breadth first. The Collection is 1-based.
         While i <= colFiles.Count
-            Dim dirStruct As DirEntry = colFiles(i)
-            If dirStruct.dType = DirEntryType.DET_DIRECTORY Then
-                relativeLocalPath = dirStruct.filename
-                GetLocalFiles(colFiles, dirStruct.fullpath, True)
+            Dim entry As DirEntry = colFiles(i)
+            If entry.dType = DirEntryType.DET_DIRECTORY Then
+                relativeLocalPath = entry.filename
+                GetLocalFiles(colFiles, entry.fullpath, True)
             End If
             i += 1
         End While
@@ -203,12 +203,12 @@ Partial Public Class FormMain
 
     Private Sub MsgBoxDisconnected()
         Dim disconnectedMsg As String = ResMan.GetString("ConnectionLost")
-        Dim ownr As Form = Me
+        Dim ownerForm As Form = Me
         ' The box is owned by the progress form while that is shown, so it appears above it.
         If m_frmProgress.Visible Then
-            ownr = m_frmProgress
+            ownerForm = m_frmProgress
         End If
-        Elegant.Ui.MessageBox.Show(ownr, disconnectedMsg, "", Elegant.Ui.MessageBoxButtons.OK, Elegant.Ui.MessageBoxIcon.Exclamation)
+        Elegant.Ui.MessageBox.Show(ownerForm, disconnectedMsg, "", Elegant.Ui.MessageBoxButtons.OK, Elegant.Ui.MessageBoxIcon.Exclamation)
     End Sub
 
     Private Sub DeleteRemoteFiles(olderThan As String)
@@ -305,11 +305,11 @@ Partial Public Class FormMain
                 ' where lmftp.ini is looked for.
                 Dim projectDirPath As String = projects.GetHistoryFile(i).Remove(projects.GetHistoryFile(i).LastIndexOfAny("\/".ToCharArray()) + 1)
                 Dim filePath As String = projectDirPath + "lmftp.ini"
-                Dim str As String = Space(250)
-                GetPrivateProfileString("Connection", "DisplayName", "", str, 250, filePath)
+                Dim buffer As String = Space(250)
+                GetPrivateProfileString("Connection", "DisplayName", "", buffer, 250, filePath)
                 ' The API writes a null-terminated string into the 250-space buffer, and the text
                 ' is cut at the first null. With no null, Remove throws and the entry is skipped.
-                Dim checkDisplayname As String = str.Remove(str.IndexOf(vbNullChar, StringComparison.Ordinal))
+                Dim checkDisplayname As String = buffer.Remove(buffer.IndexOf(vbNullChar, StringComparison.Ordinal))
                 If checkDisplayname = displayName Then
                     Return True
                 End If
@@ -322,9 +322,9 @@ Partial Public Class FormMain
             Try
                 Dim projectDirPath As String = projects.GetHistoryFileMC(i).Remove(projects.GetHistoryFileMC(i).LastIndexOfAny("\/".ToCharArray()) + 1)
                 Dim filePath As String = projectDirPath + "lmftp.ini"
-                Dim str As String = Space(250)
-                GetPrivateProfileString("Connection", "DisplayName", "", str, 250, filePath)
-                Dim checkDisplayname As String = str.Remove(str.IndexOf(vbNullChar, StringComparison.Ordinal))
+                Dim buffer As String = Space(250)
+                GetPrivateProfileString("Connection", "DisplayName", "", buffer, 250, filePath)
+                Dim checkDisplayname As String = buffer.Remove(buffer.IndexOf(vbNullChar, StringComparison.Ordinal))
                 If checkDisplayname = displayName Then
                     Return True
                 End If
