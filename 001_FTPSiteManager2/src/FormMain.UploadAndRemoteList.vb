@@ -544,7 +544,7 @@ Partial Public Class FormMain
             ' shown to the user.
             If ret.Key = 0 Then
 
-                Task.Run(Sub() EndlessLoop())
+                Task.Run(Sub() MaintainConnectionPool())
                 m_currentCon = con
                 m_atRootRemote = False
                 success = True
@@ -618,7 +618,7 @@ Partial Public Class FormMain
     ''' Runs for the life of a connection: every 30 seconds it brings the pool back to the
     ''' configured number of connections, reopening those that dropped.
     ''' </summary>
-    Private Sub EndlessLoop()
+    Private Sub MaintainConnectionPool()
         Dim seconds As Integer = 0
         While CurrentlyConnected()
             If seconds Mod 30 = 0 Then multiXceed.LaunchChangeNbQueue().Wait()

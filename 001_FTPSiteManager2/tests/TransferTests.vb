@@ -261,7 +261,8 @@ Public Class TransferTests
             Dim pool() As Boolean = GetType(MultiXceedFtp).GetField("connected", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form.multiXceed)
             TestHost.WaitFor(Function() pool(1) AndAlso Not form.multiXceed.IsBusy)
             ' The stopped server lets the second client's folder change time out; while the error
-            ' shows, the server runs again and the pool's reconnect pass (EndlessLoop's) runs.
+            ' shows, the server runs again and the pool's reconnect pass (MaintainConnectionPool's)
+            ' runs.
             Dim signal = Sub(name As String) Process.Start("kill", "-" & name & " " & host.Server.Id).WaitForExit()
             Dim box As Func(Of String) = Nothing
             TestHost.OnDialog(Of Form)("MessageBoxForm", Sub()
