@@ -7,10 +7,10 @@ Partial Public Class FormMain
 
     Public Sub InitBitmaps()
 
-        Dim strExecutable As String
+        Dim displayName As String
         Dim hBitmap As Long
 
-        strExecutable = ""
+        displayName = ""
 
         ' The lists are filled only once; a second call would add every icon again and shift the
         ' indexes.
@@ -53,19 +53,19 @@ Partial Public Class FormMain
         imgIconsLarge.Images.Add(Bitmap.FromHbitmap(New IntPtr(hBitmap)))
         m_iconExtractor.DeleteBitmap(hBitmap)
 
-        m_iconExtractor.GetIconFromFilename(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles), 0, hBitmap, strExecutable)
+        m_iconExtractor.GetIconFromFilename(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles), 0, hBitmap, displayName)
         imgIconsSmall.Images.Add(Bitmap.FromHbitmap(New IntPtr(hBitmap)))
         m_iconExtractor.DeleteBitmap(hBitmap)
 
-        m_iconExtractor.GetIconFromFilename(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles), -1, hBitmap, strExecutable)
+        m_iconExtractor.GetIconFromFilename(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles), -1, hBitmap, displayName)
         imgIconsLarge.Images.Add(Bitmap.FromHbitmap(New IntPtr(hBitmap)))
         m_iconExtractor.DeleteBitmap(hBitmap)
 
-        m_iconExtractor.GetIconFromCLSID(18, 0, hBitmap, strExecutable)
+        m_iconExtractor.GetIconFromCLSID(18, 0, hBitmap, displayName)
         imgIconsSmall.Images.Add(Bitmap.FromHbitmap(New IntPtr(hBitmap)))
         m_iconExtractor.DeleteBitmap(hBitmap)
 
-        m_iconExtractor.GetIconFromCLSID(18, -1, hBitmap, strExecutable)
+        m_iconExtractor.GetIconFromCLSID(18, -1, hBitmap, displayName)
         imgIconsLarge.Images.Add(Bitmap.FromHbitmap(New IntPtr(hBitmap)))
         m_iconExtractor.DeleteBitmap(hBitmap)
 
@@ -183,13 +183,13 @@ Partial Public Class FormMain
 
     Private Sub listLocal_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.LabelEditEventArgs) Handles listLocal.AfterLabelEdit
 
-        Dim newName As String
+        Dim newFolderPath As String
         Dim newLocalPath As String
         Dim newfileinfo As FileInfo
         Dim oldfileinfo As FileInfo
         Dim de As DirEntry
         Dim it As ListViewItem
-        Dim hasExtensionChanged As Boolean
+        Dim refreshNeeded As Boolean
 
         it = listLocal.Items(e.Item)
         listLocal.SelectedItems.Clear()
@@ -210,16 +210,16 @@ Partial Public Class FormMain
                 ' path with a trailing "\". Other values of CurrentDir are used as they are, so
                 ' they must already end with "\".
                 If LmSystemCombo1.CurrentDir = LMSystemCombo.VD_DESKTOP Then
-                    newName = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory) & "\"
+                    newFolderPath = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory) & "\"
                 Else
-                    newName = LmSystemCombo1.CurrentDir()
+                    newFolderPath = LmSystemCombo1.CurrentDir()
                 End If
-                newName = newName & e.Label
+                newFolderPath = newFolderPath & e.Label
                 Try
-                    MkDir(newName)
+                    MkDir(newFolderPath)
                     de.filename = e.Label
                     ' Folder paths are stored with a trailing "\".
-                    de.fullpath = newName & "\"
+                    de.fullpath = newFolderPath & "\"
                     it.Tag = de
                     it.Selected = True
                     Me.listLocal.Focus()
@@ -240,7 +240,7 @@ Partial Public Class FormMain
 
             newfileinfo = Nothing
             oldfileinfo = Nothing
-            hasExtensionChanged = False
+            refreshNeeded = False
 
             Try
 
@@ -256,7 +256,7 @@ Partial Public Class FormMain
                 ' A name holding a path separator may move the entry elsewhere, so the whole list
                 ' is reloaded afterwards.
                 If InStr(e.Label, "\") <> 0 Or InStr(e.Label, "/") <> 0 Then
-                    hasExtensionChanged = True
+                    refreshNeeded = True
                 End If
                 Rename(de.fullpath, newLocalPath)
                 de.filename = e.Label
@@ -275,9 +275,9 @@ Partial Public Class FormMain
             ' A new extension also forces a reload. Both FileInfo objects may already exist when
             ' Rename fails, so a reload can follow a failed rename too.
             If oldfileinfo IsNot Nothing AndAlso newfileinfo IsNot Nothing AndAlso oldfileinfo.Extension <> newfileinfo.Extension Then
-                hasExtensionChanged = True
+                refreshNeeded = True
             End If
-            If hasExtensionChanged Then RefreshLocalFiles()
+            If refreshNeeded Then RefreshLocalFiles()
 
         End If
 
@@ -305,7 +305,7 @@ Partial Public Class FormMain
     Private Sub Compare()
 
         Dim li As ListViewItem
-        Dim de1, de2 As DirEntry
+        Dim localEntry, serverEntry As DirEntry
 
         ' Colours are only applied while comparing is switched on.
         If compareBool Then
@@ -319,24 +319,24 @@ Partial Public Class FormMain
             Next
             For Each li In listLocal.Items
                 If li.Text <> ".." Then
-                    de1 = li.Tag
-                    If (de1.dType = DirEntryType.DET_DIRECTORY OrElse de1.dType = DirEntryType.DET_FILE) Then
+                    localEntry = li.Tag
+                    If (localEntry.dType = DirEntryType.DET_DIRECTORY OrElse localEntry.dType = DirEntryType.DET_FILE) Then
                         li.BackColor = Color.LightGoldenrodYellow
-                        For Each li2 As ListViewItem In listServer.Items
+                        For Each serverItem As ListViewItem In listServer.Items
                             ' Entries are paired by their shown name, and only the first server
                             ' entry with that name is used. Equal dates turn both green; otherwise
                             ' the newer side is green and the older pink.
-                            If li.Text = li2.Text Then
-                                de2 = li2.Tag
-                                If de1.sDate = de2.sDate Then
+                            If li.Text = serverItem.Text Then
+                                serverEntry = serverItem.Tag
+                                If localEntry.sDate = serverEntry.sDate Then
                                     li.BackColor = Color.LightGreen
-                                    li2.BackColor = Color.LightGreen
-                                ElseIf de1.sDate > de2.sDate Then
+                                    serverItem.BackColor = Color.LightGreen
+                                ElseIf localEntry.sDate > serverEntry.sDate Then
                                     li.BackColor = Color.LightGreen
-                                    li2.BackColor = Color.LightPink
+                                    serverItem.BackColor = Color.LightPink
                                 Else
                                     li.BackColor = Color.LightPink
-                                    li2.BackColor = Color.LightGreen
+                                    serverItem.BackColor = Color.LightGreen
                                 End If
                                 Exit For
                             End If
@@ -488,9 +488,9 @@ Partial Public Class FormMain
 
     Private Sub DeleteLocal(Optional ByVal showMsgs As Boolean = True)
 
-        Dim myCol As Microsoft.VisualBasic.Collection
+        Dim selectedIndexes As Microsoft.VisualBasic.Collection
         Dim de As DirEntry
-        Dim deLocal As DirEntry
+        Dim branchEntry As DirEntry
         Dim i, j As Integer
         Dim resp As Integer
         Dim msg As String
@@ -515,12 +515,12 @@ Partial Public Class FormMain
         'If a subfolder cannot be removed, the user will be warned, but the item
         'will not be deleted.
 
-        myCol = CopySelectedIndexCollection(listLocal.SelectedIndices)
+        selectedIndexes = CopySelectedIndexCollection(listLocal.SelectedIndices)
 
         ' Work from a copy of the selected indexes, taken before anything is deleted. The copy is
         ' read from 1 to Count.
-        For i = 1 To myCol.Count
-            de = listLocal.Items(myCol(i)).Tag
+        For i = 1 To selectedIndexes.Count
+            de = listLocal.Items(selectedIndexes(i)).Tag
             Select Case de.dType
                 Case DirEntryType.DET_FILE
                     Dim fileinfo As New FileInfo(de.fullpath)
@@ -539,17 +539,17 @@ Partial Public Class FormMain
                     ' contents, each folder is emptied before RmDir is tried on it. A folder that
                     ' still fails is reported and left in place, and the loop goes on.
                     For j = colDirContents.Count To 1 Step -1
-                        deLocal = colDirContents(j)
-                        If deLocal.dType = DirEntryType.DET_DIRECTORY Then
+                        branchEntry = colDirContents(j)
+                        If branchEntry.dType = DirEntryType.DET_DIRECTORY Then
                             Try
-                                RmDir(deLocal.fullpath)
+                                RmDir(branchEntry.fullpath)
                             Catch
                                 MsgBox(ResMan.GetString("deldirhiddenfile"), MsgBoxStyle.Exclamation)
                             End Try
                         Else
                             ' A file that stays makes its folder's RmDir fail, which is reported.
                             Try
-                                Dim fileinfo As New FileInfo(deLocal.fullpath)
+                                Dim fileinfo As New FileInfo(branchEntry.fullpath)
                                 fileinfo.Delete()
                             Catch
                             End Try
@@ -602,7 +602,7 @@ Partial Public Class FormMain
     Private Sub ExecuteShellAction(ByVal de As DirEntry, ByVal action As String, ByVal local As Boolean)
 
         Dim cachedPathname As String
-        Dim tmpval As String
+        Dim cacheFolder As String
 
         ' Each new action starts with the abort flag cleared.
         m_abortBatch = False
@@ -614,12 +614,12 @@ Partial Public Class FormMain
 
             ClearTransferData()
 
-            tmpval = Environment.GetFolderPath(Environment.SpecialFolder.InternetCache)
-            If tmpval = "" Then tmpval = Path.GetTempPath().TrimEnd(Path.DirectorySeparatorChar)
-            cachedPathname = tmpval & "\" & de.filename
+            cacheFolder = Environment.GetFolderPath(Environment.SpecialFolder.InternetCache)
+            If cacheFolder = "" Then cacheFolder = Path.GetTempPath().TrimEnd(Path.DirectorySeparatorChar)
+            cachedPathname = cacheFolder & "\" & de.filename
             ' A name that resolves outside the cache folder, such as "..\x", is neither fetched nor
             ' opened.
-            If Not MultiXceedFtp.IsInsideFolder(tmpval & "\", cachedPathname) Then Exit Sub
+            If Not MultiXceedFtp.IsInsideFolder(cacheFolder & "\", cachedPathname) Then Exit Sub
             de.fullpath = cachedPathname
             colFilestoTransfer.Clear()
             colFilestoTransfer.Add(de)
@@ -649,7 +649,7 @@ Partial Public Class FormMain
 
     End Sub
 
-    Private currenti As Integer
+    Private currentFileIndex As Integer
 
     ''' <summary>
     ''' Downloads entry.filename from the current server folder to entry.fullpath.
@@ -677,7 +677,7 @@ Partial Public Class FormMain
             While i < colFilestoTransfer.Count
 
                 i = i + 1
-                currenti = i
+                currentFileIndex = i
 
                 If i < colFilestoTransfer.Count Then
 
@@ -716,8 +716,8 @@ Partial Public Class FormMain
 
         Dim Target As String
         Dim newlyCreatedDir As DirEntry
-        Dim newlyFormedDir As DirectoryInfo
-        Dim limat As ListViewItem
+        Dim candidateDir As DirectoryInfo
+        Dim folderItem As ListViewItem
         Dim nombreRepertoire As String
         Dim i As Integer
 
@@ -737,8 +737,8 @@ Partial Public Class FormMain
                 nombreRepertoire = ResMan.GetString("NewFolder") & " (" & CStr(i) & ")"
             End If
             i = i + 1
-            newlyFormedDir = New DirectoryInfo(Target & nombreRepertoire)
-        Loop While newlyFormedDir.Exists
+            candidateDir = New DirectoryInfo(Target & nombreRepertoire)
+        Loop While candidateDir.Exists
 
         Try
             MkDir(Target & nombreRepertoire)
@@ -747,24 +747,24 @@ Partial Public Class FormMain
             Exit Sub
         End Try
 
-        limat = listLocal.Items.Add(nombreRepertoire)
+        folderItem = listLocal.Items.Add(nombreRepertoire)
         ' Index 3 is the folder icon loaded fourth in InitBitmaps.
-        limat.ImageIndex = IMAGE_INDEXES.IMG_FOLDER
-        limat.SubItems.Add("")
-        limat.SubItems.Add(ResMan.GetString("FileFolder"))
+        folderItem.ImageIndex = IMAGE_INDEXES.IMG_FOLDER
+        folderItem.SubItems.Add("")
+        folderItem.SubItems.Add(ResMan.GetString("FileFolder"))
         ' Subitems are size, type and date, so the date lands at SubItems(3) and is read back from
         ' there. The same text is stored as the entry's date, in the form Compare then sees.
-        limat.SubItems.Add(Format(Now(), DATE_FORMAT))
+        folderItem.SubItems.Add(Format(Now(), DATE_FORMAT))
         newlyCreatedDir = New DirEntry()
         newlyCreatedDir.dType = DirEntryType.DET_DIRECTORY
         newlyCreatedDir.filename = nombreRepertoire
         newlyCreatedDir.fullpath = Target & nombreRepertoire & "\"
         newlyCreatedDir.lSize = 0
-        newlyCreatedDir.sDate = limat.SubItems(3).Text
-        limat.Tag = newlyCreatedDir
+        newlyCreatedDir.sDate = folderItem.SubItems(3).Text
+        folderItem.Tag = newlyCreatedDir
         ' The item already has text, so ending the edit goes through the rename path, not folder
         ' creation.
-        limat.BeginEdit()
+        folderItem.BeginEdit()
         CheckControlContext()
 
     End Sub
