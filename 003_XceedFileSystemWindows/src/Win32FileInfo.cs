@@ -87,7 +87,7 @@ namespace Xceed.FileSystem.Windows
       return new Win32FileStream(handle, access);
     }
 
-    public FileStream Open(System.IO.FileMode mode, System.IO.FileAccess access, System.IO.FileShare share, int bufferSize, System.IO.FileOptions fileOptions)
+    public FileStream Open(FileMode mode, FileAccess access, FileShare share, int bufferSize, FileOptions fileOptions)
     {
       // FileOptions values map straight onto the native flag bits, so a plain cast is enough.
       ExtendedFileAttributes fileAttributesFlags = (ExtendedFileAttributes)fileOptions;
@@ -98,7 +98,7 @@ namespace Xceed.FileSystem.Windows
        */
       fileAttributesFlags |= ExtendedFileAttributes.OpenNoRecall;
 
-      SafeFileHandle handle = Win32FileApi.CreateFile(LongPath, (Xceed.Utils.Win32.ExtendedFileAccess)access, share, mode, fileAttributesFlags);
+      SafeFileHandle handle = Win32FileApi.CreateFile(LongPath, (ExtendedFileAccess)access, share, mode, fileAttributesFlags);
       // FileStream has to know whether the handle was opened for overlapped I/O, or its reads and
       // writes will fail.
       bool isAsync = (fileAttributesFlags & ExtendedFileAttributes.Overlapped) == ExtendedFileAttributes.Overlapped;
