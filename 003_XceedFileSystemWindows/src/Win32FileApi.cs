@@ -207,10 +207,10 @@ namespace Xceed.FileSystem.Windows
 
       try
       {
-        CopyProgressRoutine cppHandler = (info != null) ? new CopyProgressRoutine(info.CopyProgressHandler) : null;
+        CopyProgressRoutine progressRoutine = (info != null) ? new CopyProgressRoutine(info.CopyProgressHandler) : null;
         // WriteThrough makes a move that falls back to copy-and-delete return only after the data
         // is flushed.
-        HandleLastError(Kernel32.MoveFileWithProgress(lpExistingFileName, lpNewFileName, cppHandler, IntPtr.Zero,
+        HandleLastError(Kernel32.MoveFileWithProgress(lpExistingFileName, lpNewFileName, progressRoutine, IntPtr.Zero,
                                                       dwFlags | MoveFileFlags.WriteThrough));
       }
       finally
@@ -282,7 +282,7 @@ namespace Xceed.FileSystem.Windows
         m_userObject = userObject;
       }
 
-      public CopyProgressResult CopyProgressHandler(long total, long transferred, long streamSize, long StreamByteTrans, uint dwStreamNumber,
+      public CopyProgressResult CopyProgressHandler(long total, long transferred, long streamSize, long streamTransferred, uint dwStreamNumber,
                                            CopyProgressCallbackReason reason, IntPtr hSourceFile, IntPtr hDestinationFile, IntPtr lpData)
       {
         // The user object is only handed on to the callback, which is called with or without one.
