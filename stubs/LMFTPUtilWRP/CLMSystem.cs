@@ -1,5 +1,5 @@
 // Stand-in for CLMSystem, CLMSystemClass and ILMSystem of LMFTPUtilWRP, the maker's COM helper
-// (HOST.md): item pictures as GDI+ bitmap handles, display names, link resolving, shell open,
+// (see README): item pictures as GDI+ bitmap handles, display names, link resolving, shell open,
 // help and folder browse, done with Mono's System.Drawing, System.IO, xdg-open and WinForms.
 using System;
 using System.Diagnostics;

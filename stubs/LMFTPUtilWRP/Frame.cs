@@ -1,4 +1,4 @@
-// Stand-in for Frame of LMFTPUtilWRP, the maker's COM helper (HOST.md): the flat list of every
+// Stand-in for Frame of LMFTPUtilWRP, the maker's COM helper (see README): the flat list of every
 // file under a folder on disk.
 using System.IO;
 

@@ -1,4 +1,4 @@
-/* Stand-in for the kernel32/user32 functions that the program declares (HOST.md, GAPS.md 3.4):
+/* Stand-in for the kernel32/user32 functions that the program declares:
    GetTickCount, GetPrivateProfileStringW, WritePrivateProfileStringW, GetAsyncKeyState and
    SetForegroundWindow. Mono loads it through the <dllmap> lines of the program's app.config.
    Mono hands the VB Declare strings over as UTF-8 char* buffers and copies the returned-string
