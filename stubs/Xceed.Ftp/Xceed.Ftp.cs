@@ -193,12 +193,12 @@ namespace Xceed.Ftp
         public FtpItemInfoList GetFolderContents(string folderMask) => Run(() =>
         {
             var list = new FtpItemInfoList();
-            foreach (var i in Link.GetListing(folderMask ?? ""))
+            foreach (var item in Link.GetListing(folderMask ?? ""))
             {
-                var type = i.Type == F.FtpObjectType.File ? FtpItemType.File
-                    : i.Type == F.FtpObjectType.Directory ? FtpItemType.Folder
-                    : i.Type == F.FtpObjectType.Link ? FtpItemType.Link : FtpItemType.Other;
-                list.Add(new FtpItemInfo(i.Name, type, i.Size, i.Modified));
+                var type = item.Type == F.FtpObjectType.File ? FtpItemType.File
+                    : item.Type == F.FtpObjectType.Directory ? FtpItemType.Folder
+                    : item.Type == F.FtpObjectType.Link ? FtpItemType.Link : FtpItemType.Other;
+                list.Add(new FtpItemInfo(item.Name, type, item.Size, item.Modified));
             }
             return list;
         });
@@ -226,8 +226,8 @@ namespace Xceed.Ftp
 
         void Command(string verb, string path) => Run(() =>
         {
-            var r = Link.Execute(verb + " " + path.Replace('\\', '/'));
-            if (!r.Success) throw new F.Exceptions.FtpCommandException(r);
+            var reply = Link.Execute(verb + " " + path.Replace('\\', '/'));
+            if (!reply.Success) throw new F.Exceptions.FtpCommandException(reply);
             return 0;
         });
 
@@ -265,11 +265,11 @@ namespace Xceed.Ftp
 
         void Configure()
         {
-            var c = link.Config;
-            c.ConnectTimeout = c.ReadTimeout = c.DataConnectionConnectTimeout = c.DataConnectionReadTimeout = Timeout * 1000;
-            c.DataConnectionType = PassiveTransfer ? F.FtpDataConnectionType.AutoPassive : F.FtpDataConnectionType.AutoActive;
-            c.UploadDataType = c.DownloadDataType = RepresentationType == RepresentationType.Ascii ? F.FtpDataType.ASCII : F.FtpDataType.Binary;
-            c.TimeConversion = F.FtpDate.LocalTime;
+            var config = link.Config;
+            config.ConnectTimeout = config.ReadTimeout = config.DataConnectionConnectTimeout = config.DataConnectionReadTimeout = Timeout * 1000;
+            config.DataConnectionType = PassiveTransfer ? F.FtpDataConnectionType.AutoPassive : F.FtpDataConnectionType.AutoActive;
+            config.UploadDataType = config.DownloadDataType = RepresentationType == RepresentationType.Ascii ? F.FtpDataType.ASCII : F.FtpDataType.Binary;
+            config.TimeConversion = F.FtpDate.LocalTime;
         }
 
         /// <summary>
@@ -343,12 +343,12 @@ namespace Xceed.Ftp
             if (writer != null) lock (writer) { writer.WriteLine(message); writer.Flush(); }
             foreach (var line in message.Split('\n'))
             {
-                var m = ReplyLine.Match(line);
-                if (!m.Success) continue;
+                var match = ReplyLine.Match(line);
+                if (!match.Success) continue;
                 // A 421 read as the answer to a command closes the link; a stale one was read
                 // before a command, and FluentFTP has already reconnected.
-                if (m.Groups[1].Value == "421" && line.StartsWith("Response:")) closing = true;
-                ReplyReceived?.Invoke(this, new ReplyReceivedEventArgs(new FtpReply(int.Parse(m.Groups[1].Value))));
+                if (match.Groups[1].Value == "421" && line.StartsWith("Response:")) closing = true;
+                ReplyReceived?.Invoke(this, new ReplyReceivedEventArgs(new FtpReply(int.Parse(match.Groups[1].Value))));
             }
         }
     }
