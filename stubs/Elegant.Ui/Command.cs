@@ -29,30 +29,30 @@ namespace Elegant.Ui
                 enabled = value;
                 List<Swf.Control> list;
                 lock (commands) if (!bound.TryGetValue(Name, out list)) return; else list = new List<Swf.Control>(list);
-                foreach (var c in list) SetEnabled(c, value);
+                foreach (var control in list) SetEnabled(control, value);
             }
         }
 
-        static void SetEnabled(Swf.Control c, bool value)
+        static void SetEnabled(Swf.Control control, bool value)
         {
-            if (c.IsDisposed) return;
-            if (c.InvokeRequired) c.BeginInvoke((Action)(() => c.Enabled = value));
-            else c.Enabled = value;
+            if (control.IsDisposed) return;
+            if (control.InvokeRequired) control.BeginInvoke((Action)(() => control.Enabled = value));
+            else control.Enabled = value;
         }
 
         // Moves a control from the command named oldName to the one named newName.
-        internal static void Bind(Swf.Control c, string oldName, string newName)
+        internal static void Bind(Swf.Control control, string oldName, string newName)
         {
             Command cmd = null;
             lock (commands)
             {
-                if (!string.IsNullOrEmpty(oldName) && bound.TryGetValue(oldName, out var old)) old.Remove(c);
+                if (!string.IsNullOrEmpty(oldName) && bound.TryGetValue(oldName, out var old)) old.Remove(control);
                 if (string.IsNullOrEmpty(newName)) return;
                 if (!bound.TryGetValue(newName, out var list)) bound[newName] = list = new List<Swf.Control>();
-                list.Add(c);
+                list.Add(control);
                 commands.TryGetValue(newName, out cmd);
             }
-            if (cmd != null) SetEnabled(c, cmd.enabled);
+            if (cmd != null) SetEnabled(control, cmd.enabled);
         }
 
         internal static void Execute(string name, object sender)
