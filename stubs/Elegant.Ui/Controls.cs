@@ -45,8 +45,8 @@ namespace Elegant.Ui
         void Show()
         {
             if (tip == null) tip = new Swf.ToolTip();
-            var s = string.IsNullOrEmpty(text) ? caption : string.IsNullOrEmpty(caption) ? text : caption + Environment.NewLine + text;
-            tip.SetToolTip(owner, s);
+            var tipText = string.IsNullOrEmpty(text) ? caption : string.IsNullOrEmpty(caption) ? text : caption + Environment.NewLine + text;
+            tip.SetToolTip(owner, tipText);
         }
     }
 
@@ -92,9 +92,9 @@ namespace Elegant.Ui
 
         public override Size GetPreferredSize(Size proposedSize)
         {
-            var t = Swf.TextRenderer.MeasureText(Text ?? "", Font);
-            if (Picture(out int side) == null) return new Size(t.Width + 16, t.Height + 10);
-            return new Size(Math.Max(side + 8, t.Width + 10), 66);
+            var textSize = Swf.TextRenderer.MeasureText(Text ?? "", Font);
+            if (Picture(out int side) == null) return new Size(textSize.Width + 16, textSize.Height + 10);
+            return new Size(Math.Max(side + 8, textSize.Width + 10), 66);
         }
 
         protected override void OnPaint(Swf.PaintEventArgs e)
@@ -111,7 +111,7 @@ namespace Elegant.Ui
             {
                 int x = (Width - side) / 2, y = 4;
                 if (Enabled) g.DrawImage(img, x, y, side, side);
-                else using (var b = new Bitmap(img, side, side)) Swf.ControlPaint.DrawImageDisabled(g, b, x, y, BackColor);
+                else using (var bitmap = new Bitmap(img, side, side)) Swf.ControlPaint.DrawImageDisabled(g, bitmap, x, y, BackColor);
                 textArea = new Rectangle(0, y + side + 2, Width, Height - y - side - 2);
             }
             Swf.TextRenderer.DrawText(g, Text, Font, textArea, Enabled ? ForeColor : SystemColors.GrayText,
