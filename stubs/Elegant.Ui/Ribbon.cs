@@ -16,7 +16,7 @@ namespace Elegant.Ui
 
         internal ItemList(Action<T> added) { this.added = added; }
 
-        public void AddRange(IEnumerable<T> items) { foreach (var i in items) Add(i); }
+        public void AddRange(IEnumerable<T> items) { foreach (var item in items) Add(item); }
 
         protected override void InsertItem(int index, T item)
         {
@@ -99,15 +99,15 @@ namespace Elegant.Ui
         {
             page.Owner = this;
             Place(page);
-            var l = Head(page.Text);
-            l.MouseDown += (s, e) =>
+            var label = Head(page.Text);
+            label.MouseDown += (s, e) =>
             {
                 BackstageView?.Hide();
                 CurrentTabPage = page;
                 page.RaiseMouseDown(e);
             };
-            heads[page] = l;
-            header.Controls.Add(l);
+            heads[page] = label;
+            header.Controls.Add(label);
             UpdateHeaders();
         }
 
@@ -115,13 +115,13 @@ namespace Elegant.Ui
         // even while it handles its own MouseDown.
         internal void UpdateHeaders()
         {
-            foreach (var h in heads)
+            foreach (var head in heads)
             {
-                bool cur = h.Key == current;
-                h.Value.Text = h.Key.Text;
-                h.Value.Visible = h.Key.TabVisible;
-                h.Value.Enabled = h.Key.Enabled;
-                h.Value.BackColor = cur ? SystemColors.Window : SystemColors.Control;
+                bool isCurrent = head.Key == current;
+                head.Value.Text = head.Key.Text;
+                head.Value.Visible = head.Key.TabVisible;
+                head.Value.Enabled = head.Key.Enabled;
+                head.Value.BackColor = isCurrent ? SystemColors.Window : SystemColors.Control;
             }
         }
 
@@ -174,8 +174,8 @@ namespace Elegant.Ui
 
         public override Size GetPreferredSize(Size proposedSize)
         {
-            var s = base.GetPreferredSize(proposedSize);
-            return new Size(Math.Max(s.Width, Swf.TextRenderer.MeasureText(Text ?? "", Font).Width + 10), Math.Max(s.Height, 92));
+            var size = base.GetPreferredSize(proposedSize);
+            return new Size(Math.Max(size.Width, Swf.TextRenderer.MeasureText(Text ?? "", Font).Width + 10), Math.Max(size.Height, 92));
         }
 
         protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); Invalidate(); }
@@ -244,10 +244,10 @@ namespace Elegant.Ui
         {
             if (item is BackstageViewPage page)
             {
-                var l = Entry(page.Text);
-                l.Click += (s, e) => CurrentPage = page;
-                page.TextChanged += (s, e) => l.Text = page.Text;
-                nav.Controls.Add(l);
+                var label = Entry(page.Text);
+                label.Click += (s, e) => CurrentPage = page;
+                page.TextChanged += (s, e) => label.Text = page.Text;
+                nav.Controls.Add(label);
             }
             else nav.Controls.Add(item);
         }
