@@ -44,9 +44,9 @@ namespace LMFTPUtilWRP
         // Program Files path this host gives) is drawn as a folder.
         public void GetIconFromFilename(string path, int size, ref long hBitmap, ref string displayName)
         {
-            string p = HostPath(path);
-            Kind kind = p == "/" || (p.Length <= 3 && p.Length >= 2 && p[1] == ':') ? Kind.Drive
-                : File.Exists(p) ? Kind.File : Kind.Folder;
+            string hostPath = HostPath(path);
+            Kind kind = hostPath == "/" || (hostPath.Length <= 3 && hostPath.Length >= 2 && hostPath[1] == ':') ? Kind.Drive
+                : File.Exists(hostPath) ? Kind.File : Kind.Folder;
             displayName = Name(path);
             hBitmap = Picture(kind, size);
         }
@@ -71,12 +71,12 @@ namespace LMFTPUtilWRP
         // lnkPath is no link.
         public void LnkResolve(IntPtr hwnd, string lnkPath, ref string target)
         {
-            string p = HostPath(lnkPath);
+            string hostPath = HostPath(lnkPath);
             var buf = new byte[4096];
-            long n = (long)readlink(p, buf, new IntPtr(buf.Length));
-            if (n <= 0) return;
-            string t = Encoding.UTF8.GetString(buf, 0, (int)n);
-            target = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(p), t));
+            long length = (long)readlink(hostPath, buf, new IntPtr(buf.Length));
+            if (length <= 0) return;
+            string linkText = Encoding.UTF8.GetString(buf, 0, (int)length);
+            target = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(hostPath), linkText));
         }
 
         // Opens the item with the desktop's opener; the only verb callers pass is "" (open).
@@ -97,8 +97,8 @@ namespace LMFTPUtilWRP
             using (var dlg = new FolderBrowserDialog { SelectedPath = folder ?? "" })
             {
                 Control owner = Control.FromHandle(hwnd);
-                DialogResult r = owner != null ? dlg.ShowDialog(owner) : dlg.ShowDialog();
-                if (r == DialogResult.OK) folder = dlg.SelectedPath;
+                DialogResult result = owner != null ? dlg.ShowDialog(owner) : dlg.ShowDialog();
+                if (result == DialogResult.OK) folder = dlg.SelectedPath;
             }
         }
 
@@ -113,8 +113,8 @@ namespace LMFTPUtilWRP
         // The last part of the path, without trailing separators; a root keeps its whole name.
         static string Name(string path)
         {
-            string p = (path ?? "").TrimEnd('/', '\\');
-            string name = p.Substring(p.LastIndexOfAny(new[] { '/', '\\' }) + 1);
+            string trimmed = (path ?? "").TrimEnd('/', '\\');
+            string name = trimmed.Substring(trimmed.LastIndexOfAny(new[] { '/', '\\' }) + 1);
             return name != "" ? name : path ?? "";
         }
 
