@@ -193,7 +193,7 @@ public class Win32FileSystemTests : IDisposable
     Win32FileInfo file = new Win32FileInfo(PathOf("missing.txt"));
 
     Win32Exception error = Assert.Throws<Win32Exception>(() => file.Open(FileMode.Open, FileAccess.Read, FileShare.Read));
-    Assert.Equal(2, error.NativeErrorCode);
+    Assert.Equal((int)NativeFileErrors.ERROR_FILE_NOT_FOUND, error.NativeErrorCode);
     Assert.False(File.Exists(PathOf("missing.txt")));
   }
 
