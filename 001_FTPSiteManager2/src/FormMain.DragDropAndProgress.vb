@@ -43,7 +43,7 @@ Partial Public Class FormMain
     Private Sub listLocal_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles listLocal.DragEnter
         ' Accepts only the marker text that listServer_ItemDrag sends, and never while the list
         ' shows the "<MY.COMPUTER>" root.
-        If e.Data.GetDataPresent(DataFormats.Text) And (e.Data.GetData(DataFormats.Text, True) = "DALSATIX.DOWNLOAD") And LmSystemCombo1.CurrentDir <> "<MY.COMPUTER>" Then
+        If e.Data.GetDataPresent(DataFormats.Text) And (e.Data.GetData(DataFormats.Text, True) = "DALSATIX.DOWNLOAD") And LmSystemCombo1.CurrentDir <> LMSystemCombo.VD_MY_COMPUTER Then
             e.Effect = DragDropEffects.Copy
         Else
             e.Effect = DragDropEffects.None

@@ -273,7 +273,7 @@ Partial Public Class FormMain
     Private Sub butToggleSynchBrowsing_PressedChanged(sender As Object, e As EventArgs) Handles butToggleSynchBrowsing.PressedChanged
         If butToggleSynchBrowsing.Pressed Then
             butToggleDirCompare.Pressed = True
-            If (LmSystemCombo1.CurrentDir <> "<DESKTOP>") Then
+            If (LmSystemCombo1.CurrentDir <> LMSystemCombo.VD_DESKTOP) Then
                 _synchPaired = True
             End If
 
@@ -384,7 +384,7 @@ Partial Public Class FormMain
                 ExecuteShellAction(de, "", True)
                 Return False
             Case DirEntryType.DET_MY_COMPUTER
-                LmSystemCombo1.CurrentDir = "<MY.COMPUTER>"
+                LmSystemCombo1.CurrentDir = LMSystemCombo.VD_MY_COMPUTER
             Case Else
                 LmSystemCombo1.CurrentDir = de.fullpath
                 SynchBrowse(listServer, de.filename)

@@ -208,7 +208,7 @@ Partial Public Class FormMain
         li.SubItems.Add(resman.GetString("FileFolder"))
         ' The same sortable layout as server dates, so the sDate strings order by time when
         ' compared as text.
-        li.SubItems.Add(Format(Now, "yyyy-MM-dd HH:mm:ss"))
+        li.SubItems.Add(Format(Now, DATE_FORMAT))
         tag = New DirEntry
         tag.dType = DirEntryType.DET_DIRECTORY
         tag.filename = name
@@ -340,7 +340,7 @@ Partial Public Class FormMain
                 Dim strCurrentPath As String = GetLocalDirectory()
                 ' "<DESKTOP>" is replaced by the desktop path with a trailing backslash, because
                 ' paths are later built as root & relative path.
-                If strCurrentPath = "<DESKTOP>" Then
+                If strCurrentPath = LMSystemCombo.VD_DESKTOP Then
                     strCurrentPath = System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory) & "\"
                 End If
                 ' Without a local folder, the nested call has no local directory to compare
@@ -409,7 +409,7 @@ Partial Public Class FormMain
                 Else
                     direntry.lSize = 0
                 End If
-                direntry.sDate = Format(remoteItem.DateTime, "yyyy-MM-dd HH:mm:ss")
+                direntry.sDate = Format(remoteItem.DateTime, DATE_FORMAT)
 
 
                 ''normal import with conflict handling
@@ -522,7 +522,7 @@ Partial Public Class FormMain
     Public Async Function StartDownload() As Global.System.Threading.Tasks.Task
 
         Dim localDir As String = GetLocalDirectory()
-        If localDir = "<DESKTOP>" Then localDir = System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory) & "\"
+        If localDir = LMSystemCombo.VD_DESKTOP Then localDir = System.Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory) & "\"
         CountTransferTotals()
         Dim startTicks As Integer = System.Environment.TickCount
         Await Task.Factory.StartNew(Sub() multiXceed.DownloadFiles(colFilestoTransfer, renames, localDir))
