@@ -384,7 +384,7 @@ Partial Public Class FormMain
             If m_atRootRemote Then
                 Dim lvitem As ListViewItem
                 lvitem = listServer.Items.Add(ftpConn.entryName)
-                lvitem.ImageIndex = IMAGE_INDEXES.IMG_CONNECTION     ' the computer icon
+                lvitem.ImageIndex = IMAGE_INDEXES.IMG_CONNECTION     ' the connection icon
                 lvitem.Selected = True
             End If
             SaveConnections()
