@@ -1,11 +1,11 @@
 ''' <summary>
 ''' Asks what to do with a file that already exists at the destination. The caller fills the four
-''' labels, calls ShowDialog and reads the flags; action (the check box) means the same answer is
+''' labels, calls ShowDialog and reads the flags; applyToAll (the check box) means the same answer is
 ''' used for the remaining files without asking again. Closing the window counts as cancel.
 ''' </summary>
 Public Class FormFileAlreadyExists
     Private m_frmMain As FormMain
-    Public action As Boolean = False
+    Public applyToAll As Boolean = False
     Public canceled As Boolean = False
     Public overwrite As Boolean = False
     Public overwriteNewer As Boolean = False
@@ -23,7 +23,7 @@ Public Class FormFileAlreadyExists
         rename = choice Is butRename
         skip = choice Is butSkip
         canceled = choice Is butCancel
-        action = chkAll.Checked AndAlso Not canceled
+        applyToAll = chkAll.Checked AndAlso Not canceled
     End Sub
 
     Private Sub FormFileAlreadyExists_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.VisibleChanged

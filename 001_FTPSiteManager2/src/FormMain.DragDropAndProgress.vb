@@ -268,7 +268,7 @@ Partial Public Class FormMain
     ''' refresh the timing labels.
     ''' </summary>
     Private Sub ClearTransferData()
-        m_frmFileAlreadyExists.action = False
+        m_frmFileAlreadyExists.applyToAll = False
         m_frmFileAlreadyExists.rename = False
         m_frmFileAlreadyExists.canceled = False
         m_frmFileAlreadyExists.skip = False

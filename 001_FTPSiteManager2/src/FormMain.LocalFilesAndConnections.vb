@@ -598,7 +598,7 @@ Partial Public Class FormMain
                             serverEntry = lvItem.Tag               ' serverEntry is a possible overwrite on server
                             ' Once action is set, the dialog stays hidden and the choice already
                             ' held in its flags is applied to every later conflict.
-                            If (Not m_frmFileAlreadyExists.action) Then
+                            If (Not m_frmFileAlreadyExists.applyToAll) Then
                                 m_frmFileAlreadyExists.sourceNameLabel.Text = localEntry.fullpath
                                 m_frmFileAlreadyExists.targetNameLabel.Text = lvItem.Text
                                 m_frmFileAlreadyExists.sourceSizeLabel.Text = CStr(localEntry.lSize) & " Bytes"

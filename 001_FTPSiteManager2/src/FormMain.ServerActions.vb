@@ -279,7 +279,7 @@ Partial Public Class FormMain
                             direntry = CType(itm.Tag, DirEntry)
                             ' When action is set, the dialog is not shown again and its last
                             ' choice applies to this clash.
-                            If Not m_frmFileAlreadyExists.action Then
+                            If Not m_frmFileAlreadyExists.applyToAll Then
                                 m_frmFileAlreadyExists.sourceNameLabel.Text = entry.fullpath
                                 m_frmFileAlreadyExists.targetNameLabel.Text = itm.Text
 
@@ -437,7 +437,7 @@ Partial Public Class FormMain
                             End If
                             For Each itm As System.IO.FileInfo In folder.EnumerateFiles()
                                 If itm.Name = name Then
-                                    If Not m_frmFileAlreadyExists.action Then
+                                    If Not m_frmFileAlreadyExists.applyToAll Then
                                         m_frmFileAlreadyExists.sourceNameLabel.Text = direntry.filename
                                         m_frmFileAlreadyExists.targetNameLabel.Text = root & relativePath & "\" & itm.Name
 

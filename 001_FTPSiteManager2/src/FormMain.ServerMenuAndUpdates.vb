@@ -113,7 +113,7 @@ Partial Public Class FormMain
         End If
         ClearTransferData()
         If newerOnly Then
-            m_frmFileAlreadyExists.action = True
+            m_frmFileAlreadyExists.applyToAll = True
             m_frmFileAlreadyExists.overwriteNewer = True
         End If
         Dim ok As Boolean = CheckOverwritesDownload(coll, renames)

@@ -49,7 +49,7 @@ Partial Public Class FormMain
                         If remoteItem.Name = targetName Then
                             ' Once the dialog's action flag is set, it is not shown again and its
                             ' last choice applies to every further conflict.
-                            If Not m_frmFileAlreadyExists.action Then
+                            If Not m_frmFileAlreadyExists.applyToAll Then
                                 m_frmFileAlreadyExists.sourceNameLabel.Text = de.fullpath
                                 m_frmFileAlreadyExists.targetNameLabel.Text = path + "\" + remoteItem.Name
                                 m_frmFileAlreadyExists.sourceSizeLabel.Text = de.lSize & " Bytes"
@@ -152,7 +152,7 @@ Partial Public Class FormMain
 
         ClearTransferData()
         If action > 0 Then
-            m_frmFileAlreadyExists.action = True
+            m_frmFileAlreadyExists.applyToAll = True
             m_frmFileAlreadyExists.overwriteNewer = (action = 2)
         End If
         Dim ok As Boolean = CheckOverwrites(localEntries, renames)
